@@ -53,9 +53,10 @@ namespace RalteRel.ELinkProvider.Forms
 			this._connection = connection;
 
 			PopulateServerList();
-			if (_connection.Server != null)
+			RalteRel.ELinkProvider.Internal.ConnectionStringProperties properties = new RalteRel.ELinkProvider.Internal.ConnectionStringProperties(_connection.ConnectionString);
+			if (properties.Server != null)
 			{
-				Username = _connection.User;
+				Username = properties.User;
 				ServerName = _connection.Server;
 				comAliasList.Connection = connection;
 				comAliasList.PopulateAliasList();
