@@ -6,7 +6,7 @@
 CREATE DATABASE IF NOT EXISTS elink CHARACTER SET utf8mb4;
 USE elink;
 CREATE TABLE IF NOT EXISTS users (iduser INT AUTO_INCREMENT PRIMARY KEY, login VARCHAR(64) NOT NULL UNIQUE,
-	password CHAR(64) NOT NULL, fullname VARCHAR(128) NOT NULL);
+	password CHAR(64) NOT NULL);
 CREATE TABLE IF NOT EXISTS aliases (alias VARCHAR(128) PRIMARY KEY);
 CREATE TABLE IF NOT EXISTS cont (idcontact INT AUTO_INCREMENT PRIMARY KEY, title VARCHAR(64), firstname VARCHAR(128),
 	name VARCHAR(128), phone1 VARCHAR(64), phone2 VARCHAR(64), phone3 VARCHAR(64), phone4 VARCHAR(64), fax VARCHAR(64),
@@ -24,5 +24,5 @@ CREATE TABLE IF NOT EXISTS attachments (idattachment INT AUTO_INCREMENT, target 
 	targetkey INT NOT NULL, path VARCHAR(255) NOT NULL, content LONGBLOB, PRIMARY KEY (idattachment));
 CREATE TABLE IF NOT EXISTS entityusers (target VARCHAR(32) NOT NULL, targetkey INT NOT NULL, iduser INT NOT NULL,
 	PRIMARY KEY (target, targetkey, iduser));
-INSERT IGNORE INTO users (login, password, fullname) VALUES ('elink', SHA2('elink', 256), 'ELink User');
+INSERT IGNORE INTO users (login, password) VALUES ('elink', SHA2('elink', 256));
 INSERT IGNORE INTO aliases (alias) VALUES ('Sales'), ('Sales Archive'), ('Support');
