@@ -188,6 +188,7 @@ namespace ELinkServer
 			if (type == typeof(DateTime)) return "ftDateTime";
 			if (type == typeof(double) || type == typeof(float) || type == typeof(decimal)) return "ftFloat";
 			if (type == typeof(int) || type == typeof(short) || type == typeof(sbyte) || type == typeof(byte) || type == typeof(ushort)) return "ftInteger";
+			if (type == typeof(long) || type == typeof(uint) || type == typeof(ulong)) return "ftLargeint";
 			if (type == typeof(string) && dataTypeName.EndsWith("TEXT")) return "ftMemo";
 			return "ftString";
 		}

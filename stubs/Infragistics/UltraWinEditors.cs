@@ -11,7 +11,7 @@ namespace Infragistics.Win.UltraWinEditors
 	/// <summary>A check box that shows an Appearance.</summary>
 	public class UltraCheckEditor : CheckBox
 	{
-		public Appearance Appearance;
+		public new Appearance Appearance;
 
 		/// <summary>The back colour the designer keeps beside BackColor.</summary>
 		public Color BackColorInternal

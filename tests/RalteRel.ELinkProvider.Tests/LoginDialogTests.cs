@@ -1,0 +1,43 @@
+using System;
+using System.ComponentModel;
+using System.Windows.Forms;
+using Xunit;
+using RalteRel.ELinkProvider;
+using RalteRel.ELinkProvider.Forms;
+
+namespace RalteRel.ELinkProvider.Tests
+{
+	public class LoginDialogTests
+	{
+		[Fact]
+		public void TheDialogOpensPrefilledAndLoadsTheAliases() {
+			ELinkConnection connection = Server.Connection( "Server=" + Server.Address + ";Database=Support;User=elink" );
+			using( LoginDialog dialog = new LoginDialog( connection ) ) {
+				dialog.Show();
+				Assert.Equal( "elink", dialog.Username );
+				Assert.Equal( Server.Address, dialog.ServerName );
+				Assert.Equal( "Support", dialog.Database );
+				Assert.Equal( "Support @ 127.0.0.1", ((Control) Server.Get( dialog, "txtServerProperties" )).Text );
+
+				// The root directory filters the aliases; "More..." brings back the full list.
+				AliasSelector aliases = (AliasSelector) Server.Get( dialog, "comAliasList" );
+				ComboBox list = (ComboBox) Server.Get( aliases, "comAliasList" );
+				aliases.RootDirectory = "sales";
+				aliases.PopulateAliasList();
+				Assert.Equal( new object[] { "Sales", "Sales Archive", "More..." }, Items( list ) );
+				list.SelectedIndex = 2;
+				Assert.Equal( new object[] { "Sales", "Sales Archive", "Support" }, Items( list ) );
+
+				// OK logs in with what the dialog holds, behind the licence check that still refuses.
+				dialog.Password = "elink";
+				Assert.Throws<LicenseException>( () => ((Button) Server.Get( dialog, "cmdOK" )).PerformClick() );
+			}
+		}
+
+		private static object[] Items( ComboBox list ) {
+			object[] items = new object[list.Items.Count];
+			list.Items.CopyTo( items, 0 );
+			return items;
+		}
+	}
+}
