@@ -1,5 +1,6 @@
 using System;
 using System.ComponentModel;
+using System.Linq;
 using System.Windows.Forms;
 using Xunit;
 using RalteRel.ELinkProvider;
@@ -17,7 +18,16 @@ namespace RalteRel.ELinkProvider.Tests
 				Assert.Equal( "elink", dialog.Username );
 				Assert.Equal( Server.Address, dialog.ServerName );
 				Assert.Equal( "Support", dialog.Database );
-				Assert.Equal( "Support @ 127.0.0.1", ((Control) Server.Get( dialog, "txtServerProperties" )).Text );
+				Control summary = (Control) Server.Get( dialog, "txtServerProperties" );
+				Assert.Equal( "Support @ 127.0.0.1", summary.Text );
+
+				// "..." pops up the server properties; closing them updates the summary.
+				Control properties = (Control) Server.Get( dialog, "panServerProperties" );
+				summary.Controls.OfType<Button>().Single().PerformClick();
+				Assert.True( properties.Visible );
+				dialog.ServerName = "http://localhost:8085/elink.dll";
+				((ToolStripDropDown) properties.Parent).Close();
+				Assert.Equal( "Support @ localhost", summary.Text );
 
 				// The root directory filters the aliases; "More..." brings back the full list.
 				AliasSelector aliases = (AliasSelector) Server.Get( dialog, "comAliasList" );
