@@ -1,7 +1,9 @@
 using System;
 using System.ComponentModel;
+using System.IO;
 using System.Linq;
 using System.Windows.Forms;
+using Microsoft.Win32;
 using Xunit;
 using RalteRel.ELinkProvider;
 using RalteRel.ELinkProvider.Forms;
@@ -10,6 +12,24 @@ namespace RalteRel.ELinkProvider.Tests
 {
 	public class LoginDialogTests
 	{
+		/// <summary>The dialog lists the servers of the eLink cookies in the user's cookie folder.</summary>
+		public LoginDialogTests() {
+			string folder = Path.Combine( Path.GetTempPath(), "elink-cookies" );
+			Directory.CreateDirectory( folder );
+			File.WriteAllText( Path.Combine( folder, "user@eLink[1].txt" ), "S_ID\nx\n127.0.0.1:8085/elink.dll/\n0\n0\n30000001\n0\n29999999\n*\n" );
+			File.WriteAllText( Path.Combine( folder, "user@eLink[2].txt" ), "S_ID\nx\nold.example/elink.dll/\n0\n0\n30000000\n0\n29999999\n*\n" );
+			using( RegistryKey key = Registry.CurrentUser.CreateSubKey( @"Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders" ) )
+				key.SetValue( "Cookies", folder );
+		}
+
+		[Fact]
+		public void WithoutAServerTheDialogPreselectsTheLatestKnownServer() {
+			using( LoginDialog dialog = new LoginDialog( Server.Connection( "User=elink" ) ) ) {
+				Assert.Equal( new object[] { Server.Address, "http://old.example/elink.dll" }, Items( (ComboBox) Server.Get( dialog, "comServerList" ) ) );
+				Assert.Equal( Server.Address, dialog.ServerName );
+			}
+		}
+
 		[Fact]
 		public void TheDialogOpensPrefilledAndLoadsTheAliases() {
 			ELinkConnection connection = Server.Connection( "Server=" + Server.Address + ";Database=Support;User=elink" );

@@ -81,6 +81,7 @@ namespace RalteRel.ELinkProvider.Forms
 		{
 			comServerList.Items.Clear();
 			ELinkServerCollection servers = new ELinkServerCollection();
+			servers.Refresh();
 
 			foreach (ELinkServer server in servers)
 				comServerList.Items.Add(server.Address.ToString());
