@@ -226,7 +226,7 @@ namespace ELinkServer
 							values.Add(int.Parse(part.InnerText));
 						}
 						entity.Check(fields);
-						if (Scalar(db, "SELECT COUNT(*) FROM `" + entity.Table + "` WHERE `" + entity.Key + "`=" + key) == 0)
+						if (Scalar(db, "SELECT COUNT(*) FROM `" + entity.Table + "` WHERE `" + entity.Key + "`=@p0", key) == 0)
 							throw new ELinkFault("RECORD_NOT_FOUND");
 						if (fields.Count > 0)
 						{
