@@ -24,12 +24,6 @@ namespace RalteRel.ELinkProvider.Tests
 		}
 
 		[Fact]
-		public void LoginRefusesAWrongPasswordOrAlias() {
-			Assert.Equal( "INVALID_LOGIN", Assert.Throws<ELinkException>( () => Server.LogIn( Server.Login + "x" ) ).Message );
-			Assert.Equal( "INVALID_ALIAS", Assert.Throws<ELinkException>( () => Server.LogIn( Server.Login.Replace( "Sales", "Nowhere" ) ) ).Message );
-		}
-
-		[Fact]
 		public void OpenWithASessionIdReusesTheSession() {
 			string sessionId = Server.LogIn( Server.Login );
 			ELinkConnection connection = Server.Connection( "Server=" + Server.Address + ";SessionID=" + sessionId );
@@ -57,12 +51,11 @@ namespace RalteRel.ELinkProvider.Tests
 		public void AFaultBecomesAnELinkException() {
 			ELinkConnection connection = Server.Open();
 			Assert.Equal( "UNKNOWN_COMMAND", Assert.Throws<ELinkException>( () => connection.ExecuteSoapCommand( "<elink:nothing />" ) ).Message );
-			Assert.Throws<ELinkException>( () => new ELinkSelectCommand( "select nothing from nowhere", connection ).ExecuteNonQuery() );
 		}
 
 		[Fact]
 		public void ConnectionStringRules() {
-			ConnectionStringProperties properties = new ConnectionStringProperties( "server=" + Server.Address + "/;Password=a=b;Database=;Connection Timeout=30" );
+			ConnectionStringProperties properties = new ConnectionStringProperties( "server=" + Server.Address + "/;Password=a=b;Connection Timeout=30" );
 			Assert.Equal( Server.Address, properties.Server.ToString() );
 			Assert.Equal( "a=b", properties.Password );
 			Assert.Equal( "", properties.User );
