@@ -53,9 +53,10 @@ namespace RalteRel.ELinkProvider.Forms
 			this._connection = connection;
 
 			PopulateServerList();
-			if (_connection.Server != null)
+			RalteRel.ELinkProvider.Internal.ConnectionStringProperties properties = new RalteRel.ELinkProvider.Internal.ConnectionStringProperties(_connection.ConnectionString);
+			if (properties.Server != null)
 			{
-				Username = _connection.User;
+				Username = properties.User;
 				ServerName = _connection.Server;
 				comAliasList.Connection = connection;
 				comAliasList.PopulateAliasList();
@@ -80,6 +81,7 @@ namespace RalteRel.ELinkProvider.Forms
 		{
 			comServerList.Items.Clear();
 			ELinkServerCollection servers = new ELinkServerCollection();
+			servers.Refresh();
 
 			foreach (ELinkServer server in servers)
 				comServerList.Items.Add(server.Address.ToString());
