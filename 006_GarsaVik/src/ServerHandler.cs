@@ -2,7 +2,7 @@ using System.Web;
 using System.Web.Services;
 using System.Xml.Serialization;
 using MySql.Data.MySqlClient;
-using ELinkProvider;
+using RalteRel.ELinkProvider;
 
 /// <summary>
 /// Every type here carries the same SoapType namespace. It forms part of each type's qualified name

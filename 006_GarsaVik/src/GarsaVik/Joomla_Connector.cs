@@ -190,7 +190,8 @@ namespace GarsaVik
             {
                 MySQLConn.Close();
             }
-            dataSet1.Tables["contmoddate"].Reset();
+            if (dataSet1.Tables["contmoddate"] != null)
+                dataSet1.Tables["contmoddate"].Reset();
             return ModDate;
         }
 
@@ -427,6 +428,7 @@ namespace GarsaVik
             try
             {
                 MySQLConn.Open();
+                if (dataSet1.Tables["userid"] != null) dataSet1.Tables["userid"].Reset();
                 MySQLAdapter.Fill(dataSet1, "userid");
 
             }
@@ -499,6 +501,7 @@ namespace GarsaVik
             try
             {
                 MySQLConn.Open();
+                if (dataSet1.Tables["ACL_id"] != null) dataSet1.Tables["ACL_id"].Reset();
                 MySQLAdapter.Fill(dataSet1, "ACL_id");
 
             }
@@ -569,6 +572,7 @@ namespace GarsaVik
             try
             {
                 MySQLConn.Open();
+                if (dataSet1.Tables["externalcontact"] != null) dataSet1.Tables["externalcontact"].Reset();
                 MySQLAdapter.Fill(dataSet1, "externalcontact");
                 Row = dataSet1.Tables["externalcontact"].Rows[0];
                 StoreVal = Row["id"].ToString();

@@ -166,7 +166,7 @@ namespace GarsaVik
 
             string morphoquery ="";
 
-            if (LastSynchString.Equals("0000\00\00 00:00:00") == true)
+            if (LastSynchString.Equals("0000/00/00 00:00:00") == true)
             {
                 morphoquery = ConfigurationSettings.AppSettings["FirstSynchQuery"];
 
@@ -295,15 +295,15 @@ namespace GarsaVik
 			}
 
 			this.odbcDataAdapter1.SelectCommand.CommandText = string.Format(ConfigurationSettings.AppSettings["GetModifiedDateSQL"],cleantable,"date_mod",idfield,EscapeSqlValue(id));
+			if (dataSet1.Tables["contmoddate"] != null) dataSet1.Tables["contmoddate"].Reset();
 			this.odbcDataAdapter1.Fill(this.dataSet1,"contmoddate");
 
-
-			DataRow Row = dataSet1.Tables["contmoddate"].Rows[0];
 
 			System.DateTime  Value;
 
 			try
 			{
+				DataRow Row = dataSet1.Tables["contmoddate"].Rows[0];
 				Value = (DateTime )Row["date_mod"]; 
 			}
 			catch(Exception)
@@ -687,6 +687,7 @@ namespace GarsaVik
 			if (email.Equals("")) {email = "nonespecifieddonotmatchme";}
 
 			this.odbcDataAdapter1.SelectCommand.CommandText = string.Format(ConfigurationSettings.AppSettings["FindExternalContact"],EscapeSqlValue(name),EscapeSqlValue(firstname),EscapeSqlValue(email));
+			if (dataSet1.Tables["externalcontact"] != null) dataSet1.Tables["externalcontact"].Reset();
 			this.odbcDataAdapter1.Fill(this.dataSet1,"externalcontact");
 
 
@@ -724,6 +725,7 @@ namespace GarsaVik
 			if (email.Equals("")) {email = "nonespecifieddonotmatchme";}
 
 			this.odbcDataAdapter1.SelectCommand.CommandText = string.Format(ConfigurationSettings.AppSettings["FindExternalCompany"],EscapeSqlValue(name),EscapeSqlValue(email));
+			if (dataSet1.Tables["externalcompany"] != null) dataSet1.Tables["externalcompany"].Reset();
 			this.odbcDataAdapter1.Fill(this.dataSet1,"externalcompany");
 
 
@@ -767,6 +769,7 @@ namespace GarsaVik
 
 
 			this.odbcDataAdapter1.SelectCommand.CommandText = cont_cy_query;
+			if (dataSet1.Tables["cycontlink"] != null) dataSet1.Tables["cycontlink"].Reset();
 			this.odbcDataAdapter1.Fill(this.dataSet1,"cycontlink");
 
 

@@ -164,7 +164,7 @@ namespace GarsaVik {
 
 		public DataTable getUpdatedContacts(String LastSynchString, String Limit) {
 			String sqlString ;
-			if(LastSynchString.Equals("0000\00\00 00:00:00")){
+			if(LastSynchString.Equals("0000/00/00 00:00:00")){
 				if(Limit != "0"){
 					sqlString = "select top " + Int32.Parse(Limit) + " contacts.* from contacts";
 				}else{
@@ -185,7 +185,7 @@ namespace GarsaVik {
 
 		public DataTable getUpdatedCompanies(String LastSynchString, String Limit) {
 			String sqlString ;
-			if(LastSynchString.Equals("0000\00\00 00:00:00")){
+			if(LastSynchString.Equals("0000/00/00 00:00:00")){
 				if(Limit != "0"){
 					sqlString = "select top " + Int32.Parse(Limit) + " organisations.* from organisations";
 				}else{
@@ -212,7 +212,7 @@ namespace GarsaVik {
 
 		public DataTable getUpdatedLearners(String LastSynchString, String Limit) {
 			String sqlString ;
-			if(LastSynchString.Equals("0000\00\00 00:00:00")){
+			if(LastSynchString.Equals("0000/00/00 00:00:00")){
 				if(Limit != "0"){
 					sqlString = "select top " + Int32.Parse(Limit) + " learners.* from learners";
 				}else{
@@ -292,11 +292,12 @@ namespace GarsaVik {
 			string sqlString = System.Configuration.ConfigurationSettings.AppSettings["GetModifiedDateSQL"];
 
 			odbcDataAdapter1.SelectCommand.CommandText = string.Format(sqlString,db_table,"date_mod",db_field,EscapeSqlValue(id));
+			if (dataSet1.Tables["contmoddate"] != null) dataSet1.Tables["contmoddate"].Reset();
 			odbcDataAdapter1.Fill(this.dataSet1,"contmoddate");
-			System.Data.DataRow dr = dataSet1.Tables["contmoddate"].Rows[0];
 
 			DateTime modDate;
       try {
+        System.Data.DataRow dr = dataSet1.Tables["contmoddate"].Rows[0];
         modDate = (DateTime)dr["date_mod"];
       } catch (Exception) {
         modDate = new DateTime(1900,1,1,0,0,0,0);
@@ -344,6 +345,7 @@ namespace GarsaVik {
 			String queryString = String.Format(System.Configuration.ConfigurationSettings.AppSettings["FindExternalContact"],EscapeSqlValue(name), EscapeSqlValue(firstname), EscapeSqlValue(email));
 
 			odbcDataAdapter1.SelectCommand.CommandText = queryString;
+			if (dataSet1.Tables["externalcontact"] != null) dataSet1.Tables["externalcontact"].Reset();
 			odbcDataAdapter1.Fill(this.dataSet1, "externalcontact");
 			String returnString = "0";
 			try {
@@ -361,6 +363,7 @@ namespace GarsaVik {
 			if ( email.Equals("") ) email = "nonespecifieddonotmatchme" ;
 			String queryString = String.Format(System.Configuration.ConfigurationSettings.AppSettings["FindExternalCompany"],EscapeSqlValue(name), EscapeSqlValue(email));
 			odbcDataAdapter1.SelectCommand.CommandText = queryString;
+			if (dataSet1.Tables["externalcompany"] != null) dataSet1.Tables["externalcompany"].Reset();
 			odbcDataAdapter1.Fill(this.dataSet1, "externalcompany");
 			String returnString = "0";
 			try {
@@ -376,6 +379,7 @@ namespace GarsaVik {
 
 			String queryString = String.Format(System.Configuration.ConfigurationSettings.AppSettings["CheckCyContLink"],EscapeSqlValue(idcontact),EscapeSqlValue(idcompany));
 			this.odbcDataAdapter1.SelectCommand.CommandText = queryString;
+			if (dataSet1.Tables["cycontlink"] != null) dataSet1.Tables["cycontlink"].Reset();
 			this.odbcDataAdapter1.Fill(this.dataSet1,"cycontlink");
 			try {
 				DataRow dr = dataSet1.Tables["cycontlink"].Rows[0];
