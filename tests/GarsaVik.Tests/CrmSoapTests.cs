@@ -76,6 +76,18 @@ namespace GarsaVik.Tests
 		}
 
 		[Fact]
+		public void AddsContactFromStrings()
+		{
+			string id = Crm.updateBRAVALINContact(null, App, "Mr", "Tom", "Other" + Unique, "", "", "", "", "", "", "", "", "", "", "tom" + Unique + "@example.org", "", "", "", "", "", "",
+				"1 Main St", "Leeds", "", "LS1", "UK", "5 Park Rd", "York", "", "", "", "", "", "", "S" + Unique, "");
+			Assert.Equal(id, Crm.getContactID("Other" + Unique, "Tom", "tom" + Unique + "@example.org"));
+			Assert.Equal(id, Crm.getContactIDFromExternalID("S" + Unique, App));
+			string details = Crm.getContactDetails(id);
+			Assert.Contains("^otherstreet:5 Park Rd^", details);
+			Assert.Contains("^othercity:York^", details);
+		}
+
+		[Fact]
 		public void ListsChangedContactsAndModifiedDates()
 		{
 			string since = DateTime.Now.AddMinutes(-1).ToString("yyyy-MM-dd HH:mm:ss");
