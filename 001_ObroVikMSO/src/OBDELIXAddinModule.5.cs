@@ -61,7 +61,7 @@ namespace ObroVik.MSO
                                 {
                                     try
                                     {
-                                        using (OBDELIXObroVik.Reg.OBDELIXRegistry key = OBDELIXObroVik.Reg.OBDELIXRegistry.CurrentUser.
+                                        using (OBDELIXRegistry key = OBDELIXRegistry.CurrentUser.
                                             CreateKey(GetRegKey(applicationType, progID) + "\\" + "Controls"))
                                         {
                                             if (key.CurrentKey != null)
@@ -96,7 +96,7 @@ namespace ObroVik.MSO
                                     {
                                         try
                                         {
-                                            using (OBDELIXObroVik.Reg.OBDELIXRegistry key = OBDELIXObroVik.Reg.OBDELIXRegistry.CurrentUser.
+                                            using (OBDELIXRegistry key = OBDELIXRegistry.CurrentUser.
                                                 CreateKey(GetRegKey(applicationType, progID) + "\\" + "Controls" + "\\" + control._ControlTag))
                                             {
                                                 if ((key.CurrentKey != null) && ((int)key.CurrentKey.GetValue("InPublisherPresent", 1) == 0))
@@ -126,12 +126,12 @@ namespace ObroVik.MSO
                                 {
                                     try
                                     {
-                                        using (OBDELIXObroVik.Reg.OBDELIXRegistry key = OBDELIXObroVik.Reg.OBDELIXRegistry.CurrentUser.
+                                        using (OBDELIXRegistry key = OBDELIXRegistry.CurrentUser.
                                             CreateKey(GetRegKey(applicationType, progID) + "\\" + "Controls"))
                                         {
                                             if (key.CurrentKey != null)
                                             {
-                                                using (OBDELIXObroVik.Reg.OBDELIXRegistry key2 = OBDELIXObroVik.Reg.
+                                                using (OBDELIXRegistry key2 = 
                                                     OBDELIXRegistry.OpenSubKey(key, control._ControlTag, false))
                                                 {
                                                     if (key2.CurrentKey != null)
@@ -235,7 +235,7 @@ namespace ObroVik.MSO
                             {
                                 try
                                 {
-                                    using (OBDELIXObroVik.Reg.OBDELIXRegistry key = OBDELIXObroVik.Reg.OBDELIXRegistry.CurrentUser.
+                                    using (OBDELIXRegistry key = OBDELIXRegistry.CurrentUser.
                                         CreateKey(GetRegKey(applicationType, progID) + "\\" + "Controls"))
                                     {
                                         if (key.CurrentKey != null)
@@ -306,7 +306,7 @@ namespace ObroVik.MSO
                                     {
                                         try
                                         {
-                                            using (OBDELIXObroVik.Reg.OBDELIXRegistry key = OBDELIXObroVik.Reg.OBDELIXRegistry.CurrentUser.
+                                            using (OBDELIXRegistry key = OBDELIXRegistry.CurrentUser.
                                                CreateKey(GetRegKey(applicationType, progID) + "\\" + "Controls"))
                                             {
                                                 if (key.CurrentKey != null)
@@ -330,7 +330,7 @@ namespace ObroVik.MSO
                                         {
                                             try
                                             {
-                                                using (OBDELIXObroVik.Reg.OBDELIXRegistry key = OBDELIXObroVik.Reg.OBDELIXRegistry.CurrentUser.
+                                                using (OBDELIXRegistry key = OBDELIXRegistry.CurrentUser.
                                                     CreateKey(GetRegKey(applicationType, progID) + "\\" + "Controls" + "\\" + control._ControlTag))
                                                 {
                                                     if ((key.CurrentKey != null) && ((int)key.CurrentKey.GetValue("InPublisherPresent", 1) == 0))
@@ -353,12 +353,12 @@ namespace ObroVik.MSO
                                     {
                                         try
                                         {
-                                            using (OBDELIXObroVik.Reg.OBDELIXRegistry key = OBDELIXObroVik.Reg.OBDELIXRegistry.CurrentUser.
+                                            using (OBDELIXRegistry key = OBDELIXRegistry.CurrentUser.
                                                 CreateKey(GetRegKey(applicationType, progID) + "\\" + "Controls"))
                                             {
                                                 if (key.CurrentKey != null)
                                                 {
-                                                    using (OBDELIXObroVik.Reg.OBDELIXRegistry key2 = OBDELIXObroVik.Reg.
+                                                    using (OBDELIXRegistry key2 = 
                                                         OBDELIXRegistry.OpenSubKey(key, control._ControlTag, false))
                                                     {
                                                         if (key2.CurrentKey != null)
@@ -490,7 +490,7 @@ namespace ObroVik.MSO
                                     {
                                         try
                                         {
-                                            using (OBDELIXObroVik.Reg.OBDELIXRegistry key = OBDELIXObroVik.Reg.OBDELIXRegistry.CurrentUser.
+                                            using (OBDELIXRegistry key = OBDELIXRegistry.CurrentUser.
                                                 CreateKey(GetRegKey(applicationType, progID) + "\\" + "Controls"))
                                             {
                                                 if (key.CurrentKey != null)
@@ -514,7 +514,7 @@ namespace ObroVik.MSO
                                         {
                                             try
                                             {
-                                                using (OBDELIXObroVik.Reg.OBDELIXRegistry key = OBDELIXObroVik.Reg.OBDELIXRegistry.CurrentUser.
+                                                using (OBDELIXRegistry key = OBDELIXRegistry.CurrentUser.
                                                     CreateKey(GetRegKey(applicationType, progID) + "\\" + "Controls" + "\\" + control._ControlTag))
                                                 {
                                                     if ((key.CurrentKey != null) && ((int)key.CurrentKey.GetValue("InPublisherPresent", 1) == 0))
@@ -537,12 +537,12 @@ namespace ObroVik.MSO
                                     {
                                         try
                                         {
-                                            using (OBDELIXObroVik.Reg.OBDELIXRegistry key = OBDELIXObroVik.Reg.OBDELIXRegistry.CurrentUser.
+                                            using (OBDELIXRegistry key = OBDELIXRegistry.CurrentUser.
                                                 CreateKey(GetRegKey(applicationType, progID) + "\\" + "Controls"))
                                             {
                                                 if (key.CurrentKey != null)
                                                 {
-                                                    using (OBDELIXObroVik.Reg.OBDELIXRegistry key2 = OBDELIXObroVik.Reg.
+                                                    using (OBDELIXRegistry key2 = 
                                                         OBDELIXRegistry.OpenSubKey(key, control._ControlTag, false))
                                                     {
                                                         if (key2.CurrentKey != null)
@@ -668,12 +668,12 @@ namespace ObroVik.MSO
                                         // writable so subkeys can be deleted. When the key is
                                         // absent, no cleanup happens. A stored Id that is missing
                                         // defaults to popup._Id and counts as unchanged.
-                                        using (OBDELIXObroVik.Reg.OBDELIXRegistry key = OBDELIXObroVik.Reg.OBDELIXRegistry.CurrentUser.
+                                        using (OBDELIXRegistry key = OBDELIXRegistry.CurrentUser.
                                                     OpenKey(GetRegKey(applicationType, progID) + "\\" + "Controls", true))
                                         {
                                             if (key.CurrentKey != null)
                                             {
-                                                using (OBDELIXObroVik.Reg.OBDELIXRegistry key2 = OBDELIXObroVik.Reg.
+                                                using (OBDELIXRegistry key2 = 
                                                     OBDELIXRegistry.OpenSubKey(key, popup._ControlTag, false))
                                                 {
                                                     if (key2.CurrentKey != null)
@@ -796,7 +796,7 @@ namespace ObroVik.MSO
                                     {
                                         try
                                         {
-                                            using (OBDELIXObroVik.Reg.OBDELIXRegistry key = OBDELIXObroVik.Reg.OBDELIXRegistry.CurrentUser.
+                                            using (OBDELIXRegistry key = OBDELIXRegistry.CurrentUser.
                                                 CreateKey(GetRegKey(applicationType, progID) + "\\" + "Controls" + "\\" + control._ControlTag))
                                             {
                                                 if ((key.CurrentKey != null) && ((int)key.CurrentKey.GetValue("InPublisherPresent", 1) == 0))
@@ -820,12 +820,12 @@ namespace ObroVik.MSO
                                     {
                                         try
                                         {
-                                            using (OBDELIXObroVik.Reg.OBDELIXRegistry key = OBDELIXObroVik.Reg.OBDELIXRegistry.CurrentUser.
+                                            using (OBDELIXRegistry key = OBDELIXRegistry.CurrentUser.
                                                 CreateKey(GetRegKey(applicationType, progID) + "\\" + "Controls"))
                                             {
                                                 if (key.CurrentKey != null)
                                                 {
-                                                    using (OBDELIXObroVik.Reg.OBDELIXRegistry key2 = OBDELIXObroVik.Reg.
+                                                    using (OBDELIXRegistry key2 = 
                                                         OBDELIXRegistry.OpenSubKey(key, control._ControlTag, false))
                                                     {
                                                         if (key2.CurrentKey != null)
@@ -900,12 +900,12 @@ namespace ObroVik.MSO
                                     {
                                         ICommandBarPopup before = null;
                                         ICommandBarControl ctrl = null;
-                                        using (OBDELIXObroVik.Reg.OBDELIXRegistry key = OBDELIXObroVik.Reg.OBDELIXRegistry.CurrentUser.
+                                        using (OBDELIXRegistry key = OBDELIXRegistry.CurrentUser.
                                                     OpenKey(GetRegKey(applicationType, progID) + "\\" + "Controls", true))
                                         {
                                             if (key.CurrentKey != null)
                                             {
-                                                using (OBDELIXObroVik.Reg.OBDELIXRegistry key2 = OBDELIXObroVik.Reg.
+                                                using (OBDELIXRegistry key2 = 
                                                     OBDELIXRegistry.OpenSubKey(key, popup._ControlTag, false))
                                                 {
                                                     if (key2.CurrentKey != null)
@@ -1226,7 +1226,7 @@ namespace ObroVik.MSO
         {
             try
             {
-                using (OBDELIXObroVik.Reg.OBDELIXRegistry key = OBDELIXObroVik.Reg.OBDELIXRegistry.ClassesRoot.OpenKey("Excel.Application\\CurVer", false))
+                using (OBDELIXRegistry key = OBDELIXRegistry.ClassesRoot.OpenKey("Excel.Application\\CurVer", false))
                 {
                     if (key.CurrentKey != null)
                     {
