@@ -733,6 +733,11 @@ namespace ObroVik.MSO
       return null;
     }
 
+    internal System.Type[] AllowedTypes
+    {
+      get {return this.GetAllowedTypes();}
+    }
+
     internal bool IsDesignMode
     {
       get {return this.DesignMode;}

@@ -26,7 +26,7 @@ namespace ObroVik.MSO
 		private bool visible = true;
 		private string controlProgID = string.Empty;
 		private string title = string.Empty;
-		private OBDELIXCustomTaskPaneCollection collection = null;
+		private OBDELIXTaskPaneCollection collection = null;
 		private OBDELIXAddinModule addinModule = null;
 		private ADXCTPDockPositionRestrict dockPositionRestrict = ADXCTPDockPositionRestrict.ctpDockPositionRestrictNone;
 		private ADXCTPDockPosition dockPosition = ADXCTPDockPosition.ctpDockPositionRight;
@@ -437,12 +437,12 @@ namespace ObroVik.MSO
 		/// Gets the collection the task pane belongs to.
 		/// </summary>
 		[Browsable(false)]
-		public OBDELIXCustomTaskPaneCollection Collection
+		public OBDELIXTaskPaneCollection Collection
 		{
 			get{return this.collection;}
 		}
 
-		internal void SetCollection(OBDELIXCustomTaskPaneCollection collection)
+		internal void SetCollection(OBDELIXTaskPaneCollection collection)
 		{
 			this.collection = collection;
 		}
@@ -561,8 +561,8 @@ namespace ObroVik.MSO
 		protected virtual void AddEvents(IADXCustomTaskPaneInstanceAdapter instance)
 		{
 			instance.AddEvents(
-				new CustomTaskPaneEvents_DockPositionStateChangeEventHandler(OnDockPositionStateChange),
-				new CustomTaskPaneEvents_VisibleStateChangeEventHandler(OnVisibleStateChange));
+				new _CustomTaskPaneEvents_DockPositionStateChangeEventHandler(OnDockPositionStateChange),
+				new _CustomTaskPaneEvents_VisibleStateChangeEventHandler(OnVisibleStateChange));
 		}
 		
 		internal bool IsTaskPaneAdded(object parent)
@@ -1025,8 +1025,8 @@ namespace ObroVik.MSO
 
 			void IADXCustomTaskPaneInstanceAdapter.AddEvents(object dockPositionStateChange, object visibleStateChange)
 			{
-				pane.DockPositionStateChange += (CustomTaskPaneEvents_DockPositionStateChangeEventHandler)dockPositionStateChange;
-				pane.VisibleStateChange += (CustomTaskPaneEvents_VisibleStateChangeEventHandler)visibleStateChange;
+				pane.DockPositionStateChange += (_CustomTaskPaneEvents_DockPositionStateChangeEventHandler)dockPositionStateChange;
+				pane.VisibleStateChange += (_CustomTaskPaneEvents_VisibleStateChangeEventHandler)visibleStateChange;
 			}
 
 			private void DisposeContentControl(object sender, EventArgs e)

@@ -9,7 +9,7 @@ namespace ObroVik.MSO
     /// </summary>
     [ComImport()]
     [DefaultMemberAttribute("Title"), Guid("000C033B-0000-0000-C000-000000000046"), ComVisible(false)]
-    internal interface _CustomTaskPane
+    public interface _CustomTaskPane
     {
         /// <summary>
         /// Read-only; the title is fixed when the pane is created.

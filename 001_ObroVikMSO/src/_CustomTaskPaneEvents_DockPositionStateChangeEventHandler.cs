@@ -6,5 +6,5 @@ namespace ObroVik.MSO
     /// Receives the pane whose dock position changed, marshaled as a COM interface.
     /// </summary>
     [ComVisible(false)]
-    internal delegate void _CustomTaskPaneEvents_DockPositionStateChangeEventHandler([In, MarshalAs(UnmanagedType.Interface)] CustomTaskPane CustomTaskPaneInst);
+    public delegate void _CustomTaskPaneEvents_DockPositionStateChangeEventHandler([In, MarshalAs(UnmanagedType.Interface)] CustomTaskPane CustomTaskPaneInst);
 }

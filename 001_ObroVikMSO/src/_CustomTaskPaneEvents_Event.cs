@@ -8,7 +8,7 @@ namespace ObroVik.MSO
     /// </summary>
     [ComEventInterface(typeof(_CustomTaskPaneEvents), typeof(_CustomTaskPaneEvents_EventProvider))]
     [ComVisible(false)]
-    internal interface _CustomTaskPaneEvents_Event
+    public interface _CustomTaskPaneEvents_Event
     {
         event ObroVik.MSO._CustomTaskPaneEvents_DockPositionStateChangeEventHandler DockPositionStateChange;
         event ObroVik.MSO._CustomTaskPaneEvents_VisibleStateChangeEventHandler VisibleStateChange;

@@ -6,5 +6,5 @@ namespace ObroVik.MSO
     /// Receives the pane whose visibility changed, marshaled as a COM interface.
     /// </summary>
     [ComVisible(false)]
-    internal delegate void _CustomTaskPaneEvents_VisibleStateChangeEventHandler([MarshalAs(UnmanagedType.Interface), In] CustomTaskPane CustomTaskPaneInst);
+    public delegate void _CustomTaskPaneEvents_VisibleStateChangeEventHandler([MarshalAs(UnmanagedType.Interface), In] CustomTaskPane CustomTaskPaneInst);
 }

@@ -1,0 +1,22 @@
+using System;
+
+namespace ObroVik.MSO
+{
+	/// <summary>
+	/// Edits the controls of a command bar in the tree-view collection form; the Add button offers
+	/// the command bar control types.
+	/// </summary>
+	internal class OBDELIXCommandBarCollectionEditor : OBDELIXCustomTreeViewCollectionEditor
+	{
+		public OBDELIXCommandBarCollectionEditor(Type type) : base(type)
+		{
+		}
+
+		protected override Type[] CreateNewItemTypes()
+		{
+			return new Type[] { typeof(OBDELIXCommandBarButton), typeof(OBDELIXCommandBarPopup),
+				typeof(OBDELIXCommandBarEdit), typeof(OBDELIXCommandBarComboBox),
+				typeof(OBDELIXCommandBarDropDownList), typeof(OBDELIXCommandBarAdvancedControl) };
+		}
+	}
+}
