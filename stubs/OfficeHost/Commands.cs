@@ -170,7 +170,7 @@ namespace OfficeHost
 						throw new InvalidOperationException("nothing is selected");
 					explorer.CommandBars.Update();
 					Log("context menu:");
-					ListControls(explorer.CommandBars["Context Menu"], "  ");
+					ListControls(explorer.CommandBars["Context Menu"], "  ", true);
 					break;
 				}
 				case "click":
@@ -292,28 +292,36 @@ namespace OfficeHost
 		}
 
 		/// <summary>
-		/// The visible bars and the add-ins' bars (every bar with "all") and their controls.
+		/// The add-ins' bars and controls, and the built-in bars and menus they were added to (with
+		/// "all", every bar and control).
 		/// </summary>
 		private static void ListBars(CommandBars bars, bool all)
 		{
 			Log("bars of " + bars.window + ":");
 			foreach (CommandBar bar in bars)
 			{
-				if (bar.Type == ObroVik.MSO.OBDELIXMsoBarType.obdelixMsoBarTypePopup && bar.owner != null && !all) continue;
-				if (!all && bar.BuiltIn && !bar.Visible) continue;
+				if (bar.owner != null || !all && bar.BuiltIn && !HasAdded(bar)) continue;
 				Log("  bar \"" + bar.Name + "\"" + (bar.BuiltIn ? " built-in" : "") + (bar.Visible ? "" : " hidden") + (bar.Enabled ? "" : " disabled"));
-				ListControls(bar, "    ");
+				ListControls(bar, "    ", all);
 			}
 		}
 
-		private static void ListControls(CommandBar bar, string indent)
+		private static void ListControls(CommandBar bar, string indent, bool all)
 		{
 			foreach (CommandBarControl c in bar.Controls)
 			{
+				CommandBarPopup popup = c as CommandBarPopup;
+				if (!all && c.original && (popup == null || !HasAdded(popup.CommandBar))) continue;
 				Log(indent + c.Describe());
-				if (c is CommandBarPopup && (!c.original || indent.Length < 6))
-					ListControls(((CommandBarPopup)c).CommandBar, indent + "  ");
+				if (popup != null) ListControls(popup.CommandBar, indent + "  ", all || !c.original);
 			}
+		}
+
+		private static bool HasAdded(CommandBar bar)
+		{
+			foreach (CommandBarControl c in bar.Controls)
+				if (!c.original || c is CommandBarPopup && HasAdded(((CommandBarPopup)c).CommandBar)) return true;
+			return false;
 		}
 
 		/// <summary>
@@ -338,7 +346,7 @@ namespace OfficeHost
 				throw new InvalidOperationException("the control " + path + " is disabled or hidden");
 			Log("clicked: " + found.Describe());
 			if (found is CommandBarPopup)
-				ListControls(((CommandBarPopup)found).CommandBar, "  ");
+				ListControls(((CommandBarPopup)found).CommandBar, "  ", true);
 			else
 				found.Execute();
 		}

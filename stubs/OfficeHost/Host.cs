@@ -43,6 +43,7 @@ namespace OfficeHost
 		private readonly ArrayList addins = new ArrayList();
 		internal readonly BarLayouts layouts;
 		private bool quitting;
+		internal bool started;
 
 		/// <summary>
 		/// Raised once the add-ins are disconnected, so that the message loop can end.
@@ -152,6 +153,7 @@ namespace OfficeHost
 		/// </summary>
 		public void Start()
 		{
+			started = true;
 			Log(Application.Name + " " + Application.Version + " started");
 			Explorer explorer = Application.Explorers.Add(Application.Session.GetDefaultFolder(OlDefaultFolders.olFolderInbox));
 			explorer.Activate();

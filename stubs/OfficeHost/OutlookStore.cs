@@ -101,7 +101,7 @@ namespace Microsoft.Office.Interop.Outlook
 			OlItemType type = Host.Given(Type) ? (OlItemType)Convert.ToInt32(Type) : (up != null ? up.DefaultItemType : OlItemType.olMailItem);
 			MAPIFolder folder = new MAPIFolder(session, parent, Name, type);
 			list.Add(folder);
-			Host.Log("folder added: " + folder.FolderPath);
+			if (Host.Current.started) Host.Log("folder added: " + folder.FolderPath);
 			return folder;
 		}
 
@@ -265,7 +265,7 @@ namespace Microsoft.Office.Interop.Outlook
 			CreationTime = DateTime.Now;
 		}
 
-		public string Subject { get; set; }
+		public virtual string Subject { get; set; }
 		public string Body { get; set; }
 		public bool Saved { get; internal set; }
 		public DateTime CreationTime { get; private set; }
@@ -542,6 +542,7 @@ namespace Microsoft.Office.Interop.Outlook
 		public string FirstName { get; set; }
 		public string LastName { get; set; }
 		public string FullName { get { return (FirstName + " " + LastName).Trim(); } }
+		public override string Subject { get { return FullName; } set { } }
 		public string Email1Address { get; set; }
 		public string Email2Address { get; set; }
 		public string Email3Address { get; set; }
