@@ -7,7 +7,6 @@ using System.Reflection;
 using System.ComponentModel.Design;
 using System.ComponentModel.Design.Serialization;
 using Microsoft.Win32;
-using OBDELIXVisualInheritance;
 namespace ObroVik.MSO
 {
 	#region OBDELIXCommandBarAdvancedControl

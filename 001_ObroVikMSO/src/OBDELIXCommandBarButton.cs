@@ -6,7 +6,6 @@ using System.Drawing.Design;
 using System.Reflection;
 using System.Runtime.InteropServices;
 using System.Collections.Generic;
-using OBDELIXVisualInheritance;
 namespace ObroVik.MSO
 {
 	#region OBDELIXCommandBarButton
