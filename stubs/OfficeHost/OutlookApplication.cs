@@ -159,6 +159,27 @@ namespace Microsoft.Office.Interop.Outlook
 		public AddressEntry CurrentUser { get; internal set; }
 
 		/// <summary>
+		/// The address book: the Contacts list, whose entries are the contacts with an e-mail
+		/// address, as they are now.
+		/// </summary>
+		public AddressLists AddressLists
+		{
+			get
+			{
+				AddressEntries entries = new AddressEntries();
+				foreach (object o in GetDefaultFolder(OlDefaultFolders.olFolderContacts).Items)
+				{
+					ContactItem c = o as ContactItem;
+					if (c != null && c.Email1Address != "")
+						entries.list.Add(new AddressEntry(c.FullName, c.Email1Address));
+				}
+				AddressLists lists = new AddressLists();
+				lists.list.Add(new AddressList("Contacts", entries));
+				return lists;
+			}
+		}
+
+		/// <summary>
 		/// The MAPI session object behind the namespace: in the stand-in, the namespace itself.
 		/// </summary>
 		public object MAPIOBJECT { get { return this; } }

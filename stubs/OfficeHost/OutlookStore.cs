@@ -698,9 +698,44 @@ namespace Microsoft.Office.Interop.Outlook
 		public object MAPIOBJECT { get { return this; } }
 	}
 
+	public class AddressLists : IEnumerable
+	{
+		internal readonly ArrayList list = new ArrayList();
+
+		public int Count { get { return list.Count; } }
+
+		/// <summary>
+		/// A list by its position (from 1) or its name.
+		/// </summary>
+		public AddressList Item(object Index)
+		{
+			if (Index is string)
+			{
+				foreach (AddressList l in list)
+					if (String.Compare(l.Name, (string)Index, true) == 0) return l;
+				throw new COMException("The operation failed. An object could not be found.", unchecked((int)0x8004010F));
+			}
+			return (AddressList)list[Convert.ToInt32(Index) - 1];
+		}
+
+		public IEnumerator GetEnumerator() { return list.GetEnumerator(); }
+	}
+
+	public class AddressList
+	{
+		internal AddressList(string name, AddressEntries entries)
+		{
+			Name = name;
+			AddressEntries = entries;
+		}
+
+		public string Name { get; private set; }
+		public AddressEntries AddressEntries { get; private set; }
+	}
+
 	public class AddressEntries : IEnumerable
 	{
-		private readonly ArrayList list = new ArrayList();
+		internal readonly ArrayList list = new ArrayList();
 
 		public int Count { get { return list.Count; } }
 		public OlObjectClass Class { get { return OlObjectClass.olAddressEntries; } }
