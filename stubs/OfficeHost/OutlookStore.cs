@@ -356,6 +356,7 @@ namespace Microsoft.Office.Interop.Outlook
 
 		public void Display(object Modal = null)
 		{
+			Fire("Read");
 			if (Raise("Open")) return;
 			GetInspector.Display();
 		}
@@ -788,7 +789,7 @@ namespace Microsoft.Office.Interop.Outlook
 			if (Host.Given(Position)) a.Position = Convert.ToInt32(Position);
 			Insert(a);
 			Host.Log("attachment added to " + parent.Describe() + ": " + a.DisplayName + " (" + a.Type + ")");
-			parent.Raise("AttachmentAdd", a);
+			parent.Fire("AttachmentAdd", a);
 			return a;
 		}
 
