@@ -1,4 +1,5 @@
 using System;
+using System.ComponentModel;
 
 namespace ObroVik.MSO
 {
@@ -8,11 +9,7 @@ namespace ObroVik.MSO
 	/// </summary>
 	internal class OBDELIXCommandBarCollectionEditor : OBDELIXCustomTreeViewCollectionEditor
 	{
-		public OBDELIXCommandBarCollectionEditor(Type type) : base(type)
-		{
-		}
-
-		protected override Type[] CreateNewItemTypes()
+		protected override Type[] GetItemTypes(ITypeDescriptorContext context)
 		{
 			return new Type[] { typeof(OBDELIXCommandBarButton), typeof(OBDELIXCommandBarPopup),
 				typeof(OBDELIXCommandBarEdit), typeof(OBDELIXCommandBarComboBox),

@@ -3,45 +3,66 @@ using System.Collections;
 using System.ComponentModel;
 using System.ComponentModel.Design;
 using System.Drawing;
+using System.Drawing.Design;
 using System.Windows.Forms;
+using System.Windows.Forms.Design;
 
 namespace ObroVik.MSO
 {
 	/// <summary>
-	/// Collection editor whose form shows the members as a tree: each member with the members of
-	/// its own Controls collection under it. The top level is the edited collection; the Add
-	/// button offers the editor's item types, and the property grid edits the selected node.
+	/// Collection editor whose dialog shows the members as a tree: each member with the members of
+	/// its own Controls collection under it. The top level is the edited collection, changed in
+	/// place: Add creates a component of one of GetItemTypes on the design surface and appends it,
+	/// Remove takes the selected member out and destroys it; the property grid edits the selected
+	/// node.
 	/// </summary>
-	internal class OBDELIXCustomTreeViewCollectionEditor : CollectionEditor
+	internal class OBDELIXCustomTreeViewCollectionEditor : UITypeEditor
 	{
-		public OBDELIXCustomTreeViewCollectionEditor(Type type) : base(type)
+		protected virtual Type[] GetItemTypes(ITypeDescriptorContext context)
 		{
+			return new Type[0];
 		}
 
-		protected override CollectionForm CreateCollectionForm()
+		public override object EditValue(ITypeDescriptorContext context, IServiceProvider provider, object value)
 		{
-			return new OBDELIXCustomCollectionForm(this);
+			IList list = value as IList;
+			if (context == null || provider == null || list == null)
+				return value;
+			IWindowsFormsEditorService edSvc = provider.GetService(typeof(IWindowsFormsEditorService)) as IWindowsFormsEditorService;
+			if (edSvc == null)
+				return value;
+			using (OBDELIXCustomCollectionForm form = new OBDELIXCustomCollectionForm(context, list, this.GetItemTypes(context)))
+			{
+				edSvc.ShowDialog(form);
+			}
+			return value;
 		}
 
-		internal class OBDELIXCustomCollectionForm : CollectionForm
+		public override UITypeEditorEditStyle GetEditStyle(ITypeDescriptorContext context)
 		{
+			return UITypeEditorEditStyle.Modal;
+		}
+
+		internal class OBDELIXCustomCollectionForm : Form
+		{
+			private ITypeDescriptorContext context;
+			private IList list;
 			private TreeView treeView;
 			private PropertyGrid propertyGrid;
 			private Button addButton;
 			private Button removeButton;
-			private Button okButton;
-			private Button cancelButton;
+			private Button closeButton;
 			private ContextMenu addMenu;
-			private ArrayList items = new ArrayList();
 
-			public OBDELIXCustomCollectionForm(CollectionEditor editor) : base(editor)
+			public OBDELIXCustomCollectionForm(ITypeDescriptorContext context, IList list, Type[] itemTypes)
 			{
+				this.context = context;
+				this.list = list;
 				this.treeView = new TreeView();
 				this.propertyGrid = new PropertyGrid();
 				this.addButton = new Button();
 				this.removeButton = new Button();
-				this.okButton = new Button();
-				this.cancelButton = new Button();
+				this.closeButton = new Button();
 				this.addMenu = new ContextMenu();
 				this.SuspendLayout();
 				this.treeView.SetBounds(8, 8, 220, 320);
@@ -55,38 +76,25 @@ namespace ObroVik.MSO
 				this.removeButton.SetBounds(122, 336, 106, 24);
 				this.removeButton.Text = "&Remove";
 				this.removeButton.Click += new EventHandler(this.RemoveClick);
-				this.okButton.SetBounds(380, 368, 75, 24);
-				this.okButton.Text = "OK";
-				this.okButton.Click += new EventHandler(this.OkClick);
-				this.cancelButton.SetBounds(461, 368, 75, 24);
-				this.cancelButton.Text = "Cancel";
-				this.cancelButton.DialogResult = DialogResult.Cancel;
-				this.AcceptButton = this.okButton;
-				this.CancelButton = this.cancelButton;
+				this.closeButton.SetBounds(461, 368, 75, 24);
+				this.closeButton.Text = "Close";
+				this.closeButton.DialogResult = DialogResult.OK;
+				this.AcceptButton = this.closeButton;
+				this.CancelButton = this.closeButton;
 				this.ClientSize = new Size(544, 400);
-				this.Controls.AddRange(new Control[] { this.treeView, this.propertyGrid, this.addButton, this.removeButton, this.okButton, this.cancelButton });
+				this.Controls.AddRange(new Control[] { this.treeView, this.propertyGrid, this.addButton, this.removeButton, this.closeButton });
 				this.FormBorderStyle = FormBorderStyle.FixedToolWindow;
 				this.ShowInTaskbar = false;
 				this.StartPosition = FormStartPosition.CenterParent;
 				this.Text = "Collection Editor";
-				this.ResumeLayout(false);
-			}
-
-			protected override void OnEditValueChanged()
-			{
-				this.items = new ArrayList(this.Items);
-				this.addMenu.MenuItems.Clear();
-				Type[] types = this.NewItemTypes;
-				if (types != null)
+				for (int i = 0; itemTypes != null && i < itemTypes.Length; i++)
 				{
-					for (int i = 0; i < types.Length; i++)
-					{
-						MenuItem item = new MenuItem(types[i].Name, new EventHandler(this.AddTypeClick));
-						item.Tag = types[i];
-						this.addMenu.MenuItems.Add(item);
-					}
+					MenuItem item = new MenuItem(itemTypes[i].Name, new EventHandler(this.AddTypeClick));
+					item.Tag = itemTypes[i];
+					this.addMenu.MenuItems.Add(item);
 				}
 				this.addButton.Enabled = this.addMenu.MenuItems.Count > 0;
+				this.ResumeLayout(false);
 				this.FillTree(null);
 			}
 
@@ -116,8 +124,8 @@ namespace ObroVik.MSO
 			{
 				this.treeView.BeginUpdate();
 				this.treeView.Nodes.Clear();
-				for (int i = 0; i < this.items.Count; i++)
-					AddNodes(this.treeView.Nodes, this.items[i]);
+				foreach (object value in this.list)
+					AddNodes(this.treeView.Nodes, value);
 				this.treeView.ExpandAll();
 				this.treeView.EndUpdate();
 				foreach (TreeNode node in this.treeView.Nodes)
@@ -150,31 +158,44 @@ namespace ObroVik.MSO
 					this.addMenu.Show(this.addButton, new Point(0, this.addButton.Height));
 			}
 
+			/// <summary>
+			/// Errors (such as a type the collection refuses) are shown and undo the creation.
+			/// </summary>
 			private void AddTypeClick(object sender, EventArgs e)
 			{
-				object value = this.CreateInstance((Type)((MenuItem)sender).Tag);
-				if (value != null)
+				Type type = (Type)((MenuItem)sender).Tag;
+				IDesignerHost host = this.context.GetService(typeof(IDesignerHost)) as IDesignerHost;
+				if (host == null)
+					return;
+				DesignerTransaction tx = host.CreateTransaction("Adding " + type.Name);
+				try
 				{
-					this.items.Add(value);
-					this.FillTree(value);
+					IComponent component = host.CreateComponent(type);
+					this.context.OnComponentChanging();
+					this.list.Add(component);
+					this.context.OnComponentChanged();
+					tx.Commit();
+					this.FillTree(component);
+				}
+				catch (Exception ex)
+				{
+					tx.Cancel();
+					MessageBox.Show(ex.Message, "ObroVik .NET", MessageBoxButtons.OK, MessageBoxIcon.Error);
 				}
 			}
 
 			private void RemoveClick(object sender, EventArgs e)
 			{
 				TreeNode node = this.treeView.SelectedNode;
-				if (node != null && node.Parent == null && this.CanRemoveInstance(node.Tag))
-				{
-					this.items.Remove(node.Tag);
-					this.DestroyInstance(node.Tag);
-					this.FillTree(null);
-				}
-			}
-
-			private void OkClick(object sender, EventArgs e)
-			{
-				this.Items = this.items.ToArray();
-				this.DialogResult = DialogResult.OK;
+				if (node == null || node.Parent != null)
+					return;
+				this.context.OnComponentChanging();
+				this.list.Remove(node.Tag);
+				this.context.OnComponentChanged();
+				IDesignerHost host = this.context.GetService(typeof(IDesignerHost)) as IDesignerHost;
+				if (host != null && node.Tag is IComponent)
+					host.DestroyComponent((IComponent)node.Tag);
+				this.FillTree(null);
 			}
 		}
 	}

@@ -1,4 +1,5 @@
 using System;
+using System.ComponentModel;
 
 namespace ObroVik.MSO
 {
@@ -8,16 +9,12 @@ namespace ObroVik.MSO
 	/// </summary>
 	internal class OBDELIXRibbonCollectionEditor : OBDELIXCustomTreeViewCollectionEditor
 	{
-		public OBDELIXRibbonCollectionEditor(Type type) : base(type)
+		protected override Type[] GetItemTypes(ITypeDescriptorContext context)
 		{
-		}
-
-		protected override Type[] CreateNewItemTypes()
-		{
-			OBDELIXRibbonCustomControl owner = this.Context != null ? this.Context.Instance as OBDELIXRibbonCustomControl : null;
+			OBDELIXRibbonCustomControl owner = context.Instance as OBDELIXRibbonCustomControl;
 			if (owner != null && owner.AllowedTypes != null)
 				return owner.AllowedTypes;
-			return base.CreateNewItemTypes();
+			return base.GetItemTypes(context);
 		}
 	}
 }
