@@ -1,6 +1,14 @@
 // Office stand-in host: the commands that stand for what a user does in Outlook (a mail arrives,
 // the user selects, opens, right-clicks, clicks, replies, sends, answers a dialog, quits), one a
 // line, with arguments split at blanks outside double quotes and named ones written name=value.
+//   mail [folder] subject= from= to= cc= body= html= format=plain|html|rtf attach=file...
+//   contact FirstName= LastName= Email1Address= CompanyName= ...   folder <path>   user name= address=
+//   list [folder]   goto <folder>   select <n>...   open <n>   new [contact] [prop=value...]
+//   set prop=value...   attach <file>   save   send   close [save]   reply   replyall   forward
+//   delete   move <folder>   explorer [folder]   activate explorer|inspector [n]
+//   bars [all]   rightclick   click <caption or Bar>Popup>Caption>
+//   forms   press <button text>   type <control> <text>   check <control>   closeform
+//   echo <text>   wait <ms> (script only)   quit
 using System;
 using System.Collections;
 using System.Reflection;
@@ -178,7 +186,12 @@ namespace OfficeHost
 					break;
 				case "forms":
 					foreach (Form form in System.Windows.Forms.Application.OpenForms)
-						if (form.Visible) Log("form: \"" + form.Text + "\" (" + form.GetType().Name + ")");
+						if (form.Visible)
+						{
+							// a message box shows its text itself (Mono keeps it in msgbox_text)
+							FieldInfo text = form.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance);
+							Log("form: \"" + form.Text + "\" (" + form.GetType().Name + ")" + (text != null ? ": " + text.GetValue(form) : ""));
+						}
 					break;
 				case "press":
 					Press(arg);
