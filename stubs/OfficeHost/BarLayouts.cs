@@ -39,7 +39,7 @@ namespace OfficeHost
 			ArrayList lines = new ArrayList();
 			foreach (CommandBar bar in bars)
 				if (!bar.BuiltIn && !bar.Temporary)
-					lines.Add(new string[] { bars.window, "bar", bar.Name, bar.Position.ToString(), bar.Visible.ToString(), bar.Enabled.ToString() });
+					lines.Add(new string[] { bars.window, "bar", bar.Name, ((int)bar.Position).ToString(), bar.Visible.ToString(), bar.Enabled.ToString() });
 			foreach (CommandBar bar in bars)
 				if (!bar.Temporary && bar.owner == null)
 					KeepControls(bars.window, bar.Name, bar, lines);

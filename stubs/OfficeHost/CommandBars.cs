@@ -194,7 +194,7 @@ namespace Microsoft.Office.Core
 		{
 			this.parent = parent;
 			this.name = name;
-			Position = position;
+			Position = (OBDELIXMsoBarPosition)position;
 			Temporary = temporary;
 			BuiltIn = builtIn;
 			Enabled = true;
@@ -208,7 +208,7 @@ namespace Microsoft.Office.Core
 		public bool Temporary { get; private set; }
 		public bool Visible { get; set; }
 		public bool Enabled { get; set; }
-		public int Position { get; set; }
+		public OBDELIXMsoBarPosition Position { get; set; }
 		public int Left { get; set; }
 		public int Top { get; set; }
 		public int RowIndex { get; set; }
@@ -223,7 +223,7 @@ namespace Microsoft.Office.Core
 		/// <summary>
 		/// 0 a toolbar, 1 the menu bar, 2 a popup (context menus and the menus of popups).
 		/// </summary>
-		public OBDELIXMsoBarType Type { get { return (OBDELIXMsoBarType)(Position == 6 ? 1 : Position == 5 || owner != null ? 2 : 0); } }
+		public OBDELIXMsoBarType Type { get { return (OBDELIXMsoBarType)((int)Position == 6 ? 1 : (int)Position == 5 || owner != null ? 2 : 0); } }
 
 		public CommandBarControl FindControl(object Type, object Id, object Tag, object Visible, object Recursive)
 		{
@@ -365,7 +365,7 @@ namespace Microsoft.Office.Core
 		public string Parameter { get; set; }
 		public string HelpFile { get; set; }
 		public int HelpContextId { get; set; }
-		public int OLEUsage { get; set; }
+		public object OLEUsage { get; set; }
 		public int Priority { get; set; }
 		public int Width { get; set; }
 		public int Height { get; set; }
