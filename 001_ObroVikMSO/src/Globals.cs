@@ -9,7 +9,7 @@ namespace ObroVik.MSO
 	/// Helpers shared by the whole library: string comparison that ignores case and culture, the
 	/// host tables' index of an OBDELIXOfficeHostApp value, host detection and COM release.
 	/// </summary>
-	internal sealed class Globals
+	public sealed class Globals
 	{
 		private Globals() {}
 
@@ -37,7 +37,7 @@ namespace ObroVik.MSO
 		/// <summary>
 		/// Releases a COM object; any other object, and null, is left alone.
 		/// </summary>
-		internal static int ReleaseComObject(object o)
+		public static int ReleaseComObject(object o)
 		{
 			if (o != null && Marshal.IsComObject(o))
 				return Marshal.ReleaseComObject(o);

@@ -659,10 +659,10 @@ namespace ObroVik.MSO
     }
 
     [Browsable(true)]
-    [Description("Returns an OBDELIXCustomTaskPaneCollection collection of custom task panes.")]
+    [Description("Returns an OBDELIXTaskPaneCollection collection of custom task panes.")]
     [DesignerSerializationVisibility(DesignerSerializationVisibility.Content)]
     [Editor(typeof(OBDELIXTaskPaneCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
-    public virtual OBDELIXCustomTaskPaneCollection TaskPanes
+    public virtual OBDELIXTaskPaneCollection TaskPanes
     {
       get { return taskPanes; }
     }

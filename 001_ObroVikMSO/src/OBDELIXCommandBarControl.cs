@@ -314,6 +314,11 @@ namespace ObroVik.MSO
 			get { return isConnectedControl && controlObj != null; }
 		}
 
+		internal bool _IsConnected
+		{
+			get { return IsConnected; }
+		}
+
 		internal virtual OBDELIXAddinModule AddinModule
 		{
 			get { return addinModule; }

@@ -409,6 +409,21 @@ public partial class OBDELIXExcelAddinModule : Component, Extensibility.IDTExten
 		}
 	}
 
+	void Extensibility.IDTExtensibility2.OnDisconnection(Extensibility.ext_DisconnectMode removeMode, ref System.Array custom)
+	{
+		if (this.addinFinalize != null)
+		{
+			try
+			{
+				this.addinFinalize(this, EventArgs.Empty);
+			}
+			catch (System.Exception e)
+			{
+				DoError(OBDELIXExternalException.Wrap(e));
+			}
+		}
+	}
+
 	public object CVErr(ADXxlCVError xlError)
 	{
 		// Excel expects a cell error as a VARIANT error code whose high word is 32778 (0x800A) and

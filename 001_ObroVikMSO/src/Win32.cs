@@ -59,6 +59,8 @@ namespace ObroVik.MSO
 		internal static extern short GetKeyState(int nVirtKey);
 		[DllImport("user32.dll")]
 		internal static extern bool IsWindowVisible(IntPtr hWnd);
+		[DllImport("user32.dll", CharSet = CharSet.Unicode)]
+		internal static extern int RegisterWindowMessage(string message);
 
 		[DllImport("user32.dll")]
 		internal static extern IntPtr GetDC(IntPtr hWnd);
