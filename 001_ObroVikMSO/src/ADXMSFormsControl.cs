@@ -257,12 +257,12 @@ namespace ObroVik.MSO
 					catch
 					{
 					}
-					Marshal.ReleaseComObject(m_oConnectionPoint);
+					Globals.ReleaseComObject(m_oConnectionPoint);
 					m_oConnectionPoint = null;
 					m_Cookie = 0;
 					// Releases the caller's control object as well. The object passed to
 					// ControlObj must not be used through this runtime wrapper afterwards.
-					Marshal.ReleaseComObject(msfControl);
+					Globals.ReleaseComObject(msfControl);
 					msfControl = null;
 				}
 			}

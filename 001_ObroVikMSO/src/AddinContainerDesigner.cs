@@ -63,7 +63,7 @@ internal class AddinContainerDesigner : System.Windows.Forms.Design.ComponentDoc
       // The finally block releases the COM object even when the expired-trial exception is thrown.
       if (objRegForm != null)
       {
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(objRegForm);
+        Globals.ReleaseComObject(objRegForm);
         objRegForm = null;
       }
     }
@@ -189,7 +189,7 @@ internal class AddinContainerDesigner : System.Windows.Forms.Design.ComponentDoc
         {
           if (prItem != null)
           {
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(prItem);
+            Globals.ReleaseComObject(prItem);
           }
         }
       }
@@ -198,7 +198,7 @@ internal class AddinContainerDesigner : System.Windows.Forms.Design.ComponentDoc
     {
       if (prItems != null)
       {
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(prItems);
+        Globals.ReleaseComObject(prItems);
       }
     }
 	}
@@ -227,7 +227,7 @@ internal class AddinContainerDesigner : System.Windows.Forms.Design.ComponentDoc
     {
       if (prProject != null)
       {
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(prProject);
+        Globals.ReleaseComObject(prProject);
       }
     }
 	}
@@ -257,7 +257,7 @@ internal class AddinContainerDesigner : System.Windows.Forms.Design.ComponentDoc
     {
       if (prProject != null)
       {
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(prProject);
+        Globals.ReleaseComObject(prProject);
       }
     }
     return prFullName;
@@ -284,7 +284,7 @@ internal class AddinContainerDesigner : System.Windows.Forms.Design.ComponentDoc
     {
       if (Document != null)
       {
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(Document);
+        Globals.ReleaseComObject(Document);
       }
     }
     return path;
@@ -359,7 +359,7 @@ internal class AddinContainerDesigner : System.Windows.Forms.Design.ComponentDoc
 
     object objRegForm = System.Activator.CreateInstance(tRegClass);
     result = System.Convert.ToString(objRegForm.GetType().InvokeMember("GetTypeName", System.Reflection.BindingFlags.InvokeMethod, null, objRegForm, new Object[] { index }));
-    System.Runtime.InteropServices.Marshal.ReleaseComObject(objRegForm);
+    Globals.ReleaseComObject(objRegForm);
     objRegForm = null;
 
     return result;
@@ -557,7 +557,7 @@ internal class AddinContainerDesigner : System.Windows.Forms.Design.ComponentDoc
 
     object objRegForm = System.Activator.CreateInstance(tRegClass);
     result = Convert.ToInt32(objRegForm.GetType().InvokeMember("IsRegistered", System.Reflection.BindingFlags.InvokeMethod, null, objRegForm, null));
-    System.Runtime.InteropServices.Marshal.ReleaseComObject(objRegForm);
+    Globals.ReleaseComObject(objRegForm);
     objRegForm = null;
     return result;
   }

@@ -156,7 +156,7 @@ namespace ObroVik.MSO
             {
                 disposed = true;
                 if (m_oConnectionPoint != null)
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(m_oConnectionPoint);
+                    Globals.ReleaseComObject(m_oConnectionPoint);
             }
             GC.SuppressFinalize(this);
         }
@@ -213,7 +213,7 @@ namespace ObroVik.MSO
                     if((m_Cookie != 0) && (m_oConnectionPoint != null)) 
                     {
                         m_oConnectionPoint.Unadvise(m_Cookie);
-                        Marshal.ReleaseComObject(m_oConnectionPoint);
+                        Globals.ReleaseComObject(m_oConnectionPoint);
                     }
                 }
                 catch {}
@@ -282,7 +282,7 @@ namespace ObroVik.MSO
             {
                 disposed = true;
                 if (m_oConnectionPoint != null)
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(m_oConnectionPoint);
+                    Globals.ReleaseComObject(m_oConnectionPoint);
             }
             GC.SuppressFinalize(this);
         }
@@ -319,7 +319,7 @@ namespace ObroVik.MSO
                     if((m_Cookie != 0) && (m_oConnectionPoint != null)) 
                     {
                         m_oConnectionPoint.Unadvise(m_Cookie);
-                        Marshal.ReleaseComObject(m_oConnectionPoint);
+                        Globals.ReleaseComObject(m_oConnectionPoint);
                     }
                 }
                 catch {}
@@ -506,7 +506,7 @@ namespace ObroVik.MSO
             {
                 disposed = true;
                 if (m_oConnectionPoint != null)
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(m_oConnectionPoint);
+                    Globals.ReleaseComObject(m_oConnectionPoint);
             }
             GC.SuppressFinalize(this);
         }
@@ -543,7 +543,7 @@ namespace ObroVik.MSO
                     if((m_Cookie != 0) && (m_oConnectionPoint != null)) 
                     {
                         m_oConnectionPoint.Unadvise(m_Cookie);
-                        Marshal.ReleaseComObject(m_oConnectionPoint);
+                        Globals.ReleaseComObject(m_oConnectionPoint);
                     }
                 }
                 catch {}
@@ -651,9 +651,9 @@ namespace ObroVik.MSO
             {
                 disposed = true;
                 if (m_oConnectionPoint != null)
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(m_oConnectionPoint);
+                    Globals.ReleaseComObject(m_oConnectionPoint);
                 if (events != null)
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(events);
+                    Globals.ReleaseComObject(events);
             }
             GC.SuppressFinalize(this);
         }
@@ -691,8 +691,8 @@ namespace ObroVik.MSO
                     if((m_Cookie != 0) && (m_oConnectionPoint != null)) 
                     {
                         m_oConnectionPoint.Unadvise(m_Cookie);
-                        Marshal.ReleaseComObject(m_oConnectionPoint);
-                        Marshal.ReleaseComObject(events);
+                        Globals.ReleaseComObject(m_oConnectionPoint);
+                        Globals.ReleaseComObject(events);
                     }
                 }
                 catch {}

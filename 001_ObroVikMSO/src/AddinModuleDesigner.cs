@@ -64,7 +64,7 @@ namespace ObroVik.MSO
 			{
 				if(utilsObj!=null)
 				{
-					Marshal.ReleaseComObject(utilsObj);
+					Globals.ReleaseComObject(utilsObj);
 					utilsObj = null;
 				}
 			}
@@ -199,7 +199,7 @@ namespace ObroVik.MSO
 						// Every COM element fetched in the loop is released in finally, even when
 						// the method returns from inside the loop.
 						if(codeElement!=null)
-							Marshal.ReleaseComObject(codeElement);
+							Globals.ReleaseComObject(codeElement);
 					}
 				}
 			}
@@ -207,7 +207,7 @@ namespace ObroVik.MSO
 			finally
 			{
 				if(bases != null)
-					Marshal.ReleaseComObject(bases);
+					Globals.ReleaseComObject(bases);
 			}
 			return false;
 		}
@@ -256,7 +256,7 @@ namespace ObroVik.MSO
 							finally
 							{
 								if(_attribute!=null)
-									Marshal.ReleaseComObject(_attribute);
+									Globals.ReleaseComObject(_attribute);
 							}
 						}
 
@@ -269,7 +269,7 @@ namespace ObroVik.MSO
 					finally
 					{
 						if(_attributes!=null)
-							Marshal.ReleaseComObject(_attributes);
+							Globals.ReleaseComObject(_attributes);
 					}
 				}
 				else
@@ -313,14 +313,14 @@ namespace ObroVik.MSO
 					finally
 					{
 						if(codeElement!=null)
-							Marshal.ReleaseComObject(codeElement);
+							Globals.ReleaseComObject(codeElement);
 					}
 				}
 			}
 			finally
 			{
 				if(bases != null)
-					Marshal.ReleaseComObject(bases);
+					Globals.ReleaseComObject(bases);
 			}
 		}
 
@@ -373,7 +373,7 @@ namespace ObroVik.MSO
 								finally
 								{
 									if(codeElement!=null)
-										Marshal.ReleaseComObject(codeElement);
+										Globals.ReleaseComObject(codeElement);
 								}
 							}
 						}
@@ -386,18 +386,18 @@ namespace ObroVik.MSO
 						// After an item without code, the previous item's objects can still be
 						// referenced here.
 						if(codeElements != null)
-							Marshal.ReleaseComObject(codeElements);
+							Globals.ReleaseComObject(codeElements);
 						if(fileCodeModel != null)
-							Marshal.ReleaseComObject(fileCodeModel);
+							Globals.ReleaseComObject(fileCodeModel);
 						if(projectItem != null)
-							Marshal.ReleaseComObject(projectItem);
+							Globals.ReleaseComObject(projectItem);
 					}
 				}
 			}
 			finally
 			{
 				if(projectItems!=null)
-					Marshal.ReleaseComObject(projectItems);
+					Globals.ReleaseComObject(projectItems);
 			}
 		}
 
@@ -422,14 +422,14 @@ namespace ObroVik.MSO
 					finally
 					{
 						if(projectItem != null)
-							Marshal.ReleaseComObject(projectItem);
+							Globals.ReleaseComObject(projectItem);
 					}
 				}
 			}
 			finally
 			{
 				if(projectItems!=null)
-					Marshal.ReleaseComObject(projectItems);
+					Globals.ReleaseComObject(projectItems);
 			}
 		}
 
@@ -474,7 +474,7 @@ namespace ObroVik.MSO
 					finally
 					{
 						if(project != null)
-							Marshal.ReleaseComObject(project);
+							Globals.ReleaseComObject(project);
 					}
 				}
 			}
@@ -482,11 +482,11 @@ namespace ObroVik.MSO
 			{
 				listBox.EndUpdate();
 				if(projects!=null)
-					Marshal.ReleaseComObject(projects);
+					Globals.ReleaseComObject(projects);
 				if(solution!=null)
-					Marshal.ReleaseComObject(solution);
+					Globals.ReleaseComObject(solution);
 				if(activeProject!=null)
-					Marshal.ReleaseComObject(activeProject);
+					Globals.ReleaseComObject(activeProject);
 			}
 		}
 
@@ -517,7 +517,7 @@ namespace ObroVik.MSO
 				// EndUpdate runs even when BeginUpdate was skipped because of the Kind check.
 				listBox.EndUpdate();
 				if(proj!=null)
-					Marshal.ReleaseComObject(proj);
+					Globals.ReleaseComObject(proj);
 			}
 		}
 
@@ -546,7 +546,7 @@ namespace ObroVik.MSO
 			{
 				listBox.EndUpdate();
 				if(proj!=null)
-					Marshal.ReleaseComObject(proj);
+					Globals.ReleaseComObject(proj);
 			}
 		}
 		
@@ -576,7 +576,7 @@ namespace ObroVik.MSO
 			{
 				listBox.EndUpdate();
 				if(proj!=null)
-					Marshal.ReleaseComObject(proj);
+					Globals.ReleaseComObject(proj);
 			}
 		}
 
@@ -761,7 +761,7 @@ namespace ObroVik.MSO
 				throw new Exception("Class DTTools is not registered.");
 			Object VSUtilsObj = Activator.CreateInstance(utilsObjType);
 			typeName = Convert.ToString(VSUtilsObj.GetType().InvokeMember("GetTypeName", BindingFlags.InvokeMethod, null, VSUtilsObj, new Object[] {index}));
-			Marshal.ReleaseComObject(VSUtilsObj);
+			Globals.ReleaseComObject(VSUtilsObj);
 			VSUtilsObj = null;
 			return typeName;
 		}
@@ -1535,7 +1535,7 @@ namespace ObroVik.MSO
 				throw new Exception("Class DTTools is not registered.");
 			Object obj = Activator.CreateInstance(objType);
 			bRegistered = Convert.ToInt32(obj.GetType().InvokeMember("IsRegistered", BindingFlags.InvokeMethod , null, obj, null));
-			Marshal.ReleaseComObject(obj);
+			Globals.ReleaseComObject(obj);
 			obj = null;
 			return bRegistered;
 		}
@@ -1690,16 +1690,16 @@ namespace ObroVik.MSO
 						m3 = events.GetType().GetMethod("remove_OnBuildDone");
 						m3.Invoke(events, new Object[]{d3});
 					}
-					Marshal.ReleaseComObject(events);
+					Globals.ReleaseComObject(events);
 				}
 				if(solutionBuild!=null)
-					Marshal.ReleaseComObject(solutionBuild);
+					Globals.ReleaseComObject(solutionBuild);
 				if(solution!=null)
-					Marshal.ReleaseComObject(solution);
+					Globals.ReleaseComObject(solution);
 				if(dte!=null)
-					Marshal.ReleaseComObject(dte);
+					Globals.ReleaseComObject(dte);
 				if(project!=null)
-					Marshal.ReleaseComObject(project);
+					Globals.ReleaseComObject(project);
 			}
 			#endregion
 		}
@@ -1785,12 +1785,12 @@ namespace ObroVik.MSO
 						m3 = events.GetType().GetMethod("remove_OnBuildDone");
 						m3.Invoke(events, new Object[]{d3});
 					}
-					Marshal.ReleaseComObject(events);
+					Globals.ReleaseComObject(events);
 				}
 				if(dte!=null)
-					Marshal.ReleaseComObject(dte);
+					Globals.ReleaseComObject(dte);
 				if(project!=null)
-					Marshal.ReleaseComObject(project);
+					Globals.ReleaseComObject(project);
 			}
 			#endregion
 		}
@@ -2012,7 +2012,7 @@ namespace ObroVik.MSO
 						finally
 						{
 							if(prj != null)
-								Marshal.ReleaseComObject(prj);
+								Globals.ReleaseComObject(prj);
 						}
 					}
 					catch(Exception ex)

@@ -89,7 +89,7 @@ namespace ObroVik.MSO
         {
           if (null != obj && !found)
           {
-            Marshal.ReleaseComObject(obj);
+            Globals.ReleaseComObject(obj);
           }
         }
       }
@@ -204,7 +204,7 @@ namespace ObroVik.MSO
                   {
                     if (null != ole)
                     {
-                      Marshal.ReleaseComObject(ole);
+                      Globals.ReleaseComObject(ole);
                     }
                   }
                 }
@@ -213,7 +213,7 @@ namespace ObroVik.MSO
               {
                 if (null != obj)
                 {
-                  Marshal.ReleaseComObject(obj);
+                  Globals.ReleaseComObject(obj);
                 }
               }
             }
@@ -224,11 +224,11 @@ namespace ObroVik.MSO
             // references do not pile up over many shapes.
             if (null != OLEType)
             {
-              Marshal.ReleaseComObject(OLEType);
+              Globals.ReleaseComObject(OLEType);
             }
             if (null != Shape)
             {
-              Marshal.ReleaseComObject(Shape);
+              Globals.ReleaseComObject(Shape);
             }
           }
         }
@@ -240,30 +240,30 @@ namespace ObroVik.MSO
         listBox.EndUpdate();
         if (null != shps)
         {
-          Marshal.ReleaseComObject(shps);
+          Globals.ReleaseComObject(shps);
         }
         if (null != ws)
         {
-          Marshal.ReleaseComObject(ws);
+          Globals.ReleaseComObject(ws);
         }
         if (null != excelDoc)
         {
           if (bOpen)
             excelDoc.GetType().InvokeMember("Close", BindingFlags.InvokeMethod, null, excelDoc, new object[] { Type.Missing, Type.Missing, Type.Missing });
-          Marshal.ReleaseComObject(excelDoc);
+          Globals.ReleaseComObject(excelDoc);
         }
         if (null != worksheets)
         {
-          Marshal.ReleaseComObject(worksheets);
+          Globals.ReleaseComObject(worksheets);
         }
         if (null != books)
         {
-          Marshal.ReleaseComObject(books);
+          Globals.ReleaseComObject(books);
         }
         if (null != excelApp)
         {
           if (bNew) excelApp.GetType().InvokeMember("Quit", BindingFlags.InvokeMethod, null, excelApp, null);
-          Marshal.ReleaseComObject(excelApp);
+          Globals.ReleaseComObject(excelApp);
         }
       }
     }
@@ -344,7 +344,7 @@ namespace ObroVik.MSO
             {
               if (null != customProps)
               {
-                Marshal.ReleaseComObject(customProps);
+                Globals.ReleaseComObject(customProps);
               }
             }
           }          
@@ -356,22 +356,22 @@ namespace ObroVik.MSO
         listBox.EndUpdate();
         if (null != comObj)
         {
-          Marshal.ReleaseComObject(comObj);
+          Globals.ReleaseComObject(comObj);
         }
         if (null != book)
         {
           if (bOpen)
             book.GetType().InvokeMember("Close", BindingFlags.InvokeMethod, null, book, new object[] { Type.Missing, Type.Missing, Type.Missing });
-          Marshal.ReleaseComObject(book);
+          Globals.ReleaseComObject(book);
         }
         if (null != bookColl)
         {
-          Marshal.ReleaseComObject(bookColl);
+          Globals.ReleaseComObject(bookColl);
         }
         if (null != curApp)
         {
           if (bNew) curApp.GetType().InvokeMember("Quit", BindingFlags.InvokeMethod, null, curApp, null);
-          Marshal.ReleaseComObject(curApp);
+          Globals.ReleaseComObject(curApp);
         }
       }
     }
@@ -457,7 +457,7 @@ namespace ObroVik.MSO
           {
             if (null != work)
             {
-              Marshal.ReleaseComObject(work);
+              Globals.ReleaseComObject(work);
             }
           }
         }
@@ -468,21 +468,21 @@ namespace ObroVik.MSO
         if (null != excelDoc)
         {
           if (bOpen) excelDoc.GetType().InvokeMember("Close", BindingFlags.InvokeMethod, null, excelDoc, new object[] { Type.Missing, Type.Missing, Type.Missing });
-          Marshal.ReleaseComObject(excelDoc);
+          Globals.ReleaseComObject(excelDoc);
         }
         if (null != books)
         {
-          Marshal.ReleaseComObject(books);
+          Globals.ReleaseComObject(books);
         }
         if (null != bookColl)
         {
-          Marshal.ReleaseComObject(bookColl);
+          Globals.ReleaseComObject(bookColl);
         }
         if (null != curApp)
         {
           if (bNew)
             curApp.GetType().InvokeMember("Quit", BindingFlags.InvokeMethod, null, curApp, null);
-          Marshal.ReleaseComObject(curApp);
+          Globals.ReleaseComObject(curApp);
         }
       }
     }
@@ -649,11 +649,11 @@ namespace ObroVik.MSO
                     {
                       if (null != customProps)
                       {
-                        Marshal.ReleaseComObject(customProps);
+                        Globals.ReleaseComObject(customProps);
                       }
                       if (null != comObj)
                       {
-                        Marshal.ReleaseComObject(comObj);
+                        Globals.ReleaseComObject(comObj);
                       }
                     }
                     if (name != string.Empty)
@@ -671,16 +671,16 @@ namespace ObroVik.MSO
                     if (null != book)
                     {
                       if (bOpen) book.GetType().InvokeMember("Close", BindingFlags.InvokeMethod, null, book, new object[] { Type.Missing, Type.Missing, Type.Missing });
-                      Marshal.ReleaseComObject(book);
+                      Globals.ReleaseComObject(book);
                     }
                     if (null != bookColl)
                     {
-                      Marshal.ReleaseComObject(bookColl);
+                      Globals.ReleaseComObject(bookColl);
                     }
                     if (null != application)
                     {
                       if (bNew) application.GetType().InvokeMember("Quit", BindingFlags.InvokeMethod, null, application, null);
-                      Marshal.ReleaseComObject(application);
+                      Globals.ReleaseComObject(application);
                     }
                   }
                 }
@@ -775,11 +775,11 @@ namespace ObroVik.MSO
                   {
                     if (null != customProps)
                     {
-                      Marshal.ReleaseComObject(customProps);
+                      Globals.ReleaseComObject(customProps);
                     }
                     if (null != comObj)
                     {
-                      Marshal.ReleaseComObject(comObj);
+                      Globals.ReleaseComObject(comObj);
                     }
                   }
                   // The typed value must match the workbook's stored value as text under
@@ -798,16 +798,16 @@ namespace ObroVik.MSO
                   if (null != book)
                   {
                     if (bOpen) book.GetType().InvokeMember("Close", BindingFlags.InvokeMethod, null, book, new object[] { Type.Missing, Type.Missing, Type.Missing });
-                    Marshal.ReleaseComObject(book);
+                    Globals.ReleaseComObject(book);
                   }
                   if (null != bookColl)
                   {
-                    Marshal.ReleaseComObject(bookColl);
+                    Globals.ReleaseComObject(bookColl);
                   }
                   if (null != application)
                   {
                     if (bNew) application.GetType().InvokeMember("Quit", BindingFlags.InvokeMethod, null, application, null);
-                    Marshal.ReleaseComObject(application);
+                    Globals.ReleaseComObject(application);
                   }
                 }
               }
@@ -898,7 +898,7 @@ namespace ObroVik.MSO
                     {
                       if (null != customProps)
                       {
-                        Marshal.ReleaseComObject(customProps);
+                        Globals.ReleaseComObject(customProps);
                       }
                     }
                     if (!Globals.CompareOBDELIXStrings(itemName, newValue))
@@ -908,21 +908,21 @@ namespace ObroVik.MSO
                   {
                     if (null != worksheets)
                     {
-                      Marshal.ReleaseComObject(worksheets);
+                      Globals.ReleaseComObject(worksheets);
                     }
                     if (null != book)
                     {
                       if (bOpen) book.GetType().InvokeMember("Close", BindingFlags.InvokeMethod, null, book, new object[] { Type.Missing, Type.Missing, Type.Missing });
-                      Marshal.ReleaseComObject(book);
+                      Globals.ReleaseComObject(book);
                     }
                     if (null != bookColl)
                     {
-                      Marshal.ReleaseComObject(bookColl);
+                      Globals.ReleaseComObject(bookColl);
                     }
                     if (null != application)
                     {
                       if (bNew) application.GetType().InvokeMember("Quit", BindingFlags.InvokeMethod, null, application, null);
-                      Marshal.ReleaseComObject(application);
+                      Globals.ReleaseComObject(application);
                     }
                   }
                 }

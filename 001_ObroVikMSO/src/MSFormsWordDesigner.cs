@@ -111,7 +111,7 @@ namespace ObroVik.MSO
                     // released before the next index.
                     if ((tObject != null) && (!isRealEx))
                     {
-                        Marshal.ReleaseComObject(tObject);
+                        Globals.ReleaseComObject(tObject);
                     }
                 }
             }
@@ -317,7 +317,7 @@ namespace ObroVik.MSO
                             {
                                 if (olformatObject != null)
                                 {
-                                    Marshal.ReleaseComObject(olformatObject);
+                                    Globals.ReleaseComObject(olformatObject);
                                 }
                             }
                         }
@@ -326,12 +326,12 @@ namespace ObroVik.MSO
                     {
                         if (oleObject != null)
                         {
-                            Marshal.ReleaseComObject(oleObject);
+                            Globals.ReleaseComObject(oleObject);
                         }
 
                         if (curObject != null)
                         {
-                            Marshal.ReleaseComObject(curObject);
+                            Globals.ReleaseComObject(curObject);
                         }
                     }
                 }
@@ -344,7 +344,7 @@ namespace ObroVik.MSO
 
                 if (shapesObject != null)
                 {
-                    Marshal.ReleaseComObject(shapesObject);
+                    Globals.ReleaseComObject(shapesObject);
                 }
 
                 if (itemObject != null)
@@ -362,12 +362,12 @@ namespace ObroVik.MSO
                             new object[] { Type.Missing, Type.Missing, Type.Missing });
                     }
 
-                    Marshal.ReleaseComObject(itemObject);
+                    Globals.ReleaseComObject(itemObject);
                 }
 
                 if (docObject != null)
                 {
-                    Marshal.ReleaseComObject(docObject);
+                    Globals.ReleaseComObject(docObject);
                 }
 
                 if (curObject != null)
@@ -384,7 +384,7 @@ namespace ObroVik.MSO
                             new Object[] { false });
                     }
 
-                    Marshal.ReleaseComObject(curObject);
+                    Globals.ReleaseComObject(curObject);
                 }
             }
         }
@@ -535,7 +535,7 @@ namespace ObroVik.MSO
                         {
                             if (tItem != null)
                             {
-                                Marshal.ReleaseComObject(tItem);
+                                Globals.ReleaseComObject(tItem);
                             }
                         }
                     }
@@ -550,7 +550,7 @@ namespace ObroVik.MSO
 
                 if (collObject != null)
                 {
-                    Marshal.ReleaseComObject(collObject);
+                    Globals.ReleaseComObject(collObject);
                 }
 
                 if (itemObject != null)
@@ -565,12 +565,12 @@ namespace ObroVik.MSO
                             new object[] { Type.Missing, Type.Missing, Type.Missing });
                     }
 
-                    Marshal.ReleaseComObject(itemObject);
+                    Globals.ReleaseComObject(itemObject);
                 }
 
                 if (docObject != null)
                 {
-                    Marshal.ReleaseComObject(docObject);
+                    Globals.ReleaseComObject(docObject);
                 }
 
                 if (curObject != null)
@@ -585,7 +585,7 @@ namespace ObroVik.MSO
                             null);
                     }
 
-                    Marshal.ReleaseComObject(curObject);
+                    Globals.ReleaseComObject(curObject);
                 }
             }
         }
@@ -869,12 +869,12 @@ namespace ObroVik.MSO
                                         {
                                             if (curProp != null)
                                             {
-                                                Marshal.ReleaseComObject(curProp);
+                                                Globals.ReleaseComObject(curProp);
                                             }
 
                                             if (colObject != null)
                                             {
-                                                Marshal.ReleaseComObject(colObject);
+                                                Globals.ReleaseComObject(colObject);
                                             }
                                         }
 
@@ -906,12 +906,12 @@ namespace ObroVik.MSO
                                                     new object[] { Type.Missing, Type.Missing, Type.Missing });
                                             }
 
-                                            Marshal.ReleaseComObject(itemObject);
+                                            Globals.ReleaseComObject(itemObject);
                                         }
 
                                         if (docObject != null)
                                         {
-                                            Marshal.ReleaseComObject(docObject);
+                                            Globals.ReleaseComObject(docObject);
                                         }
 
                                         if (curObject != null)
@@ -926,7 +926,7 @@ namespace ObroVik.MSO
                                                     null);
                                             }
 
-                                            Marshal.ReleaseComObject(curObject);
+                                            Globals.ReleaseComObject(curObject);
                                         }
                                     }
                                 }
@@ -1096,12 +1096,12 @@ namespace ObroVik.MSO
                                     {
                                         if (tObject != null)
                                         {
-                                            Marshal.ReleaseComObject(tObject);
+                                            Globals.ReleaseComObject(tObject);
                                         }
 
                                         if (colObject != null)
                                         {
-                                            Marshal.ReleaseComObject(colObject);
+                                            Globals.ReleaseComObject(colObject);
                                         }
                                     }
 
@@ -1136,12 +1136,12 @@ namespace ObroVik.MSO
                                                 new object[] { Type.Missing, Type.Missing, Type.Missing });
                                         }
 
-                                        Marshal.ReleaseComObject(itemObject);
+                                        Globals.ReleaseComObject(itemObject);
                                     }
 
                                     if (docObject != null)
                                     {
-                                        Marshal.ReleaseComObject(docObject);
+                                        Globals.ReleaseComObject(docObject);
                                     }
 
                                     if (curObject != null)
@@ -1156,7 +1156,7 @@ namespace ObroVik.MSO
                                                 null);
                                         }
 
-                                        Marshal.ReleaseComObject(curObject);
+                                        Globals.ReleaseComObject(curObject);
                                     }
                                 }
                             }

@@ -267,7 +267,7 @@ namespace ObroVik.MSO
                 {
                     disposed = true;
                     if (m_oConnectionPoint != null)
-                        Marshal.ReleaseComObject(m_oConnectionPoint);
+                        Globals.ReleaseComObject(m_oConnectionPoint);
                 }
                 // Reached on every path, so the finalizer no longer runs after an explicit
                 // Dispose.
@@ -335,7 +335,7 @@ namespace ObroVik.MSO
                         if ((m_Cookie != 0) && (m_oConnectionPoint != null))
                         {
                             m_oConnectionPoint.Unadvise(m_Cookie);
-                            Marshal.ReleaseComObject(m_oConnectionPoint);
+                            Globals.ReleaseComObject(m_oConnectionPoint);
                         }
                     }
                     catch { }
@@ -400,7 +400,7 @@ namespace ObroVik.MSO
             {
                 if (null != this.events)
                     this.events.DoPresentationOpen(Pres);
-                Marshal.ReleaseComObject(Pres);
+                Globals.ReleaseComObject(Pres);
                 return 0;
             }
 
@@ -591,7 +591,7 @@ namespace ObroVik.MSO
                 {
                     disposed = true;
                     if (m_oConnectionPoint != null)
-                        Marshal.ReleaseComObject(m_oConnectionPoint);
+                        Globals.ReleaseComObject(m_oConnectionPoint);
                 }
                 GC.SuppressFinalize(this);
             } //Dispose
@@ -641,7 +641,7 @@ namespace ObroVik.MSO
                         if ((m_Cookie != 0) && (m_oConnectionPoint != null))
                         {
                             m_oConnectionPoint.Unadvise(m_Cookie);
-                            Marshal.ReleaseComObject(m_oConnectionPoint);
+                            Globals.ReleaseComObject(m_oConnectionPoint);
                         }
                     }
                     catch { }

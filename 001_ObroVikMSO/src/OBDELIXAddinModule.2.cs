@@ -653,7 +653,7 @@ namespace ObroVik.MSO
         // The previous command bars object is released before it is replaced; a value that is not
         // _ICommandBars is stored as null.
         if (this.icmdBars != null)
-          Marshal.ReleaseComObject(this.icmdBars);
+          Globals.ReleaseComObject(this.icmdBars);
         this.icmdBars = value as _ICommandBars;
       }
     }

@@ -124,7 +124,7 @@ namespace ObroVik.MSO
 											{
 												theTemplate.GetType().InvokeMember("Saved",
 													BindingFlags.SetProperty, null, theTemplate, new object[] { true });
-												Marshal.ReleaseComObject(theTemplate);
+												Globals.ReleaseComObject(theTemplate);
 											}
 										}catch{}
 									}
@@ -568,7 +568,7 @@ namespace ObroVik.MSO
 													finally
 													{
 														if(curFolder != null)
-															Marshal.ReleaseComObject(curFolder);
+															Globals.ReleaseComObject(curFolder);
 													}
 													if(cmdBar.Enabled && cmdBar._IsConnected && CheckOlExplorerItemTypes((cmdBar as OBDELIXOlExplorerCommandBar).ItemTypes, iFolderType))
 														CollectControls(bar.Controls);
@@ -616,7 +616,7 @@ namespace ObroVik.MSO
 												finally
 												{
 													if(item != null)
-														Marshal.ReleaseComObject(item);
+														Globals.ReleaseComObject(item);
 												}
 												if(cmdBar.Enabled && cmdBar._IsConnected && CheckOlInspectorItemTypes((cmdBar as OBDELIXOlInspectorCommandBar).ItemTypes, iItem))
 													CollectControls(cmdBar.Controls);
@@ -637,7 +637,7 @@ namespace ObroVik.MSO
 					if(activeWindowPtr != IntPtr.Zero)
 						Marshal.Release(activeWindowPtr);
 					if(activeWindow != null)
-						Marshal.ReleaseComObject(activeWindow);
+						Globals.ReleaseComObject(activeWindow);
 				}
 				#endregion
 			}else
@@ -877,7 +877,7 @@ namespace ObroVik.MSO
 							(evtByName["Microsoft Access Events"] as OBDELIXAccessAppEvents).DoCloseDatabase();
 						ClearAccessCommandBarsInterfaces();
 					}
-					Marshal.ReleaseComObject(currentProject);
+					Globals.ReleaseComObject(currentProject);
 				}
 				timerLocked = false;
 			}

@@ -124,7 +124,7 @@ namespace ObroVik.MSO
                                     // Marking the source template saved stops Word asking the user
                                     // to save it after the organizer deletion.
                                     curTemplate.GetType().InvokeMember("Saved", BindingFlags.SetProperty, null, curTemplate, new object[] { true });
-                                    Marshal.ReleaseComObject(curTemplate);
+                                    Globals.ReleaseComObject(curTemplate);
                                 }
                             }
                             catch

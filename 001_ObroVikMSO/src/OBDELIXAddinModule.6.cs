@@ -79,9 +79,9 @@ namespace ObroVik.MSO
                                         // both COM objects can be released here even when the
                                         // match fails.
                                         if (prop != null)
-                                            Marshal.ReleaseComObject(prop);
+                                            Globals.ReleaseComObject(prop);
                                         if (props != null)
-                                            Marshal.ReleaseComObject(props);
+                                            Globals.ReleaseComObject(props);
                                     }
 
                                     if (propName == string.Empty)
@@ -922,7 +922,7 @@ namespace ObroVik.MSO
                     disposed = true;
 
                     if (m_oConnectionPoint != null)
-                        Marshal.ReleaseComObject(m_oConnectionPoint);
+                        Globals.ReleaseComObject(m_oConnectionPoint);
                 }
                 GC.SuppressFinalize(this);
             }
@@ -996,7 +996,7 @@ namespace ObroVik.MSO
                         {
                             // Remove the sample as a "listener" for CommandBar events.
                             m_oConnectionPoint.Unadvise(m_Cookie);
-                            Marshal.ReleaseComObject(m_oConnectionPoint);
+                            Globals.ReleaseComObject(m_oConnectionPoint);
                         }
                 }
                 catch { /* do nothing */}
@@ -1067,10 +1067,10 @@ namespace ObroVik.MSO
                     disposed = true;
 
                     if (remindersObj != null)
-                        Marshal.ReleaseComObject(remindersObj);
+                        Globals.ReleaseComObject(remindersObj);
 
                     if (m_oConnectionPoint != null)
-                        Marshal.ReleaseComObject(m_oConnectionPoint);
+                        Globals.ReleaseComObject(m_oConnectionPoint);
                 }
                 GC.SuppressFinalize(this);
             }
@@ -1148,8 +1148,8 @@ namespace ObroVik.MSO
                             m_oConnectionPoint.Unadvise(m_Cookie);
                             // The reminders object is released only when a connection existed.
                             // Otherwise the reference is just dropped in finally.
-                            Marshal.ReleaseComObject(m_oConnectionPoint);
-                            Marshal.ReleaseComObject(remindersObj);
+                            Globals.ReleaseComObject(m_oConnectionPoint);
+                            Globals.ReleaseComObject(remindersObj);
                         }
                 }
                 catch { /* do nothing */}
@@ -1275,7 +1275,7 @@ namespace ObroVik.MSO
                     remindersCollection.Dispose();
 
                     if (m_oConnectionPoint != null)
-                        Marshal.ReleaseComObject(m_oConnectionPoint);
+                        Globals.ReleaseComObject(m_oConnectionPoint);
                 }
                 GC.SuppressFinalize(this);
             }

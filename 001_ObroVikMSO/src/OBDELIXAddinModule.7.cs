@@ -60,7 +60,7 @@ namespace ObroVik.MSO {
             // release throws, so ConnectTo can run again.
             if (m_Cookie != 0 && m_oConnectionPoint != null) {
               m_oConnectionPoint.Unadvise(m_Cookie);
-              Marshal.ReleaseComObject(m_oConnectionPoint);
+              Globals.ReleaseComObject(m_oConnectionPoint);
             }
           }
           catch { }
@@ -87,7 +87,7 @@ namespace ObroVik.MSO {
               if (explorer != null) {
                 // The explorer is released at once, because it only tests whether an explorer
                 // window exists.
-                Marshal.ReleaseComObject(explorer);
+                Globals.ReleaseComObject(explorer);
                 itemType = Convert.ToInt32(item.GetType().InvokeMember(
                   "Class",BindingFlags.GetProperty,	
                   null,	item,	null));
@@ -101,7 +101,7 @@ namespace ObroVik.MSO {
             }
             catch {}
             finally {
-              if (oInspector != null) Marshal.ReleaseComObject(oInspector);
+              if (oInspector != null) Globals.ReleaseComObject(oInspector);
             }
             // The save sits outside the inner try, so its exceptions still propagate, but only
             // after the finally below releases commandBars and the item.
@@ -110,7 +110,7 @@ namespace ObroVik.MSO {
           }
         }
         finally {
-          if (commandBars != null) Marshal.ReleaseComObject(commandBars);
+          if (commandBars != null) Globals.ReleaseComObject(commandBars);
           // The item is released on every path, including when a handler cancels or throws.
           // Handlers must not keep the item after ItemSend returns.
           Globals.ReleaseComObject(item);
@@ -479,9 +479,9 @@ namespace ObroVik.MSO {
         if (!disposed) {
           disposed = true;
           if (explorersObj != null)
-            Marshal.ReleaseComObject(explorersObj);
+            Globals.ReleaseComObject(explorersObj);
           if (m_oConnectionPoint != null)
-            Marshal.ReleaseComObject(m_oConnectionPoint);
+            Globals.ReleaseComObject(m_oConnectionPoint);
         }
         GC.SuppressFinalize(this);
       }
@@ -526,8 +526,8 @@ namespace ObroVik.MSO {
                 explorer.Dispose();
               }
               m_oConnectionPoint.Unadvise(m_Cookie);
-              Marshal.ReleaseComObject(m_oConnectionPoint);
-              Marshal.ReleaseComObject(explorersObj);
+              Globals.ReleaseComObject(m_oConnectionPoint);
+              Globals.ReleaseComObject(explorersObj);
             }
           }
           catch { }
@@ -622,9 +622,9 @@ namespace ObroVik.MSO {
           disposed = true;
           commandBarsUpdate.Dispose();
           if (explorerObj != null)
-            Marshal.ReleaseComObject(explorerObj);
+            Globals.ReleaseComObject(explorerObj);
           if (m_oConnectionPoint != null)
-            Marshal.ReleaseComObject(m_oConnectionPoint);
+            Globals.ReleaseComObject(m_oConnectionPoint);
         }
         GC.SuppressFinalize(this);
       }
@@ -653,7 +653,7 @@ namespace ObroVik.MSO {
                   }
                   finally {
                     // The CommandBars object is released here whether or not ConnectTo succeeded.
-                    if (commandBars != null) Marshal.ReleaseComObject(commandBars);
+                    if (commandBars != null) Globals.ReleaseComObject(commandBars);
                   }
                   // firstStart is set only after both the explorer Advise and the CommandBars
                   // lookup succeed.
@@ -676,8 +676,8 @@ namespace ObroVik.MSO {
           try {
             if (m_Cookie != 0 && m_oConnectionPoint != null) {
               m_oConnectionPoint.Unadvise(m_Cookie);
-              Marshal.ReleaseComObject(m_oConnectionPoint);
-              Marshal.ReleaseComObject(explorerObj);
+              Globals.ReleaseComObject(m_oConnectionPoint);
+              Globals.ReleaseComObject(explorerObj);
             }
           }
           catch { }
@@ -782,8 +782,8 @@ namespace ObroVik.MSO {
           }
           catch {}
           finally {
-            if (curCurrentFolder != null) Marshal.ReleaseComObject(curCurrentFolder);
-            if (explorer != null) Marshal.ReleaseComObject(explorer);
+            if (curCurrentFolder != null) Globals.ReleaseComObject(curCurrentFolder);
+            if (explorer != null) Globals.ReleaseComObject(explorer);
           }
 
           foreach (IComponent cmdBar in module.GetCommandBarList().GetValueList())

@@ -230,9 +230,9 @@ namespace ObroVik.MSO
                     this.disposed = true;
                     
                     if (inspectorsObj != null)
-                        Marshal.ReleaseComObject(inspectorsObj);
+                        Globals.ReleaseComObject(inspectorsObj);
                     if (m_oConnectionPoint != null)
-                        Marshal.ReleaseComObject(m_oConnectionPoint);
+                        Globals.ReleaseComObject(m_oConnectionPoint);
                 }
                 GC.SuppressFinalize(this);
             }
@@ -302,8 +302,8 @@ namespace ObroVik.MSO
                                 inspector.Dispose();
                             }
                             m_oConnectionPoint.Unadvise(m_Cookie);
-                            Marshal.ReleaseComObject(m_oConnectionPoint);
-                            Marshal.ReleaseComObject(inspectorsObj);
+                            Globals.ReleaseComObject(m_oConnectionPoint);
+                            Globals.ReleaseComObject(inspectorsObj);
                         }
                     }
                     catch
@@ -344,7 +344,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (oItem != null)
-                            Marshal.ReleaseComObject(oItem);
+                            Globals.ReleaseComObject(oItem);
                     }
                     // -1 means the item class could not be read. The early return still reaches
                     // the finally block, which raises the event with an empty folder name.
@@ -381,7 +381,7 @@ namespace ObroVik.MSO
                     if (oShell == null)
                         return;
 
-                    Marshal.ReleaseComObject(oShell);
+                    Globals.ReleaseComObject(oShell);
 
                     OlInspectorEvents_BaseLogic sinkInspectorHelper;
                     // A match at index 0 is a prefix test on HostVersion. Any other version gets
@@ -502,9 +502,9 @@ namespace ObroVik.MSO
                     installedCommandBars.Clear();
 
                     if (inspectorObj != null)
-                        Marshal.ReleaseComObject(inspectorObj);
+                        Globals.ReleaseComObject(inspectorObj);
                     if (m_oConnectionPoint != null)
-                        Marshal.ReleaseComObject(m_oConnectionPoint);
+                        Globals.ReleaseComObject(m_oConnectionPoint);
                 }
                 GC.SuppressFinalize(this);
             }
@@ -568,7 +568,7 @@ namespace ObroVik.MSO
                                 finally
                                 {
                                     if (oExplorer != null)
-                                        Marshal.ReleaseComObject(oExplorer);
+                                        Globals.ReleaseComObject(oExplorer);
                                 }
                             }
                             oConnectionPointContainer = null;
@@ -596,8 +596,8 @@ namespace ObroVik.MSO
                         if (m_Cookie != 0 && m_oConnectionPoint != null)
                         {
                             m_oConnectionPoint.Unadvise(m_Cookie);
-                            Marshal.ReleaseComObject(m_oConnectionPoint);
-                            Marshal.ReleaseComObject(inspectorObj);
+                            Globals.ReleaseComObject(m_oConnectionPoint);
+                            Globals.ReleaseComObject(inspectorObj);
                         }
                     }
                     catch
@@ -794,7 +794,7 @@ namespace ObroVik.MSO
                 } catch { }
                 finally {
                     if (oShell != null)
-                        Marshal.ReleaseComObject(oShell);
+                        Globals.ReleaseComObject(oShell);
                 }
 
                 // A helper already taken off the list, for example after the Inspectors sink
@@ -954,9 +954,9 @@ namespace ObroVik.MSO
                     this.disposed = true;
                     
                     if (_namespace != null)
-                        Marshal.ReleaseComObject(_namespace);
+                        Globals.ReleaseComObject(_namespace);
                     if (m_oConnectionPoint != null)
-                        Marshal.ReleaseComObject(m_oConnectionPoint);
+                        Globals.ReleaseComObject(m_oConnectionPoint);
                 }
                 GC.SuppressFinalize(this);
             }
@@ -1014,8 +1014,8 @@ namespace ObroVik.MSO
                         if (m_Cookie != 0 && m_oConnectionPoint != null)
                         {
                             m_oConnectionPoint.Unadvise(m_Cookie);
-                            Marshal.ReleaseComObject(m_oConnectionPoint);
-                            Marshal.ReleaseComObject(_namespace);
+                            Globals.ReleaseComObject(m_oConnectionPoint);
+                            Globals.ReleaseComObject(_namespace);
                         }
                     }
                     catch

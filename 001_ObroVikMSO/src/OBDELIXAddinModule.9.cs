@@ -73,7 +73,7 @@ namespace ObroVik.MSO
 				{
 					this.disposed = true;
 					if (this.m_oConnectionPoint != null)
-						Marshal.ReleaseComObject(this.m_oConnectionPoint);
+						Globals.ReleaseComObject(this.m_oConnectionPoint);
 				}
 				GC.SuppressFinalize(this);
 			}
@@ -127,7 +127,7 @@ namespace ObroVik.MSO
 						if (this.m_Cookie != 0 && this.m_oConnectionPoint != null)
 						{
 							this.m_oConnectionPoint.Unadvise(this.m_Cookie);
-							Marshal.ReleaseComObject(this.m_oConnectionPoint);
+							Globals.ReleaseComObject(this.m_oConnectionPoint);
 						}
 					}
 					catch { }
@@ -213,7 +213,7 @@ namespace ObroVik.MSO
 				if (this.events != null)
 					this.events.DoSheetChange(sheet, range);
                 Globals.ReleaseComObject(sheet);
-                Marshal.ReleaseComObject(range);
+                Globals.ReleaseComObject(range);
             }
 
 			/// <summary>
@@ -388,7 +388,7 @@ namespace ObroVik.MSO
 							Selection = Convert.ToString(windowObj.GetType().InvokeMember("Name", BindingFlags.GetProperty, null, windowObj, null));
 							// Only the sheet name is needed, so the active sheet object is
 							// released right away.
-							Marshal.ReleaseComObject(windowObj);
+							Globals.ReleaseComObject(windowObj);
 						}
 						IDocumentProperties customProperties;
 						foreach (OBDELIXAddinAdditionalModuleItem obdelixItem in this.owner.Modules)
@@ -418,9 +418,9 @@ namespace ObroVik.MSO
 									finally
 									{
 										if (customProperty != null)
-											Marshal.ReleaseComObject(customProperty);
+											Globals.ReleaseComObject(customProperty);
 										if (customProperties != null)
-											Marshal.ReleaseComObject(customProperties);
+											Globals.ReleaseComObject(customProperties);
 									}
 									// A failed lookup leaves PropName empty, so this module is
 									// skipped and the next module retries the lookup with its own
@@ -474,7 +474,7 @@ namespace ObroVik.MSO
 				{
 					// The Worksheets collection fetched above is released here on every path.
 					if (workbooksObj != null)
-						Marshal.ReleaseComObject(workbooksObj);
+						Globals.ReleaseComObject(workbooksObj);
 
 					// Runs in the finally block, so the chosen module's sheet activation fires
 					// even if an exception escaped above. On the normal path it fires after the
@@ -636,7 +636,7 @@ namespace ObroVik.MSO
 				{
 					this.disposed = true;
 					if (this.m_oConnectionPoint != null)
-						Marshal.ReleaseComObject(this.m_oConnectionPoint);
+						Globals.ReleaseComObject(this.m_oConnectionPoint);
 				}
 				GC.SuppressFinalize(this);
 			}
@@ -687,7 +687,7 @@ namespace ObroVik.MSO
 						if (this.m_Cookie != 0 && this.m_oConnectionPoint != null)
 						{
 							this.m_oConnectionPoint.Unadvise(this.m_Cookie);
-							Marshal.ReleaseComObject(this.m_oConnectionPoint);
+							Globals.ReleaseComObject(this.m_oConnectionPoint);
 						}
 					}
 					catch { }

@@ -56,7 +56,7 @@ namespace ObroVik.MSO
                     {
                         // The item obtained by InvokeMember is released as soon as its class
                         // string has been copied out. The loop below uses only the string.
-                        if (currentItem != null) Marshal.ReleaseComObject(currentItem);
+                        if (currentItem != null) Globals.ReleaseComObject(currentItem);
                     }
 
                     // Several entries can share one IdMso and differ only in the Ribbons flags.
@@ -213,7 +213,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
 
@@ -226,7 +226,7 @@ namespace ObroVik.MSO
                 // from it below are valid only while DoAction runs, and handlers must not keep the
                 // control for later use.
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
 			}
             return string.Empty;
 		}
@@ -254,7 +254,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
 
@@ -264,7 +264,7 @@ namespace ObroVik.MSO
             finally
             {
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
             }
 
 			return string.Empty;
@@ -292,7 +292,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
 				if (ib != null)
@@ -301,7 +301,7 @@ namespace ObroVik.MSO
 			finally
 			{
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
 			}
 			// With no matching component, the control is reported visible. getEnabled uses the
 			// same default of true, and getPressed uses false.
@@ -330,7 +330,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
 				if (ib != null)
@@ -339,7 +339,7 @@ namespace ObroVik.MSO
 			finally
 			{
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
 			}
 			return true;
 		}
@@ -366,7 +366,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
 				if (ib != null)
@@ -375,7 +375,7 @@ namespace ObroVik.MSO
 			finally
 			{
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
 			}
 			return false;
 		}
@@ -402,7 +402,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
 
@@ -454,7 +454,7 @@ namespace ObroVik.MSO
 			finally
 			{
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
 			}
 			return null;
 		}
@@ -481,7 +481,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
 
@@ -491,7 +491,7 @@ namespace ObroVik.MSO
 			finally
 			{
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
 			}
 			return string.Empty;
 		}
@@ -518,7 +518,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
 
@@ -528,7 +528,7 @@ namespace ObroVik.MSO
 			finally
 			{
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
 			}
 			return string.Empty;
 		}
@@ -555,7 +555,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
 
@@ -568,7 +568,7 @@ namespace ObroVik.MSO
 			finally
 			{
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
 			}
 		}
 
@@ -595,7 +595,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
 
@@ -612,7 +612,7 @@ namespace ObroVik.MSO
 			finally
 			{
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
 			}
         }
 
@@ -635,7 +635,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
 
@@ -650,7 +650,7 @@ namespace ObroVik.MSO
 			finally
 			{
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
 			}
         }
 
@@ -673,7 +673,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
 
@@ -689,7 +689,7 @@ namespace ObroVik.MSO
 			finally
 			{
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
 			}
         }
 		
@@ -712,7 +712,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
 
@@ -726,7 +726,7 @@ namespace ObroVik.MSO
 			finally
 			{
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
 			}
         }
 
@@ -749,7 +749,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
 
@@ -763,7 +763,7 @@ namespace ObroVik.MSO
 			finally
 			{
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
 			}
         }
 
@@ -788,7 +788,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
 				if (ib != null) res = ib.ShowCaption;
@@ -797,7 +797,7 @@ namespace ObroVik.MSO
             finally
             {
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
             }
         }
 
@@ -822,7 +822,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
                 if (ib != null)
@@ -831,7 +831,7 @@ namespace ObroVik.MSO
             finally
             {
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
             }
 
             return res;
@@ -857,7 +857,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
 
@@ -866,7 +866,7 @@ namespace ObroVik.MSO
             finally
             {
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
             }
               
             return res;
@@ -892,7 +892,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
 
@@ -901,7 +901,7 @@ namespace ObroVik.MSO
             finally
             {
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
             }
 
             return res;
@@ -926,7 +926,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
 
@@ -937,7 +937,7 @@ namespace ObroVik.MSO
             finally
             {
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
             }
 
 			return 0;
@@ -962,7 +962,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
 				// The index comes from the host and is used unchecked. It must lie in 0 to
@@ -972,7 +972,7 @@ namespace ObroVik.MSO
             finally
             {
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
             }
 
 			return string.Empty ;
@@ -997,7 +997,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
 
@@ -1040,7 +1040,7 @@ namespace ObroVik.MSO
             finally
             {
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
             }
             return null;
         }
@@ -1064,7 +1064,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
 
@@ -1073,7 +1073,7 @@ namespace ObroVik.MSO
             finally
             {
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
             }
 
 			return string.Empty;
@@ -1098,7 +1098,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
 
@@ -1107,7 +1107,7 @@ namespace ObroVik.MSO
             finally
             {
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
             }
 
 			return string.Empty;
@@ -1132,7 +1132,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
 
@@ -1141,7 +1141,7 @@ namespace ObroVik.MSO
             finally
             {
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
             }
 
 			return string.Empty;
@@ -1166,7 +1166,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
 
@@ -1176,7 +1176,7 @@ namespace ObroVik.MSO
             finally
             {
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
             }
 			return string.Empty;
 		}
@@ -1199,7 +1199,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
                 
@@ -1209,7 +1209,7 @@ namespace ObroVik.MSO
             finally
             {
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
             }
             // -1 is returned when no component is found.
             return -1;
@@ -1234,7 +1234,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
 
@@ -1245,7 +1245,7 @@ namespace ObroVik.MSO
             finally
             {
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
             }
             return string.Empty;
         }
@@ -1269,7 +1269,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
 				if (ib != null)
@@ -1279,7 +1279,7 @@ namespace ObroVik.MSO
             finally
             {
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
             }
             // -1 is returned when no component is found; getItemWidth_Callback uses the same
             // default.
@@ -1305,7 +1305,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
 
@@ -1316,7 +1316,7 @@ namespace ObroVik.MSO
             finally
             {
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
             }
             return -1;
         }
@@ -1341,7 +1341,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
                if (ib != null) 
@@ -1356,7 +1356,7 @@ namespace ObroVik.MSO
             finally
             {
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
             }
 
             return res;
@@ -1381,7 +1381,7 @@ namespace ObroVik.MSO
                     finally
                     {
                         if (ctx != null)
-                            Marshal.ReleaseComObject(ctx);
+                            Globals.ReleaseComObject(ctx);
                     }
                 }
 				if (ib != null) res = ib.Title;
@@ -1389,7 +1389,7 @@ namespace ObroVik.MSO
             finally
             {
                 if (control != null)
-                    Marshal.ReleaseComObject(control);
+                    Globals.ReleaseComObject(control);
             }
             return res;
         }

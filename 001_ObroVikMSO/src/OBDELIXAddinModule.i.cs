@@ -49,7 +49,7 @@ public partial class OBDELIXAddinModule : Component, Extensibility.IDTExtensibil
 								Marshal.Release(iWindow);
 							}
 							if (oPane != null) {
-								Marshal.ReleaseComObject(oPane);
+								Globals.ReleaseComObject(oPane);
 							}
 						}
 					}
@@ -64,7 +64,7 @@ public partial class OBDELIXAddinModule : Component, Extensibility.IDTExtensibil
 		}
 		finally {
 			if (wins != null) {
-				Marshal.ReleaseComObject(wins);
+				Globals.ReleaseComObject(wins);
 			}
 		}
 	}
@@ -149,7 +149,7 @@ public partial class OBDELIXAddinModule : Component, Extensibility.IDTExtensibil
 			if (wnd != null) {
 				// Releases the explorer obtained above. In the Word and PowerPoint paths wnd stays
 				// null.
-				Marshal.ReleaseComObject(wnd);
+				Globals.ReleaseComObject(wnd);
 			}
 		}
 	}
@@ -183,7 +183,7 @@ public partial class OBDELIXAddinModule : Component, Extensibility.IDTExtensibil
 			// The item is released after the handler returns, so handlers must not keep a
 			// reference to it.
 			if (item != null) {
-				Marshal.ReleaseComObject(item);
+				Globals.ReleaseComObject(item);
 			}
 		}
 		return null;
@@ -199,7 +199,7 @@ public partial class OBDELIXAddinModule : Component, Extensibility.IDTExtensibil
 		finally {
 			// The form region is released after the handler runs, so handlers must not keep it.
 			if (formRegion != null) {
-				Marshal.ReleaseComObject(formRegion);
+				Globals.ReleaseComObject(formRegion);
 			}
 		}
 	}
@@ -785,7 +785,7 @@ public partial class OBDELIXAddinModule : Component, Extensibility.IDTExtensibil
 	/// </summary>
 	public void ribbonLoaded_Callback(IRibbonUI ribbon) {
 		if (this.ribbonUI != null) {
-			Marshal.ReleaseComObject(this.ribbonUI);
+			Globals.ReleaseComObject(this.ribbonUI);
 		}
 		this.ribbonUI = ribbon;
 		if (this.ak != null) {

@@ -125,11 +125,11 @@ namespace ObroVik.MSO
 						finally 
 						{
 							if (activeExplorerObj != null )
-								Marshal.ReleaseComObject(activeExplorerObj);
+								Globals.ReleaseComObject(activeExplorerObj);
 							if (inspectorsObj != null)
-								Marshal.ReleaseComObject(inspectorsObj);
+								Globals.ReleaseComObject(inspectorsObj);
 							if (explorersObj != null)
-								Marshal.ReleaseComObject(explorersObj);
+								Globals.ReleaseComObject(explorersObj);
 						}
 					}
 					else if (this.applicationType == OBDELIXOfficeHostApp.ohaInfoPath)
@@ -154,9 +154,9 @@ namespace ObroVik.MSO
 						finally
 						{
 							if (windowObj != null)
-								Marshal.ReleaseComObject(windowObj);
+								Globals.ReleaseComObject(windowObj);
 							if (countObj !=null )
-								Marshal.ReleaseComObject(countObj);
+								Globals.ReleaseComObject(countObj);
 						}
 					}
 					else
@@ -820,9 +820,9 @@ namespace ObroVik.MSO
 				finally
 				{
 					if (folderObj != null )
-						Marshal.ReleaseComObject(folderObj);
+						Globals.ReleaseComObject(folderObj);
 					if (explObj != null)
-						Marshal.ReleaseComObject(explObj);
+						Globals.ReleaseComObject(explObj);
 				}
 			}
 		}
@@ -871,16 +871,16 @@ namespace ObroVik.MSO
 						result = template;
 						break;
 					}
-					Marshal.ReleaseComObject(template);
+					Globals.ReleaseComObject(template);
 				}
-				Marshal.ReleaseComObject(wor);
+				Globals.ReleaseComObject(wor);
 			}
 			catch
 			{
 				if (template != null)
-					Marshal.ReleaseComObject(template);
+					Globals.ReleaseComObject(template);
 				if (wor != null)
-					Marshal.ReleaseComObject(wor);
+					Globals.ReleaseComObject(wor);
 			}
 			return result;
 		}

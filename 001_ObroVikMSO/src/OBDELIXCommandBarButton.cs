@@ -434,7 +434,7 @@ namespace ObroVik.MSO
 				}
 			}
 			// The event's COM reference is released on every path, whether or not it matched.
-			Marshal.ReleaseComObject(button);
+			Globals.ReleaseComObject(button);
 		}
 
 
@@ -556,7 +556,7 @@ namespace ObroVik.MSO
 				{
 					if ( obj != null ) 
 					{
-						Marshal.ReleaseComObject(obj);
+						Globals.ReleaseComObject(obj);
 					} 
 				}
 

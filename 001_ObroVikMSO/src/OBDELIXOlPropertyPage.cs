@@ -244,7 +244,7 @@ namespace ObroVik.MSO
                 {
                     try
                     {
-                        Marshal.ReleaseComObject(clientSite);
+                        Globals.ReleaseComObject(clientSite);
                     }
                     catch {}
                 }

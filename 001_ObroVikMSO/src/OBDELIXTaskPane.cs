@@ -227,7 +227,7 @@ namespace ObroVik.MSO
 					// Cleared even on failure so later pane events are not ignored for good.
 					this.lockUpdates = false;
 					if (activeWindow != null)
-						System.Runtime.InteropServices.Marshal.ReleaseComObject(activeWindow);
+						Globals.ReleaseComObject(activeWindow);
 				}
 			}
 		}
@@ -1219,7 +1219,7 @@ namespace ObroVik.MSO
 				{
 					if (pane != null)
 					{
-						System.Runtime.InteropServices.Marshal.ReleaseComObject(this.pane);
+						Globals.ReleaseComObject(this.pane);
 						this.pane = null;
 					}
 				}
@@ -1240,7 +1240,7 @@ namespace ObroVik.MSO
 					}
 					finally 
 					{
-						System.Runtime.InteropServices.Marshal.ReleaseComObject(this.pane);
+						Globals.ReleaseComObject(this.pane);
 						this.pane = null;
 					}				
 				}

@@ -66,7 +66,7 @@ namespace ObroVik.MSO
 						collection.Remove(this);
 
 					if (outlookGroup != null)
-						Marshal.ReleaseComObject(outlookGroup);
+						Globals.ReleaseComObject(outlookGroup);
 				}
 			}
 			base.Dispose(disposing);
@@ -219,7 +219,7 @@ namespace ObroVik.MSO
 			if (this.outlookGroup != null)
 			{
 				this.isConnectedGroup = false;
-				Marshal.ReleaseComObject(this.outlookGroup);
+				Globals.ReleaseComObject(this.outlookGroup);
 			}
 			// A non-null value counts as connected without any check; IsConnected verifies it on
 			// the next read.
@@ -309,7 +309,7 @@ namespace ObroVik.MSO
 											// A folder used only as a path step is released here,
 											// so the finally below skips it because oneSubFolder
 											// is null.
-											Marshal.ReleaseComObject(oneSubFolder);
+											Globals.ReleaseComObject(oneSubFolder);
 											oneSubFolder = null;
 										}
 									}
@@ -322,7 +322,7 @@ namespace ObroVik.MSO
 								// Non-matching folders are released; the matching one is kept
 								// because it is returned.
 								if (resultFolder == null && oneSubFolder != null)
-									Marshal.ReleaseComObject(oneSubFolder);
+									Globals.ReleaseComObject(oneSubFolder);
 							};
 						}
 					}; 
@@ -331,7 +331,7 @@ namespace ObroVik.MSO
 			finally
 			{
 				if (subFolders != null)
-					Marshal.ReleaseComObject(subFolders);
+					Globals.ReleaseComObject(subFolders);
 			}
 			return null;
 		}
@@ -404,7 +404,7 @@ namespace ObroVik.MSO
 											}
 											finally
 											{
-												Marshal.ReleaseComObject(oneFolder);
+												Globals.ReleaseComObject(oneFolder);
 												oneFolder = null;
 											}
 										}
@@ -415,7 +415,7 @@ namespace ObroVik.MSO
 								finally
 								{
 									if (foundFolder == null && oneFolder != null)
-										Marshal.ReleaseComObject(oneFolder);
+										Globals.ReleaseComObject(oneFolder);
 								};
 							}
 						};
@@ -428,7 +428,7 @@ namespace ObroVik.MSO
 							}
 							finally
 							{
-								Marshal.ReleaseComObject(foundFolder);
+								Globals.ReleaseComObject(foundFolder);
 							}
 						}
 						else
@@ -446,9 +446,9 @@ namespace ObroVik.MSO
 				finally
 				{
 					if (topFolders != null)
-						Marshal.ReleaseComObject(topFolders);
+						Globals.ReleaseComObject(topFolders);
 					if (mailNameSpace != null)
-						Marshal.ReleaseComObject(mailNameSpace);
+						Globals.ReleaseComObject(mailNameSpace);
 				}
 			}			
 			return result;
@@ -474,7 +474,7 @@ namespace ObroVik.MSO
 			finally
 			{
 				if (shortcuts != null)
-					Marshal.ReleaseComObject(shortcuts);
+					Globals.ReleaseComObject(shortcuts);
 			}
 		}
 		#endregion

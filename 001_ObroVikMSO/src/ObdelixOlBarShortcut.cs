@@ -63,7 +63,7 @@ namespace ObroVik.MSO
 					collection.Remove(this);
 
 				if (shortcut != null)
-					Marshal.ReleaseComObject(shortcut);
+					Globals.ReleaseComObject(shortcut);
 			}
 			base.Dispose(disposing);
 		}
@@ -214,7 +214,7 @@ namespace ObroVik.MSO
 			if (this.shortcut != null)
 			{
 				isConnectedShortcut = false;
-				Marshal.ReleaseComObject(this.shortcut);
+				Globals.ReleaseComObject(this.shortcut);
 			}
 
 			this.shortcut = shortcut;

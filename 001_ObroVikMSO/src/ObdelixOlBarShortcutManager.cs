@@ -56,7 +56,7 @@ namespace ObroVik.MSO
 				disposed = true;
 				groups.Dispose();
 				if (outlookGroups != null)
-					Marshal.ReleaseComObject(outlookGroups);
+					Globals.ReleaseComObject(outlookGroups);
 			}
 			base.Dispose(disposing);
 		}
@@ -154,16 +154,16 @@ namespace ObroVik.MSO
 						}
 						finally
 						{
-							Marshal.ReleaseComObject(pane);
+							Globals.ReleaseComObject(pane);
 							if (contents != null)
-								Marshal.ReleaseComObject(contents);
+								Globals.ReleaseComObject(contents);
 						}
 				}
 			}
 			finally
 			{
 				if (panes != null)
-					Marshal.ReleaseComObject(panes);
+					Globals.ReleaseComObject(panes);
 			}			
 			return null;
 		}
@@ -176,7 +176,7 @@ namespace ObroVik.MSO
 				// old connection.
 				if (outlookGroups != null)
 				{
-					Marshal.ReleaseComObject(outlookGroups);
+					Globals.ReleaseComObject(outlookGroups);
 					outlookGroups = null;
 				}
 				outlookGroups = GetGroups(activeExplorer);
@@ -256,14 +256,14 @@ namespace ObroVik.MSO
 					finally
 					{
 						if (shortcut != null && result == null)
-							Marshal.ReleaseComObject(shortcut);
+							Globals.ReleaseComObject(shortcut);
 					}
 				}
 			}
 			finally
 			{
 				if (shortcuts != null)
-					Marshal.ReleaseComObject(shortcuts);
+					Globals.ReleaseComObject(shortcuts);
 			}			
 			return result;
 		}
@@ -300,7 +300,7 @@ namespace ObroVik.MSO
                             {
                                 shortcut.ShortcutObj = null;
                                 if (shortcuts != null)
-                                    Marshal.ReleaseComObject(shortcuts);
+                                    Globals.ReleaseComObject(shortcuts);
                             }
                         }
                     }
@@ -335,7 +335,7 @@ namespace ObroVik.MSO
 				finally
 				{
 					if (group != null && result == null)
-						Marshal.ReleaseComObject(group);
+						Globals.ReleaseComObject(group);
 				}
 			}
 			return result;
@@ -388,7 +388,7 @@ namespace ObroVik.MSO
 					// manager disconnected.
 					if (outlookGroups != null)
 					{
-						Marshal.ReleaseComObject(outlookGroups);
+						Globals.ReleaseComObject(outlookGroups);
 						outlookGroups = null;
 					}
 				}

@@ -233,7 +233,7 @@ namespace ObroVik.MSO
 					// RemoveConnection, which callers must invoke first, or the advise stays
 					// registered.
 					if (this.m_oConnectionPoint != null)
-						Marshal.ReleaseComObject(this.m_oConnectionPoint);
+						Globals.ReleaseComObject(this.m_oConnectionPoint);
 				}
 				GC.SuppressFinalize(this);
 			}
@@ -297,7 +297,7 @@ namespace ObroVik.MSO
 						if (this.m_oConnectionPoint != null)
 						{ 
 							this.m_oConnectionPoint.Unadvise(this.m_Cookie); 
-							Marshal.ReleaseComObject(this.m_oConnectionPoint); 
+							Globals.ReleaseComObject(this.m_oConnectionPoint); 
 						}
 					} 
 					catch {} 
@@ -477,7 +477,7 @@ namespace ObroVik.MSO
 								result = false;
 								// The reference from GetActiveObject is released at once so this
 								// check does not keep the app alive.
-								System.Runtime.InteropServices.Marshal.ReleaseComObject(obj);
+								Globals.ReleaseComObject(obj);
 								System.Windows.Forms.MessageBox.Show("You have " + Consts.obdelixOfficeAppNames[Globals.IndexOfApp((OBDELIXOfficeHostApp) aidx)] + " running at the moment. Please close the application.", this.AddinName, MessageBoxButtons.OK, MessageBoxIcon.Warning);
 							}
 						}
