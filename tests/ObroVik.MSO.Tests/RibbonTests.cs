@@ -43,13 +43,13 @@ namespace ObroVik.MSO.Tests
 		{
 			OBDELIXRibbonTab tab = new OBDELIXRibbonTab();
 			Assert.Throws<ArgumentException>(() => tab.Controls.Add(new OBDELIXRibbonButton()));
-			Assert.Equal(0, tab.Controls.Count);
+			Assert.Empty(tab.Controls);
 
 			// A split button holds one menu, and nothing else.
 			OBDELIXRibbonSplitButton split = new OBDELIXRibbonSplitButton();
 			split.Controls.Add(new OBDELIXRibbonMenu());
 			Assert.Throws<ArgumentException>(() => split.Controls.Add(new OBDELIXRibbonMenu()));
-			Assert.Equal(1, split.Controls.Count);
+			Assert.Single(split.Controls);
 		}
 
 		[Fact]

@@ -25,11 +25,11 @@ namespace ObroVik.MSO.Tests
 			Assert.Equal(1, panes.IndexOf(second));
 
 			first.Dispose();
-			Assert.Equal(1, panes.Count);
+			Assert.Single(panes);
 			Assert.Null(first.Collection);
 
 			panes.Clear();
-			Assert.Equal(0, panes.Count);
+			Assert.Empty(panes);
 			Assert.Null(second.Collection);
 		}
 	}
