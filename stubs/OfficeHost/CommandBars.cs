@@ -316,7 +316,7 @@ namespace Microsoft.Office.Core
 			}
 			if (Host.Given(Parameter)) c.Parameter = Convert.ToString(Parameter);
 			Insert(c, Host.Given(Before) ? Convert.ToInt32(Before) : 0);
-			Host.Log("control added to " + parent.parent.window + " \"" + parent.Name + "\": " + c.Describe());
+			Host.Current.Added(c);
 			return c;
 		}
 

@@ -27,6 +27,18 @@ namespace OfficeHost
 		/// </summary>
 		public void Execute(string line)
 		{
+			try
+			{
+				Perform(line);
+			}
+			finally
+			{
+				ReportAdded();
+			}
+		}
+
+		private void Perform(string line)
+		{
 			ArrayList words = new ArrayList();
 			foreach (Match m in Regex.Matches(line.Trim(), "\"((?:[^\"]|\"\")*)\"|(\\S+=\"(?:[^\"]|\"\")*\")|(\\S+)"))
 				words.Add(m.Groups[1].Success ? m.Groups[1].Value.Replace("\"\"", "\"") : m.Value);

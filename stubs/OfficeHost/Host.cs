@@ -157,31 +157,29 @@ namespace OfficeHost
 			Log(Application.Name + " " + Application.Version + " started");
 			Explorer explorer = Application.Explorers.Add(Application.Session.GetDefaultFolder(OlDefaultFolders.olFolderInbox));
 			explorer.Activate();
+			Hashtable tried = new Hashtable(StringComparer.OrdinalIgnoreCase);
 			foreach (RegistryKey root in new RegistryKey[] { Registry.CurrentUser, Registry.LocalMachine })
 				using (RegistryKey list = root.OpenSubKey("Software\\Microsoft\\Office\\" + key + "\\AddIns"))
 					if (list != null)
 						foreach (string progId in list.GetSubKeyNames())
 							using (RegistryKey k = list.OpenSubKey(progId))
-								if (Convert.ToInt32(k.GetValue("LoadBehavior", 0)) == 3 && Find(progId) == null)
+								if (Convert.ToInt32(k.GetValue("LoadBehavior", 0)) == 3 && !tried.ContainsKey(progId))
+								{
+									tried[progId] = true;
 									Connect(progId, Convert.ToString(k.GetValue("Description", "")));
+								}
 			Array custom = new object[0];
 			foreach (COMAddIn addin in addins)
 				try
 				{
 					((IDTExtensibility2)addin.Object).OnStartupComplete(ref custom);
+					ReportAdded();
 					Log("add-in started: " + addin.ProgId);
 				}
 				catch (Exception e)
 				{
 					Log("add-in failed in OnStartupComplete: " + addin.ProgId + ": " + Message(e));
 				}
-		}
-
-		private COMAddIn Find(string progId)
-		{
-			foreach (COMAddIn addin in addins)
-				if (String.Compare(addin.ProgId, progId, true) == 0) return addin;
-			return null;
 		}
 
 		/// <summary>
@@ -210,12 +208,31 @@ namespace OfficeHost
 				addin.Connect = true;
 				addins.Add(addin);
 				((IDTExtensibility2)instance).OnAddInsUpdate(ref custom);
+				ReportAdded();
 				Log("add-in connected: " + progId);
 			}
 			catch (Exception e)
 			{
 				Log("add-in not loaded: " + progId + ": " + Message(e));
 			}
+		}
+
+		private readonly ArrayList added = new ArrayList();
+
+		/// <summary>
+		/// A control just added is reported once its adder has set it up (after the call or
+		/// command that added it), so that the report shows its caption and tag.
+		/// </summary>
+		internal void Added(CommandBarControl c)
+		{
+			added.Add(c);
+		}
+
+		internal void ReportAdded()
+		{
+			foreach (CommandBarControl c in added)
+				Log("control added to " + c.parent.parent.window + " \"" + (c.parent.owner != null ? c.parent.owner.Caption.Replace("&", "") : c.parent.Name) + "\": " + c.Describe());
+			added.Clear();
 		}
 
 		internal static string Message(Exception e)
