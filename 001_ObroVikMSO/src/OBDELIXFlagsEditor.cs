@@ -2,6 +2,7 @@ using System;
 using System.Collections;
 using System.ComponentModel;
 using System.Drawing.Design;
+using System.Reflection;
 using System.Windows.Forms;
 using System.Windows.Forms.Design;
 
@@ -9,7 +10,7 @@ namespace ObroVik.MSO
 {
 	/// <summary>
 	/// Drop-down check list for a flags enum property: one box per single-bit member (the first
-	/// name of each value); the checked boxes make the new value.
+	/// declared name of each value); the checked boxes make the new value.
 	/// </summary>
 	internal abstract class OBDELIXFlagsEditor : UITypeEditor
 	{
@@ -20,12 +21,12 @@ namespace ObroVik.MSO
 		protected OBDELIXFlagsEditor(Type enumType)
 		{
 			this.enumType = enumType;
-			foreach (string name in Enum.GetNames(enumType))
+			foreach (FieldInfo field in enumType.GetFields(BindingFlags.Public | BindingFlags.Static))
 			{
-				long value = Convert.ToInt64(Enum.Parse(enumType, name));
+				long value = Convert.ToInt64(field.GetValue(null));
 				if (value != 0 && (value & (value - 1)) == 0 && !this.values.Contains(value))
 				{
-					this.names.Add(name);
+					this.names.Add(field.Name);
 					this.values.Add(value);
 				}
 			}
