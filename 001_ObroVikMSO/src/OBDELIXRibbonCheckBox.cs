@@ -362,8 +362,8 @@ namespace ObroVik.MSO
 				res["insertBeforeMso"] = owner.InsertBeforeIdMso;
 			else if(owner.InsertBeforeId != string.Empty) 
 				res["insertBeforeQ"] = owner.InsertBeforeId;
-			// Always added, even on the early return path above, so visibility is resolved at
-			// runtime for both built-in and custom check boxes.
+			// Added for every check box that gets past the early return above, so visibility is
+			// resolved at runtime for both built-in and custom check boxes.
 			res["getVisible"] = "getVisible_Callback";
 			return res;
 		}
