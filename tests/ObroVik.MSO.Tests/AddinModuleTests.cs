@@ -26,6 +26,7 @@ namespace ObroVik.MSO.Tests
 		private Container components = new Container();
 		public OBDELIXCommandBar Bar;
 		public OBDELIXCommandBarButton Button;
+		public OBDELIXOlInspectorCommandBar MailBar;
 
 		public TestAddin()
 		{
@@ -39,6 +40,13 @@ namespace ObroVik.MSO.Tests
 			Button.ControlTag = "OBROVIK_TEST_HELLO";
 			Button.Temporary = true;
 			Bar.Controls.Add(Button);
+			MailBar = new OBDELIXOlInspectorCommandBar(components);
+			MailBar.CommandBarName = "ObroVik Mail";
+			MailBar.Temporary = true;
+			OBDELIXCommandBarButton mailButton = new OBDELIXCommandBarButton(components);
+			mailButton.Caption = "Check Mail";
+			mailButton.Temporary = true;
+			MailBar.Controls.Add(mailButton);
 			Button.Click += delegate(object sender)
 			{
 				if (ThrowOnClick) throw new InvalidOperationException("hello failed");
@@ -99,7 +107,12 @@ namespace ObroVik.MSO.Tests
 
 		private CommandBar FindBar(string name)
 		{
-			foreach (CommandBar bar in host.Application.ActiveExplorer().CommandBars)
+			return FindBar(host.Application.ActiveExplorer().CommandBars, name);
+		}
+
+		private static CommandBar FindBar(CommandBars bars, string name)
+		{
+			foreach (CommandBar bar in bars)
 				if (bar.Name == name) return bar;
 			return null;
 		}
@@ -129,6 +142,18 @@ namespace ObroVik.MSO.Tests
 			Assert.NotNull(control);
 			Assert.Equal("Say Hello", ((CommandBarControl)control).Caption);
 			Assert.True(TestAddin.Last.Button.IsConnected);
+			host.Quit();
+		}
+
+		[Fact]
+		public void ANewInspectorGetsTheInspectorBar()
+		{
+			host.Start();
+			Assert.Null(FindBar("ObroVik Mail"));
+			host.Execute("new");
+			CommandBar bar = FindBar(host.Application.ActiveInspector().CommandBars, "ObroVik Mail");
+			Assert.NotNull(bar);
+			Assert.Equal(1, bar.Controls.Count);
 			host.Quit();
 		}
 
