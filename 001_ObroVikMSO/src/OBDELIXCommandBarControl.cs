@@ -395,7 +395,7 @@ namespace ObroVik.MSO
 		/// Pushes the stored properties to the host control when it is new to the add-in (no record
 		/// under regKey\Controls), when the control is temporary or when forceUpdate is set; a
 		/// control the host kept from an earlier session keeps what the user made of it. A
-		/// permanent control is then recorded with its bar's name, so that a later start finds it
+		/// permanent control is then recorded with its Id and its bar's name, so that a later start finds it
 		/// (and the module's debris scan removes it once no component claims it). Returns whether
 		/// the properties were pushed.
 		/// </summary>
@@ -428,8 +428,12 @@ namespace ObroVik.MSO
 			}
 			if (permanent && regKey != String.Empty)
 				using (OBDELIXRegistry key = OBDELIXRegistry.CurrentUser.CreateKey(regKey + "\\Controls\\" + controlTag))
-					if (key.CurrentKey != null && bar != null)
-						key.CurrentKey.SetValue("CommandBarName", bar.CommandBarName);
+					if (key.CurrentKey != null)
+					{
+						key.CurrentKey.SetValue("Id", id);
+						if (bar != null)
+							key.CurrentKey.SetValue("CommandBarName", bar.CommandBarName);
+					}
 			return update;
 		}
 
