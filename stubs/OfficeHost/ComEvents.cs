@@ -26,9 +26,21 @@ namespace OfficeHost
 		{
 			foreach (ConnectionPoint point in points)
 				if (point.Iid == riid) { ppCP = point; return; }
+			if (Offers(riid))
+			{
+				ConnectionPoint point = new ConnectionPoint(this, riid);
+				points.Add(point);
+				ppCP = point;
+				return;
+			}
 			// CONNECT_E_NOCONNECTION, as a COM object answers for an interface it does not source
 			throw new COMException("No connection point for " + riid.ToString("B"), unchecked((int)0x80040200));
 		}
+
+		/// <summary>
+		/// Whether a connection point is made on demand for an IID not given at construction.
+		/// </summary>
+		protected virtual bool Offers(Guid iid) { return false; }
 
 		public void EnumConnectionPoints(out UCOMIEnumConnectionPoints ppEnum)
 		{
@@ -107,6 +119,14 @@ namespace OfficeHost
 					method = sink.GetType().GetMethod(name);
 				if (method == null || method.GetParameters().Length != args.Length)
 					continue;
+				ParameterInfo[] parameters = method.GetParameters();
+				for (int i = 0; i < args.Length; i++)
+				{
+					// a value typed in a command (event Name true 3) takes the parameter's type
+					Type type = parameters[i].ParameterType.IsByRef ? parameters[i].ParameterType.GetElementType() : parameters[i].ParameterType;
+					if (args[i] is string && type != typeof(string) && type != typeof(object))
+						args[i] = type.IsEnum ? Enum.Parse(type, (string)args[i], true) : Convert.ChangeType(args[i], type);
+				}
 				try
 				{
 					method.Invoke(sink, args);

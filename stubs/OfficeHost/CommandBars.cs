@@ -66,6 +66,26 @@ namespace Microsoft.Office.Core
 			return bars;
 		}
 
+		/// <summary>
+		/// The built-in bars of another Office application: its menu bar and two toolbars.
+		/// </summary>
+		internal static CommandBars ForApplication(string app)
+		{
+			CommandBars bars = new CommandBars(app);
+			CommandBar menu = bars.BuiltIn("Menu Bar", 6);
+			bars.Menu(menu, "File", "New...", "Open...", "Close", "Save", "Save As...", "Print...", "Exit");
+			bars.Menu(menu, "Edit", "Undo", "Cut", "Copy", "Paste", "Find...");
+			bars.Menu(menu, "View", "Normal", "Toolbars", "Zoom...");
+			bars.Menu(menu, "Insert", "Picture", "Object...");
+			bars.Menu(menu, "Format", "Font...", "Style...");
+			bars.Menu(menu, "Tools", "Spelling...", "Macro", "COM Add-Ins...", "Customize...", "Options...");
+			bars.Menu(menu, "Help", "Microsoft Office Help");
+			bars.Buttons(bars.BuiltIn("Standard", 1), "New", "Open", "Save", "Print", "Cut", "Copy", "Paste", "Undo");
+			bars.Buttons(bars.BuiltIn("Formatting", 1), "Font", "Font Size", "Bold", "Italic", "Underline");
+			Host.Current.layouts.Apply(bars);
+			return bars;
+		}
+
 		private CommandBar BuiltIn(string name, int position)
 		{
 			CommandBar bar = new CommandBar(this, name, position, false, true);

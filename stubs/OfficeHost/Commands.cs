@@ -8,7 +8,7 @@
 //   delete   move <folder>   explorer [folder]   activate explorer|inspector [n]
 //   bars [all]   rightclick   click <caption or Bar>Popup>Caption>
 //   forms   press <button text>   type <control> <text>   check <control>   closeform
-//   echo <text>   wait <ms> (script only)   quit
+//   event <name> [args...] (an application event)   echo <text>   wait <ms> (script only)   quit
 using System;
 using System.Collections;
 using System.Reflection;
@@ -59,10 +59,15 @@ namespace OfficeHost
 				else plain.Add(words[i]);
 			}
 			string arg = plain.Count > 0 ? String.Join(" ", (string[])plain.ToArray(typeof(string))) : "";
-			NameSpace ns = Application.Session;
-			Explorer explorer = Application.ActiveExplorer();
+			if (Application == null && Array.IndexOf(new string[] { "echo", "bars", "click", "event", "forms", "press", "type", "check", "closeform", "quit" }, command) < 0)
+				throw new InvalidOperationException(command + " is an Outlook command");
+			NameSpace ns = Application != null ? Application.Session : null;
+			Explorer explorer = Application != null ? Application.ActiveExplorer() : null;
 			switch (command)
 			{
+				case "event":
+					HostApplication.Fire((string)plain[0], plain.GetRange(1, plain.Count - 1).ToArray());
+					break;
 				case "echo":
 					Log(arg);
 					break;
@@ -309,6 +314,7 @@ namespace OfficeHost
 
 		private CommandBars ActiveBars()
 		{
+			if (Application == null) return ((OfficeApplication)HostApplication).CommandBars;
 			Explorer e = Application.activeWindow as Explorer;
 			if (e != null) return e.CommandBars;
 			Inspector i = Application.activeWindow as Inspector;

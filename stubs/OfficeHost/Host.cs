@@ -39,7 +39,15 @@ namespace OfficeHost
 			return o != null && !(o is Missing) && !(o is DBNull);
 		}
 
-		private readonly string key;
+		/// <summary>
+		/// The applications the framework serves: the key that names them in the registry, and
+		/// their ProgID (as in the framework's Consts).
+		/// </summary>
+		private static readonly string[] keys = { "Excel", "Word", "Outlook", "PowerPoint", "Access", "MS Project", "FrontPage", "MapPoint", "Visio", "Publisher", "InfoPath" };
+		private static readonly string[] progIDs = { "Excel.Application", "Word.Application", "Outlook.Application", "PowerPoint.Application", "Access.Application",
+			"MSProject.Application", "FrontPage.Application", "MapPoint.Application", "Visio.Application", "Publisher.Application", "InfoPath.Application" };
+
+		private readonly string key, progID, name, version;
 		private readonly ArrayList addins = new ArrayList();
 		internal readonly BarLayouts layouts;
 		private bool quitting;
@@ -50,20 +58,36 @@ namespace OfficeHost
 		/// </summary>
 		public event EventHandler Quitted;
 
+		/// <summary>
+		/// Outlook's application object (null when the host presents another application).
+		/// </summary>
 		public Application Application { get; private set; }
 
 		/// <summary>
-		/// A host that presents itself under the name and version given (Outlook, "11.0").
+		/// The application object that the add-ins get: Outlook's, or another application's.
+		/// </summary>
+		public EventSource HostApplication { get; private set; }
+
+		/// <summary>
+		/// A host that presents itself under the name and version given (Outlook, "11.0"; or
+		/// Word, Excel ... "Microsoft Word" and the like).
 		/// </summary>
 		public Host(string name, string version)
 		{
 			Current = this;
-			key = name.Replace("Microsoft ", "").Replace("Office ", "").Trim();
-			Application = new Application(name, version);
-			layouts = new BarLayouts(key);
+			this.name = name;
+			this.version = version;
+			int i = Array.FindIndex(keys, k => name.IndexOf(k, StringComparison.OrdinalIgnoreCase) >= 0 || name.IndexOf(k.Replace("MS ", ""), StringComparison.OrdinalIgnoreCase) >= 0);
+			if (i < 0)
+				throw new ArgumentException("not an Office application the framework serves: " + name);
+			key = keys[i];
+			progID = progIDs[i];
+			layouts = new BarLayouts(key.Replace(" ", ""));
+			if (key == "Outlook")
+				HostApplication = Application = new Application(name, version);
+			else
+				HostApplication = new OfficeApplication(name, version);
 		}
-
-		private string ProgID { get { return key + ".Application"; } }
 
 		/// <summary>
 		/// Registers the host the way its setup does: its ProgID with the current version and its
@@ -71,13 +95,13 @@ namespace OfficeHost
 		/// </summary>
 		public void Install()
 		{
-			string clsid = key == "Outlook" ? "{0006F03A-0000-0000-C000-000000000046}" : new Guid(MD5.Create().ComputeHash(Encoding.UTF8.GetBytes(ProgID))).ToString("B").ToUpperInvariant();
-			string major = Application.Version.Split('.')[0];
-			using (RegistryKey k = Registry.ClassesRoot.CreateSubKey(ProgID))
+			string clsid = key == "Outlook" ? "{0006F03A-0000-0000-C000-000000000046}" : new Guid(MD5.Create().ComputeHash(Encoding.UTF8.GetBytes(progID))).ToString("B").ToUpperInvariant();
+			string major = version.Split('.')[0];
+			using (RegistryKey k = Registry.ClassesRoot.CreateSubKey(progID))
 			{
-				k.SetValue("", Application.Name);
+				k.SetValue("", name);
 				using (RegistryKey c = k.CreateSubKey("CLSID")) c.SetValue("", clsid);
-				using (RegistryKey c = k.CreateSubKey("CurVer")) c.SetValue("", ProgID + "." + major);
+				using (RegistryKey c = k.CreateSubKey("CurVer")) c.SetValue("", progID + "." + major);
 			}
 			using (RegistryKey k = Registry.ClassesRoot.CreateSubKey("CLSID\\" + clsid + "\\LocalServer32"))
 				k.SetValue("", Assembly.GetExecutingAssembly().Location);
@@ -154,12 +178,13 @@ namespace OfficeHost
 		public void Start()
 		{
 			started = true;
-			Log(Application.Name + " " + Application.Version + " started");
-			Explorer explorer = Application.Explorers.Add(Application.Session.GetDefaultFolder(OlDefaultFolders.olFolderInbox));
-			explorer.Activate();
+			Log(name + " " + version + " started");
+			if (Application != null)
+				Application.Explorers.Add(Application.Session.GetDefaultFolder(OlDefaultFolders.olFolderInbox)).Activate();
+			string addIns = (key == "MapPoint" || key == "Visio" ? "Software\\Microsoft\\" : "Software\\Microsoft\\Office\\") + key + "\\AddIns";
 			Hashtable tried = new Hashtable(StringComparer.OrdinalIgnoreCase);
 			foreach (RegistryKey root in new RegistryKey[] { Registry.CurrentUser, Registry.LocalMachine })
-				using (RegistryKey list = root.OpenSubKey("Software\\Microsoft\\Office\\" + key + "\\AddIns"))
+				using (RegistryKey list = root.OpenSubKey(addIns))
 					if (list != null)
 						foreach (string progId in list.GetSubKeyNames())
 							using (RegistryKey k = list.OpenSubKey(progId))
@@ -204,7 +229,7 @@ namespace OfficeHost
 				addin.Guid = clsid;
 				addin.Object = instance;
 				Array custom = new object[0];
-				((IDTExtensibility2)instance).OnConnection(Application, ext_ConnectMode.ext_cm_Startup, addin, ref custom);
+				((IDTExtensibility2)instance).OnConnection(HostApplication, ext_ConnectMode.ext_cm_Startup, addin, ref custom);
 				addin.Connect = true;
 				addins.Add(addin);
 				((IDTExtensibility2)instance).OnAddInsUpdate(ref custom);
@@ -249,15 +274,19 @@ namespace OfficeHost
 		{
 			if (quitting) return;
 			quitting = true;
-			foreach (Inspector i in Application.Inspectors)
-				i.Close(OlInspectorClose.olDiscard);
-			foreach (Explorer e in Application.Explorers)
-				e.Close();
+			if (Application != null)
+			{
+				foreach (Inspector i in Application.Inspectors)
+					i.Close(OlInspectorClose.olDiscard);
+				foreach (Explorer e in Application.Explorers)
+					e.Close();
+			}
+			else layouts.Keep(((OfficeApplication)HostApplication).CommandBars);
 			Array custom = new object[0];
 			foreach (COMAddIn addin in addins)
 				try { ((IDTExtensibility2)addin.Object).OnBeginShutdown(ref custom); }
 				catch (Exception e) { Log("add-in failed in OnBeginShutdown: " + addin.ProgId + ": " + Message(e)); }
-			Application.Fire("Quit");
+			HostApplication.Fire("Quit");
 			foreach (COMAddIn addin in addins)
 				try
 				{
@@ -267,7 +296,7 @@ namespace OfficeHost
 				}
 				catch (Exception e) { Log("add-in failed in OnDisconnection: " + addin.ProgId + ": " + Message(e)); }
 			layouts.Save();
-			Log(Application.Name + " closed");
+			Log(name + " closed");
 			if (Quitted != null) Quitted(this, EventArgs.Empty);
 		}
 
@@ -302,6 +331,11 @@ namespace OfficeHost
 		private ArrayList AllCommandBars()
 		{
 			ArrayList all = new ArrayList();
+			if (Application == null)
+			{
+				all.Add(((OfficeApplication)HostApplication).CommandBars);
+				return all;
+			}
 			foreach (Explorer e in Application.Explorers) all.Add(e.CommandBars);
 			foreach (Inspector i in Application.Inspectors) all.Add(i.CommandBars);
 			return all;
@@ -325,6 +359,7 @@ namespace OfficeHost
 				case "Close": Execute("close"); break;
 				case "New": case "New Mail Message": Execute("new"); break;
 				case "Open":
+					if (Application == null) break;
 					Explorer e = Application.ActiveExplorer();
 					if (e != null && e.Selection.Count > 0) ((OutlookItem)e.Selection.Item(1)).Display();
 					break;

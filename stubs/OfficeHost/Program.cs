@@ -1,8 +1,7 @@
 // Office stand-in host: the start. OfficeHost [--name Outlook] [--version 11.0] [--script file]
-// [--unregister] <add-in assembly>... installs the host, registers the add-ins, starts, and runs
-// a Windows Forms message loop on its main thread while the commands (from the script or from
-// standard input) are carried out on that thread, one after the other; the end of the input
-// quits.
+// [--unregister] <add-in assembly>... installs the host, registers the add-ins and runs a Windows
+// Forms message loop on its main thread, on which the start and then the commands (from the
+// script or from standard input) are carried out one after the other; the end of the input quits.
 using System;
 using System.Collections;
 using System.IO;
@@ -40,7 +39,6 @@ namespace OfficeHost
 			ui.CreateControl();
 			IntPtr handle = ui.Handle;
 			host.Quitted += delegate { System.Windows.Forms.Application.ExitThread(); };
-			host.Start();
 			TextReader input = script != null ? new StreamReader(script) : Console.In;
 			Thread reader = new Thread(delegate() { Feed(host, ui, input); });
 			reader.IsBackground = true;
@@ -55,6 +53,9 @@ namespace OfficeHost
 		/// </summary>
 		private static void Feed(Host host, Control ui, TextReader input)
 		{
+			// the start runs on the UI thread like a command, so that a dialog it shows can be
+			// answered by the first commands
+			Run(ui, host.Start);
 			string line;
 			while ((line = input.ReadLine()) != null)
 			{
@@ -65,10 +66,10 @@ namespace OfficeHost
 					continue;
 				}
 				Log("> " + trimmed);
-				Run(host, ui, trimmed);
+				Run(ui, delegate { host.Execute(trimmed); });
 				if (trimmed == "quit") return;
 			}
-			Run(host, ui, "quit");
+			Run(ui, host.Quit);
 		}
 
 		private static void Log(string line)
@@ -76,7 +77,7 @@ namespace OfficeHost
 			if (line != "> ") Host.Log(line);
 		}
 
-		private static void Run(Host host, Control ui, string line)
+		private static void Run(Control ui, MethodInvoker step)
 		{
 			ManualResetEvent done = new ManualResetEvent(false);
 			EventHandler idle = delegate { done.Set(); };
@@ -85,7 +86,7 @@ namespace OfficeHost
 				System.Windows.Forms.Application.Idle += idle;
 				try
 				{
-					host.Execute(line);
+					step();
 				}
 				catch (Exception e)
 				{
