@@ -6,7 +6,6 @@ using System.Drawing.Design;
 using System.Reflection;
 using System.Runtime.InteropServices;
 using System.Collections.Generic;
-using OBDELIXVisualInheritance;
 namespace ObroVik.MSO
 {
 	#region OBDELIXCommandBarButton
@@ -435,7 +434,7 @@ namespace ObroVik.MSO
 				}
 			}
 			// The event's COM reference is released on every path, whether or not it matched.
-			Marshal.ReleaseComObject(button);
+			Globals.ReleaseComObject(button);
 		}
 
 
@@ -557,7 +556,7 @@ namespace ObroVik.MSO
 				{
 					if ( obj != null ) 
 					{
-						Marshal.ReleaseComObject(obj);
+						Globals.ReleaseComObject(obj);
 					} 
 				}
 
