@@ -75,7 +75,8 @@ namespace OfficeHost
 		internal void Apply(CommandBars bars)
 		{
 			ArrayList lines = saved[bars.window] as ArrayList;
-			if (lines == null) return;
+			if (lines == null || lines.Count == 0) return;
+			Host.Current.restoring = true;
 			foreach (string[] f in lines)
 				try
 				{
@@ -110,6 +111,8 @@ namespace OfficeHost
 				{
 					Host.Log("kept bar entry not restored (" + String.Join(" ", f) + "): " + e.Message);
 				}
+			Host.Current.restoring = false;
+			Host.Log("kept bars and controls restored in " + bars.window + ": " + lines.Count + " entries");
 		}
 
 		internal void Save()

@@ -164,7 +164,8 @@ namespace Microsoft.Office.Core
 			CommandBar added = new CommandBar(this, name, Host.Given(Position) ? Convert.ToInt32(Position) : 4,
 				Host.Given(Temporary) && Convert.ToBoolean(Temporary), false);
 			list.Add(added);
-			Host.Log("bar added to " + window + ": \"" + name + "\"" + (added.Temporary ? " (temporary)" : ""));
+			if (!Host.Current.restoring)
+				Host.Log("bar added to " + window + ": \"" + name + "\"" + (added.Temporary ? " (temporary)" : ""));
 			return added;
 		}
 

@@ -7,7 +7,8 @@
 //   set prop=value...   attach <file>   save   send   close [save]   reply   replyall   forward
 //   delete   move <folder>   explorer [folder]   activate explorer|inspector [n]
 //   bars [all]   rightclick   click <caption or Bar>Popup>Caption>
-//   forms   press <button text>   type <control> <text>   check <control>   closeform
+//   forms   press <button text>   type <control> <text>   check <control>   choose <list> <entry>   closeform
+//   ribbon   ribbonclick <id or label>   panes   pane <title> show|hide   calc <Function>(args) (Office 12, Office12.cs)
 //   event <name> [args...] (an application event)   echo <text>   wait <ms> (script only)   quit
 using System;
 using System.Collections;
@@ -29,11 +30,13 @@ namespace OfficeHost
 		{
 			try
 			{
+				TrackForms();
 				Perform(line);
 			}
 			finally
 			{
 				ReportAdded();
+				TrackForms();
 			}
 		}
 
@@ -194,6 +197,7 @@ namespace OfficeHost
 					if (explorer.Selection.Count == 0)
 						throw new InvalidOperationException("nothing is selected");
 					explorer.CommandBars.Update();
+					ReportAdded();
 					Log("context menu:");
 					ListControls(explorer.CommandBars["Context Menu"], "  ", true);
 					break;
@@ -202,8 +206,7 @@ namespace OfficeHost
 					Click(arg);
 					break;
 				case "forms":
-					foreach (Form form in System.Windows.Forms.Application.OpenForms)
-						if (form.Visible)
+					foreach (Form form in TrackForms())
 						{
 							// a message box shows its text itself (Mono keeps it in msgbox_text)
 							FieldInfo text = form.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance);
@@ -227,6 +230,9 @@ namespace OfficeHost
 					Log("checked: " + c.Name + " = " + p.GetValue(c, null));
 					break;
 				}
+				case "choose":
+					Choose(FindOnForm((string)plain[0]), String.Join(" ", (string[])plain.GetRange(1, plain.Count - 1).ToArray(typeof(string))));
+					break;
 				case "closeform":
 					TopForm().Close();
 					break;
@@ -367,8 +373,10 @@ namespace OfficeHost
 			foreach (CommandBar bar in bars)
 			{
 				if (bar.owner != null) continue;
-				int first = steps.Length > 1 && Same(bar.Name, steps[0]) ? 1 : 0;
-				found = Walk(bar, steps, first);
+				if (steps.Length > 1 && Same(bar.Name, steps[0]))
+					found = Walk(bar, steps, 1);
+				if (found == null)
+					found = Walk(bar, steps, 0);
 				if (found != null) break;
 			}
 			if (found == null)
@@ -409,13 +417,29 @@ namespace OfficeHost
 			return String.Compare(caption.Replace("&", "").Trim(), wanted.Replace("&", "").Trim(), true) == 0;
 		}
 
+		private static readonly ArrayList shownForms = new ArrayList();
+
+		/// <summary>
+		/// The visible forms in the order they were seen to open (checked before and after each
+		/// command), so that the last one is the dialog on top.
+		/// </summary>
+		private static ArrayList TrackForms()
+		{
+			ArrayList open = new ArrayList();
+			foreach (Form form in System.Windows.Forms.Application.OpenForms)
+				if (form.Visible) open.Add(form);
+			foreach (Form form in shownForms.ToArray())
+				if (!open.Contains(form)) shownForms.Remove(form);
+			foreach (Form form in open)
+				if (!shownForms.Contains(form)) shownForms.Add(form);
+			return (ArrayList)shownForms.Clone();
+		}
+
 		private static Form TopForm()
 		{
-			Form top = null;
-			foreach (Form form in System.Windows.Forms.Application.OpenForms)
-				if (form.Visible) top = form;
-			if (top == null) throw new InvalidOperationException("no form is open");
-			return top;
+			ArrayList forms = TrackForms();
+			if (forms.Count == 0) throw new InvalidOperationException("no form is open");
+			return (Form)forms[forms.Count - 1];
 		}
 
 		/// <summary>
@@ -436,6 +460,40 @@ namespace OfficeHost
 		}
 
 		/// <summary>
+		/// Selects an entry of a list: a tree view's node by its path, a list or combo box's item
+		/// by its text.
+		/// </summary>
+		private static void Choose(Control c, string entry)
+		{
+			TreeView tree = c as TreeView;
+			if (tree != null)
+			{
+				TreeNodeCollection nodes = tree.Nodes;
+				TreeNode node = null;
+				foreach (string part in entry.Split(new string[] { tree.PathSeparator }, StringSplitOptions.None))
+				{
+					node = null;
+					foreach (TreeNode n in nodes)
+						if (String.Compare(n.Text, part, true) == 0) node = n;
+					if (node == null) throw new ArgumentException("no entry " + entry + " in " + c.Name);
+					nodes = node.Nodes;
+				}
+				tree.SelectedNode = node;
+			}
+			else
+			{
+				ListControl list = c as ListControl;
+				if (list == null) throw new ArgumentException(c.Name + " is not a list");
+				IList items = list is ListBox ? (IList)((ListBox)list).Items : ((ComboBox)list).Items;
+				int i = 0;
+				while (i < items.Count && String.Compare(list.GetItemText(items[i]), entry, true) != 0) i++;
+				if (i == items.Count) throw new ArgumentException("no entry " + entry + " in " + c.Name);
+				list.SelectedIndex = i;
+			}
+			Log("chosen: " + entry + " in " + c.Name);
+		}
+
+		/// <summary>
 		/// A control of the top form by its name or its text.
 		/// </summary>
 		private static Control FindOnForm(string name)
@@ -443,6 +501,12 @@ namespace OfficeHost
 			Form form = TopForm();
 			foreach (Control c in AllControls(form))
 				if (String.Compare(c.Name, name, true) == 0) return c;
+			// a designer field of the form (VB keeps a WithEvents one behind a property)
+			BindingFlags flags = BindingFlags.Public | BindingFlags.NonPublic | BindingFlags.Instance | BindingFlags.IgnoreCase;
+			PropertyInfo p = form.GetType().GetProperty(name, flags);
+			FieldInfo f = form.GetType().GetField(name, flags);
+			Control member = (p != null && p.GetIndexParameters().Length == 0 ? p.GetValue(form, null) : f != null ? f.GetValue(form) : null) as Control;
+			if (member != null) return member;
 			foreach (Control c in AllControls(form))
 				if (Same(c.Text, name)) return c;
 			throw new ArgumentException("no control " + name + " on \"" + form.Text + "\"");

@@ -173,9 +173,11 @@ namespace OfficeHost
 
 		/// <summary>
 		/// Starts as Office does: opens the explorer, connects every add-in that the registry lists
-		/// with LoadBehavior 3 (OnConnection, OnAddInsUpdate), then calls OnStartupComplete.
+		/// with LoadBehavior 3 (OnConnection, OnAddInsUpdate), then calls OnStartupComplete. With
+		/// ProgIds given, only those of them are connected (for a test that must not load the
+		/// add-ins other runs left registered).
 		/// </summary>
-		public void Start()
+		public void Start(params string[] only)
 		{
 			started = true;
 			Log(name + " " + version + " started");
@@ -188,7 +190,8 @@ namespace OfficeHost
 					if (list != null)
 						foreach (string progId in list.GetSubKeyNames())
 							using (RegistryKey k = list.OpenSubKey(progId))
-								if (Convert.ToInt32(k.GetValue("LoadBehavior", 0)) == 3 && !tried.ContainsKey(progId))
+								if (Convert.ToInt32(k.GetValue("LoadBehavior", 0)) == 3 && !tried.ContainsKey(progId)
+									&& (only.Length == 0 || Array.Exists(only, p => String.Compare(p, progId, true) == 0)))
 								{
 									tried[progId] = true;
 									Connect(progId, Convert.ToString(k.GetValue("Description", "")));
@@ -248,9 +251,11 @@ namespace OfficeHost
 		/// A control just added is reported once its adder has set it up (after the call or
 		/// command that added it), so that the report shows its caption and tag.
 		/// </summary>
+		internal bool restoring;
+
 		internal void Added(CommandBarControl c)
 		{
-			added.Add(c);
+			if (!restoring) added.Add(c);
 		}
 
 		internal void ReportAdded()

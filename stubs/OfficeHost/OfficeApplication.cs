@@ -8,7 +8,7 @@ using Microsoft.Office.Core;
 
 namespace OfficeHost
 {
-	public class OfficeApplication : EventSource
+	public partial class OfficeApplication : EventSource
 	{
 		private readonly string name, version;
 		private readonly CommandBars commandBars;

@@ -53,13 +53,20 @@ namespace OfficeHost
 		/// </summary>
 		private static void Feed(Host host, Control ui, TextReader input)
 		{
-			// the start runs on the UI thread like a command, so that a dialog it shows can be
-			// answered by the first commands
-			Run(ui, host.Start);
+			// the commands that fill the store (folder, mail, contact, user) at the top of the input
+			// run before the add-ins start, as the store's content is there when Outlook starts;
+			// the start then runs on the UI thread like a command, so that a dialog it shows can
+			// be answered by the next commands
+			bool started = false;
 			string line;
 			while ((line = input.ReadLine()) != null)
 			{
 				string trimmed = line.Trim();
+				if (!started && !System.Text.RegularExpressions.Regex.IsMatch(trimmed, "^(#.*|folder\\b.*|mail\\b.*|contact\\b.*|user\\b.*|echo\\b.*|)$"))
+				{
+					started = true;
+					Run(ui, delegate { host.Start(); });
+				}
 				if (trimmed.StartsWith("wait "))
 				{
 					Thread.Sleep(Int32.Parse(trimmed.Substring(5).Trim()));
@@ -69,6 +76,7 @@ namespace OfficeHost
 				Run(ui, delegate { host.Execute(trimmed); });
 				if (trimmed == "quit") return;
 			}
+			if (!started) Run(ui, delegate { host.Start(); });
 			Run(ui, host.Quit);
 		}
 
