@@ -216,12 +216,18 @@ namespace OfficeHost
 		/// </summary>
 		private void Connect(string progId, string description)
 		{
+			string clsid = null;
+			using (RegistryKey k = Registry.ClassesRoot.OpenSubKey(progId + "\\CLSID"))
+				if (k != null) clsid = Convert.ToString(k.GetValue(""));
+			// the CLSID's ProgId value keeps the ProgId's case (key names may not)
+			if (clsid != null)
+				using (RegistryKey k = Registry.ClassesRoot.OpenSubKey("CLSID\\" + clsid + "\\ProgId"))
+					if (k != null) progId = Convert.ToString(k.GetValue("", progId));
 			COMAddIn addin = new COMAddIn(progId, description);
 			try
 			{
-				string clsid;
-				using (RegistryKey k = Registry.ClassesRoot.OpenSubKey(progId + "\\CLSID"))
-					clsid = Convert.ToString(k.GetValue(""));
+				if (clsid == null)
+					throw new COMException("Class not registered", unchecked((int)0x80040154));
 				object instance;
 				using (RegistryKey s = Registry.ClassesRoot.OpenSubKey("CLSID\\" + clsid + "\\InprocServer32"))
 				{
