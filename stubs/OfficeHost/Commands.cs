@@ -2,7 +2,7 @@
 // the user selects, opens, right-clicks, clicks, replies, sends, answers a dialog, quits), one a
 // line, with arguments split at blanks outside double quotes and named ones written name=value.
 //   mail [folder] subject= from= to= cc= body= html= format=plain|html|rtf attach=file...
-//   contact FirstName= LastName= Email1Address= CompanyName= ...   folder <path>   user name= address=
+//   contact FirstName= LastName= Email1Address= CompanyName= ...   distlist <name> <member>...   folder <path>   user name= address=
 //   list [folder]   goto <folder>   select <n>...   open <n>   new [contact] [prop=value...]
 //   set prop=value...   attach <file>   save   send   close [save]   reply   replyall   forward
 //   delete   move <folder>   explorer [folder]   activate explorer|inspector [n]
@@ -111,6 +111,15 @@ namespace OfficeHost
 						Application.Fire("NewMail");
 						Application.Fire("NewMailEx", mail.EntryID);
 					}
+					break;
+				}
+				case "distlist":
+				{
+					DistListItem list = (DistListItem)Application.CreateItem(OlItemType.olDistributionListItem);
+					list.DLName = (string)plain[0];
+					for (int i = 1; i < plain.Count; i++)
+						list.AddMember(new Recipient(null, (string)plain[i]));
+					list.Save();
 					break;
 				}
 				case "contact":

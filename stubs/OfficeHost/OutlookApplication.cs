@@ -104,6 +104,7 @@ namespace Microsoft.Office.Interop.Outlook
 		internal OutlookItem NewItem(OlItemType type)
 		{
 			if (type == OlItemType.olContactItem) return new ContactItem(session, null);
+			if (type == OlItemType.olDistributionListItem) return new DistListItem(session, null);
 			if (type == OlItemType.olMailItem) return new MailItem(session, null);
 			throw new COMException("The stand-in makes mail and contact items only.");
 		}
@@ -194,7 +195,7 @@ namespace Microsoft.Office.Interop.Outlook
 
 		internal MAPIFolder DefaultFolderFor(OutlookItem item)
 		{
-			return GetDefaultFolder(item is ContactItem ? OlDefaultFolders.olFolderContacts : OlDefaultFolders.olFolderDrafts);
+			return GetDefaultFolder(item is ContactItem || item is DistListItem ? OlDefaultFolders.olFolderContacts : OlDefaultFolders.olFolderDrafts);
 		}
 
 		/// <summary>

@@ -15,7 +15,8 @@ namespace Microsoft.Office.Interop.Outlook
 	public enum OlItemType
 	{
 		olMailItem = 0,
-		olContactItem = 2
+		olContactItem = 2,
+		olDistributionListItem = 7
 	}
 
 	public enum OlObjectClass
@@ -34,6 +35,7 @@ namespace Microsoft.Office.Interop.Outlook
 		olExplorer = 34,
 		olInspector = 35,
 		olContact = 40,
+		olDistributionList = 69,
 		olMail = 43,
 		olExplorers = 60,
 		olInspectors = 61,

@@ -485,7 +485,12 @@ namespace Microsoft.Office.Interop.Outlook
 			Saved = true;
 			if (inspector != null) inspector.Close(OlInspectorClose.olDiscard);
 			StringBuilder to = new StringBuilder();
-			foreach (Recipient r in recipients) to.Append(to.Length > 0 ? "; " : "").Append(r.Address);
+			foreach (Recipient r in recipients)
+				if (r.AddressEntry.Members == null)
+					to.Append(to.Length > 0 ? "; " : "").Append(r.Address);
+				else
+					foreach (AddressEntry e in r.AddressEntry.Members)
+						to.Append(to.Length > 0 ? "; " : "").Append(e.Address);
 			Host.Log("mail sent: \"" + Subject + "\" to " + to + " (" + BodyFormat + ", " + attachments.Count + " attachment(s))");
 			Move(session.GetDefaultFolder(OlDefaultFolders.olFolderSentMail));
 		}
@@ -566,6 +571,55 @@ namespace Microsoft.Office.Interop.Outlook
 		}
 	}
 
+	/// <summary>
+	/// A distribution list in Contacts: a name for a group of addresses.
+	/// </summary>
+	public class DistListItem : OutlookItem
+	{
+		private readonly Recipients members;
+
+		internal DistListItem(NameSpace session, MAPIFolder folder) : base(session, folder)
+		{
+			members = new Recipients(null);
+			DLName = "";
+		}
+
+		public override OlObjectClass Class { get { return OlObjectClass.olDistributionList; } }
+		public override string MessageClass { get { return "IPM.DistList"; } }
+		public string DLName { get; set; }
+		public override string Subject { get { return DLName; } set { DLName = value; } }
+		public int MemberCount { get { return members.Count; } }
+
+		public Recipient GetMember(int Index) { return members.Item(Index); }
+
+		/// <summary>
+		/// Adds a member resolved as a recipient is (an address or a contact's name).
+		/// </summary>
+		public void AddMember(Recipient Recipient)
+		{
+			Recipient member = members.Add(Recipient.Name);
+			member.session = session;
+			if (!member.Resolve())
+				throw new COMException("Outlook does not recognize the member " + Recipient.Name + ".");
+		}
+
+		internal override OutlookItem MemberwiseCopy()
+		{
+			DistListItem copy = new DistListItem(session, folder);
+			copy.DLName = DLName;
+			foreach (Recipient r in members) copy.members.Add(r.Name).session = session;
+			return copy;
+		}
+
+		internal AddressEntries Entries()
+		{
+			AddressEntries entries = new AddressEntries();
+			foreach (Recipient r in members)
+				if (r.Resolve()) entries.list.Add(r.AddressEntry);
+			return entries;
+		}
+	}
+
 	public class Recipients : IEnumerable
 	{
 		private readonly MailItem parent;
@@ -606,7 +660,7 @@ namespace Microsoft.Office.Interop.Outlook
 
 		public IEnumerator GetEnumerator() { return ((ArrayList)list.Clone()).GetEnumerator(); }
 
-		internal NameSpace Session { get { return parent.Session; } }
+		internal NameSpace Session { get { return parent != null ? parent.Session : null; } }
 
 		internal string Names(OlMailRecipientType type)
 		{
@@ -633,6 +687,7 @@ namespace Microsoft.Office.Interop.Outlook
 	{
 		private readonly Recipients parent;
 		private AddressEntry entry;
+		internal NameSpace session;
 
 		internal Recipient(Recipients parent, string name)
 		{
@@ -658,12 +713,18 @@ namespace Microsoft.Office.Interop.Outlook
 			else if (Name.IndexOf('@') > 0 && Name.IndexOf(' ') < 0)
 				entry = new AddressEntry(Name, Name);
 			else
-				foreach (object o in parent.Session.GetDefaultFolder(OlDefaultFolders.olFolderContacts).Items)
+				foreach (object o in (session ?? parent.Session).GetDefaultFolder(OlDefaultFolders.olFolderContacts).Items)
 				{
 					ContactItem c = o as ContactItem;
 					if (c != null && c.Email1Address != "" && String.Compare(c.FullName, Name.Trim(), true) == 0)
 					{
 						entry = new AddressEntry(c.FullName, c.Email1Address);
+						break;
+					}
+					DistListItem list = o as DistListItem;
+					if (list != null && String.Compare(list.DLName, Name.Trim(), true) == 0)
+					{
+						entry = new AddressEntry(list.DLName, list.DLName) { members = list.Entries() };
 						break;
 					}
 				}
@@ -688,10 +749,12 @@ namespace Microsoft.Office.Interop.Outlook
 		public string ID { get { return "SMTP:" + Address.ToUpperInvariant(); } }
 		public OlObjectClass Class { get { return OlObjectClass.olAddressEntry; } }
 
+		internal AddressEntries members;
+
 		/// <summary>
-		/// A single address has no members; only a distribution list would.
+		/// The addresses of a distribution list; a single address has none.
 		/// </summary>
-		public AddressEntries Members { get { return null; } }
+		public AddressEntries Members { get { return members; } }
 
 		/// <summary>
 		/// The MAPI object behind the entry: in the stand-in, the entry itself.

@@ -62,7 +62,7 @@ namespace OfficeHost
 			while ((line = input.ReadLine()) != null)
 			{
 				string trimmed = line.Trim();
-				if (!started && !System.Text.RegularExpressions.Regex.IsMatch(trimmed, "^(#.*|folder\\b.*|mail\\b.*|contact\\b.*|user\\b.*|echo\\b.*|)$"))
+				if (!started && !System.Text.RegularExpressions.Regex.IsMatch(trimmed, "^(#.*|folder\\b.*|mail\\b.*|contact\\b.*|distlist\\b.*|user\\b.*|echo\\b.*|)$"))
 				{
 					started = true;
 					Run(ui, delegate { host.Start(); });
