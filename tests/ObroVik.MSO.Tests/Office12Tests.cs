@@ -1,0 +1,264 @@
+using System;
+using System.Collections;
+using System.ComponentModel;
+using System.IO;
+using System.Runtime.InteropServices;
+using System.Windows.Forms;
+using System.Xml;
+using ObroVik.MSO;
+using Xunit;
+
+// The host-driven tests share the host's static state and the user's (emulated) registry.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
+namespace ObroVik.MSO.Tests
+{
+	/// <summary>
+	/// The content of the test task panes, created by the host by its ProgId.
+	/// </summary>
+	[ComVisible(true), ProgId("ObroVikMSOTests.PaneControl"), Guid("0C5E3B7A-41D2-4F0B-8E16-7A9D2C4B5E81")]
+	public class PaneControl : UserControl
+	{
+		public static int Disposed;
+
+		protected override void Dispose(bool disposing)
+		{
+			if (disposing) Disposed++;
+			base.Dispose(disposing);
+		}
+	}
+
+	/// <summary>
+	/// A PowerPoint 2007 add-in: a ribbon tab with a button and a check box, a task pane and the
+	/// PowerPoint application events.
+	/// </summary>
+	[ComVisible(true), ProgId("ObroVikMSOTests.PowerPointAddin"), Guid("3E4A6C21-9B0D-4C57-A1F8-6D2E0B9C7F13")]
+	public class PowerPointAddin : OBDELIXAddinModule
+	{
+		public static PowerPointAddin Last;
+		public int Clicks;
+		public bool Checked;
+		public IRibbonUI Loaded;
+		public object NewPresentation;
+		private Container components = new Container();
+		public OBDELIXRibbonButton Button;
+		public OBDELIXTaskPane Pane;
+
+		public PowerPointAddin()
+		{
+			Last = this;
+			OBDELIXRibbonTab tab = new OBDELIXRibbonTab(components);
+			tab.Id = "obrovikTab";
+			tab.Caption = "ObroVik";
+			OBDELIXRibbonGroup group = new OBDELIXRibbonGroup(components);
+			group.Id = "obrovikGroup";
+			group.Caption = "Tools";
+			Button = new OBDELIXRibbonButton(components);
+			Button.Id = "helloButton";
+			Button.Caption = "Hello";
+			Button.OnClick += delegate { Clicks++; };
+			OBDELIXRibbonCheckBox check = new OBDELIXRibbonCheckBox(components);
+			check.Id = "showCheck";
+			check.Caption = "Show";
+			check.OnClick += delegate(object sender, IRibbonControl control, bool pressed) { Checked = pressed; };
+			group.Controls.Add(Button);
+			group.Controls.Add(check);
+			tab.Controls.Add(group);
+			tab.Ribbons = OBDELIXRibbons.msrPowerPointPresentation;
+			Pane = new OBDELIXTaskPane(components);
+			Pane.ControlProgID = "ObroVikMSOTests.PaneControl";
+			Pane.Title = "Notes";
+			TaskPanes.Add(Pane);
+			OBDELIXPowerPointAppEvents events = new OBDELIXPowerPointAppEvents(components);
+			events.NewPresentation += delegate(object sender, object pres) { NewPresentation = pres; };
+			AddinName = "ObroVik PowerPoint Test";
+			SupportedApps = OBDELIXOfficeHostApp.ohaPowerPoint;
+			OnRibbonLoaded += delegate(object sender, IRibbonUI ribbon) { Loaded = ribbon; };
+		}
+
+		public override IContainer GetContainer()
+		{
+			return components;
+		}
+
+		[ComRegisterFunction]
+		public static void AddinRegister(Type t)
+		{
+			OBDELIXRegister(t);
+		}
+
+		[ComUnregisterFunction]
+		public static void AddinUnregister(Type t)
+		{
+			OBDELIXUnregister(t);
+		}
+	}
+
+	/// <summary>
+	/// An Outlook 2007 add-in with a task pane in every explorer and inspector.
+	/// </summary>
+	[ComVisible(true), ProgId("ObroVikMSOTests.OutlookPaneAddin"), Guid("9A7D2E15-3C48-4B6F-B0E2-51C8F4A6D392")]
+	public class OutlookPaneAddin : OBDELIXAddinModule
+	{
+		private Container components = new Container();
+
+		public OutlookPaneAddin()
+		{
+			OBDELIXTaskPane pane = new OBDELIXTaskPane(components);
+			pane.ControlProgID = "ObroVikMSOTests.PaneControl";
+			pane.Title = "Contacts";
+			TaskPanes.Add(pane);
+			AddinName = "ObroVik Outlook Pane Test";
+			SupportedApps = OBDELIXOfficeHostApp.ohaOutlook;
+		}
+
+		public override IContainer GetContainer()
+		{
+			return components;
+		}
+
+		[ComRegisterFunction]
+		public static void AddinRegister(Type t)
+		{
+			OBDELIXRegister(t);
+		}
+
+		[ComUnregisterFunction]
+		public static void AddinUnregister(Type t)
+		{
+			OBDELIXUnregister(t);
+		}
+	}
+
+	/// <summary>
+	/// An Excel automation add-in with one worksheet function.
+	/// </summary>
+	[ComVisible(true), ProgId("ObroVikMSOTests.ExcelFunctions"), Guid("D1B84F36-07AE-4C29-9E5B-2F6A3C8D1E74")]
+	public class ExcelFunctions : OBDELIXExcelAddinModule
+	{
+		public static ArrayList Life = new ArrayList();
+
+		public ExcelFunctions()
+		{
+			AddinInitialize += delegate { Life.Add("initialize"); };
+			AddinStartupComplete += delegate { Life.Add("startup complete"); };
+			AddinBeginShutdown += delegate { Life.Add("begin shutdown"); };
+			AddinFinalize += delegate { Life.Add("finalize"); };
+		}
+
+		public double Hypotenuse(double a, double b)
+		{
+			return Math.Sqrt(a * a + b * b);
+		}
+
+		[ComRegisterFunction]
+		public static void AddinRegister(Type t)
+		{
+			OBDELIXExcelAddinRegister(t);
+		}
+
+		[ComUnregisterFunction]
+		public static void AddinUnregister(Type t)
+		{
+			OBDELIXExcelAddinUnregister(t);
+		}
+	}
+
+	/// <summary>
+	/// Office 2007's offers through the stand-in host: the ribbon, task panes, another host's
+	/// application events and Excel's automation add-ins.
+	/// </summary>
+	public class Office12Tests : IDisposable
+	{
+		private readonly string assembly = typeof(PowerPointAddin).Assembly.Location;
+		private readonly StringWriter output = new StringWriter();
+		private OfficeHost.Host host;
+
+		public Office12Tests()
+		{
+			string data = Path.Combine(Path.GetTempPath(), "obrovik-msotests-" + Guid.NewGuid().ToString("N"));
+			Directory.CreateDirectory(data);
+			Environment.SetEnvironmentVariable("OFFICEHOST_DATA", data);
+			OfficeHost.Host.Out = output;
+		}
+
+		private void Start(string name)
+		{
+			host = new OfficeHost.Host(name, "12.0");
+			host.Install();
+			host.Register(assembly);
+			host.Start();
+		}
+
+		public void Dispose()
+		{
+			if (host != null)
+			{
+				host.Quit();
+				host.Unregister(assembly);
+			}
+		}
+
+		[Fact]
+		public void RibbonIsLoadedAndItsButtonReachesOnClick()
+		{
+			Start("Microsoft PowerPoint");
+			OfficeHost.Ribbon ribbon = (OfficeHost.Ribbon)Assert.Single(host.Ribbons);
+			Assert.Same(ribbon, PowerPointAddin.Last.Loaded);
+			Assert.NotNull(ribbon.Root.SelectSingleNode("//*[@id='helloButton']"));
+
+			host.Execute("ribbonclick Hello");
+			Assert.Equal(1, PowerPointAddin.Last.Clicks);
+			host.Execute("ribbonclick Show");
+			Assert.True(PowerPointAddin.Last.Checked);
+
+			// A changed caption reaches the host once the control is invalidated.
+			PowerPointAddin.Last.Button.Caption = "Hi";
+			Assert.Equal(1, ribbon.Invalidations);
+			host.Execute("ribbon");
+			Assert.Contains("button helloButton \"Hi\"", output.ToString());
+		}
+
+		[Fact]
+		public void TaskPaneIsMadeByTheHostForEachWindowAndGoesWithIt()
+		{
+			PaneControl.Disposed = 0;
+			Start("Outlook");
+			OfficeHost.TaskPane explorerPane = (OfficeHost.TaskPane)Assert.Single(host.TaskPanes);
+			Assert.IsType<PaneControl>(explorerPane.ContentControl);
+			Assert.Same(host.Application.ActiveExplorer(), explorerPane.Window);
+			Assert.True(explorerPane.Visible);
+
+			host.Execute("new");
+			Assert.Equal(2, host.TaskPanes.Count);
+			OfficeHost.TaskPane inspectorPane = (OfficeHost.TaskPane)host.TaskPanes[1];
+			Assert.Same(host.Application.ActiveInspector(), inspectorPane.Window);
+			Assert.True(inspectorPane.Visible);
+			Assert.False(explorerPane.Visible);
+
+			host.Execute("close");
+			Assert.Single(host.TaskPanes);
+			Assert.Equal(1, PaneControl.Disposed);
+		}
+
+		[Fact]
+		public void PowerPointEventReachesTheEventsComponent()
+		{
+			Start("Microsoft PowerPoint");
+			host.Execute("event NewPresentation Presentation1");
+			Assert.Equal("Presentation1", PowerPointAddin.Last.NewPresentation);
+		}
+
+		[Fact]
+		public void ExcelAutomationAddinLivesWithExcelAndCalculates()
+		{
+			ExcelFunctions.Life.Clear();
+			Start("Microsoft Excel");
+			Assert.Equal(new object[] { "initialize", "startup complete" }, ExcelFunctions.Life.ToArray());
+			host.Execute("calc =Hypotenuse(3, 4)");
+			Assert.Contains("= 5", output.ToString());
+			host.Quit();
+			Assert.Equal(new object[] { "initialize", "startup complete", "begin shutdown", "finalize" }, ExcelFunctions.Life.ToArray());
+		}
+	}
+}
