@@ -62,6 +62,7 @@ namespace OfficeHost
 				else plain.Add(words[i]);
 			}
 			string arg = plain.Count > 0 ? String.Join(" ", (string[])plain.ToArray(typeof(string))) : "";
+			if (PerformOffice12(command, arg, plain, named)) return;
 			if (Application == null && Array.IndexOf(new string[] { "echo", "bars", "click", "event", "forms", "press", "type", "check", "closeform", "quit" }, command) < 0)
 				throw new InvalidOperationException(command + " is an Outlook command");
 			NameSpace ns = Application != null ? Application.Session : null;

@@ -105,6 +105,7 @@ namespace OfficeHost
 			}
 			using (RegistryKey k = Registry.ClassesRoot.CreateSubKey("CLSID\\" + clsid + "\\LocalServer32"))
 				k.SetValue("", Assembly.GetExecutingAssembly().Location);
+			InstallOffice12();
 		}
 
 		/// <summary>
@@ -196,6 +197,7 @@ namespace OfficeHost
 									tried[progId] = true;
 									Connect(progId, Convert.ToString(k.GetValue("Description", "")));
 								}
+			ConnectAutomationAddIns();
 			Array custom = new object[0];
 			foreach (COMAddIn addin in addins)
 				try
@@ -239,6 +241,7 @@ namespace OfficeHost
 				addin.Object = instance;
 				Array custom = new object[0];
 				((IDTExtensibility2)instance).OnConnection(HostApplication, ext_ConnectMode.ext_cm_Startup, addin, ref custom);
+				Connected(addin, instance);
 				addin.Connect = true;
 				addins.Add(addin);
 				((IDTExtensibility2)instance).OnAddInsUpdate(ref custom);
