@@ -233,7 +233,7 @@ namespace OfficeHost
 				foreach (string value in options.GetValueNames())
 				{
 					Match m = Regex.Match(Convert.ToString(options.GetValue(value)), "^/A \"(.+)\"$");
-					if (!value.StartsWith("OPEN", StringComparison.OrdinalIgnoreCase) || !m.Success) continue;
+					if (!value.StartsWith("OPEN", StringComparison.OrdinalIgnoreCase) || !m.Success || Loaded(m.Groups[1].Value)) continue;
 					string progId = m.Groups[1].Value;
 					COMAddIn addin = new COMAddIn(progId, "");
 					try
@@ -256,6 +256,13 @@ namespace OfficeHost
 					}
 				}
 			}
+		}
+
+		private bool Loaded(string progId)
+		{
+			foreach (COMAddIn addin in automationAddIns)
+				if (String.Compare(addin.ProgId, progId, true) == 0) return true;
+			return false;
 		}
 
 		/// <summary>
