@@ -83,6 +83,7 @@ namespace OfficeHost
 			key = keys[i];
 			progID = progIDs[i];
 			layouts = new BarLayouts(key.Replace(" ", ""));
+			AppDomain.CurrentDomain.AssemblyResolve += FromAddinFolders;
 			if (key == "Outlook")
 				HostApplication = Application = new Application(name, version);
 			else
@@ -114,7 +115,7 @@ namespace OfficeHost
 		/// </summary>
 		public void Register(string assemblyPath)
 		{
-			Assembly assembly = Assembly.LoadFrom(Path.GetFullPath(assemblyPath));
+			Assembly assembly = LoadAddin(assemblyPath);
 			foreach (Type t in assembly.GetExportedTypes())
 			{
 				ProgIdAttribute progId = (ProgIdAttribute)Attribute.GetCustomAttribute(t, typeof(ProgIdAttribute));
@@ -149,7 +150,7 @@ namespace OfficeHost
 		/// </summary>
 		public void Unregister(string assemblyPath)
 		{
-			Assembly assembly = Assembly.LoadFrom(Path.GetFullPath(assemblyPath));
+			Assembly assembly = LoadAddin(assemblyPath);
 			foreach (Type t in assembly.GetExportedTypes())
 			{
 				ProgIdAttribute progId = (ProgIdAttribute)Attribute.GetCustomAttribute(t, typeof(ProgIdAttribute));
@@ -159,6 +160,28 @@ namespace OfficeHost
 				Registry.ClassesRoot.DeleteSubKeyTree("CLSID\\" + t.GUID.ToString("B").ToUpperInvariant(), false);
 				Log("unregistered: " + progId.Value);
 			}
+		}
+
+		private readonly ArrayList addinFolders = new ArrayList();
+
+		/// <summary>
+		/// An assembly that an add-in needs and the host's folder lacks comes from an add-in's own
+		/// folder, as COM's loading of the add-in from its code base finds it there.
+		/// </summary>
+		private Assembly FromAddinFolders(object sender, ResolveEventArgs e)
+		{
+			string file = new AssemblyName(e.Name).Name + ".dll";
+			foreach (string folder in addinFolders)
+				if (File.Exists(Path.Combine(folder, file)))
+					return Assembly.LoadFrom(Path.Combine(folder, file));
+			return null;
+		}
+
+		private Assembly LoadAddin(string path)
+		{
+			string folder = Path.GetDirectoryName(Path.GetFullPath(path));
+			if (!addinFolders.Contains(folder)) addinFolders.Add(folder);
+			return Assembly.LoadFrom(Path.GetFullPath(path));
 		}
 
 		private static void CallRegisterFunction(Type t, Type attribute)
@@ -234,7 +257,7 @@ namespace OfficeHost
 				using (RegistryKey s = Registry.ClassesRoot.OpenSubKey("CLSID\\" + clsid + "\\InprocServer32"))
 				{
 					string codeBase = Convert.ToString(s.GetValue("CodeBase", ""));
-					Assembly assembly = codeBase != "" ? Assembly.LoadFrom(new Uri(codeBase).LocalPath) : Assembly.Load(Convert.ToString(s.GetValue("Assembly")));
+					Assembly assembly = codeBase != "" ? LoadAddin(new Uri(codeBase).LocalPath) : Assembly.Load(Convert.ToString(s.GetValue("Assembly")));
 					instance = Activator.CreateInstance(assembly.GetType(Convert.ToString(s.GetValue("Class")), true));
 				}
 				addin.Guid = clsid;

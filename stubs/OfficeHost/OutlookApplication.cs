@@ -251,7 +251,7 @@ namespace Microsoft.Office.Interop.Outlook
 		public IEnumerator GetEnumerator() { return ((ArrayList)list.Clone()).GetEnumerator(); }
 	}
 
-	public class Explorer : EventSource
+	public partial class Explorer : EventSource
 	{
 		private readonly Application application;
 		private MAPIFolder currentFolder;
@@ -349,7 +349,8 @@ namespace Microsoft.Office.Interop.Outlook
 		internal void Opened(Inspector i)
 		{
 			list.Add(i);
-			Host.Log("inspector opened: " + i.Caption);
+			MailItem mail = i.CurrentItem as MailItem;
+			Host.Log("inspector opened: " + i.Caption + (mail != null ? " (" + mail.BodyFormat + ")" : ""));
 			Fire("NewInspector", i);
 		}
 

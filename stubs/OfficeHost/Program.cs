@@ -39,6 +39,14 @@ namespace OfficeHost
 			ui.CreateControl();
 			IntPtr handle = ui.Handle;
 			host.Quitted += delegate { System.Windows.Forms.Application.ExitThread(); };
+			System.Windows.Forms.Application.Idle += delegate
+			{
+				if (running > 0 && DialogOpen())
+				{
+					idleInDialog = true;
+					progress.Set();
+				}
+			};
 			TextReader input = script != null ? new StreamReader(script) : Console.In;
 			Thread reader = new Thread(delegate() { Feed(host, ui, input); });
 			reader.IsBackground = true;
@@ -48,8 +56,9 @@ namespace OfficeHost
 		}
 
 		/// <summary>
-		/// Hands each command to the UI thread and waits until it is done, or until the UI thread
-		/// is idle in a dialog that the command opened (the next commands then answer it).
+		/// Hands each command to the UI thread and waits until it and the commands it ran inside
+		/// of are done, or until the UI thread is idle in an open dialog (which the next commands
+		/// then answer).
 		/// </summary>
 		private static void Feed(Host host, Control ui, TextReader input)
 		{
@@ -85,13 +94,17 @@ namespace OfficeHost
 			if (line != "> ") Host.Log(line);
 		}
 
+		private static int running;
+		private static volatile bool idleInDialog;
+		private static readonly AutoResetEvent progress = new AutoResetEvent(false);
+
 		private static void Run(Control ui, MethodInvoker step)
 		{
-			ManualResetEvent done = new ManualResetEvent(false);
-			EventHandler idle = delegate { done.Set(); };
+			bool finished = false;
+			idleInDialog = false;
+			Interlocked.Increment(ref running);
 			ui.BeginInvoke((MethodInvoker)delegate
 			{
-				System.Windows.Forms.Application.Idle += idle;
 				try
 				{
 					step();
@@ -102,11 +115,24 @@ namespace OfficeHost
 				}
 				finally
 				{
-					System.Windows.Forms.Application.Idle -= idle;
-					done.Set();
+					finished = true;
+					Interlocked.Decrement(ref running);
+					progress.Set();
 				}
 			});
-			done.WaitOne();
+			while (!(finished && running == 0) && !idleInDialog)
+				progress.WaitOne();
+		}
+
+		/// <summary>
+		/// Whether a modal dialog is open and not closing.
+		/// </summary>
+		private static bool DialogOpen()
+		{
+			foreach (Form form in System.Windows.Forms.Application.OpenForms)
+				if (form.Visible && form.Modal && form.DialogResult == DialogResult.None)
+					return true;
+			return false;
 		}
 	}
 }
