@@ -1,31 +1,28 @@
 // Office stand-in host: the command-bar customizations that Office keeps from one session to the
 // next. Bars and controls that add-ins add without Temporary are kept, per kind of window, when a
-// window closes, written to a file at exit and put back on every new window of that kind.
+// window closes, written at exit to the user's registry (where the add-ins keep their own records
+// of them) and put back on every new window of that kind.
 using System;
 using System.Collections;
-using System.IO;
 using Microsoft.Office.Core;
+using Microsoft.Win32;
 using ObroVik.MSO;
 
 namespace OfficeHost
 {
 	internal class BarLayouts
 	{
-		private readonly string path;
+		private readonly string key;
 		private readonly Hashtable saved = new Hashtable();
 
 		/// <summary>
-		/// The file is &lt;App&gt;.bars in $OFFICEHOST_DATA, or in OfficeHost under the user's
-		/// application data.
+		/// They are the value Bars of HKCU\Software\OfficeHost\&lt;App&gt;.
 		/// </summary>
 		internal BarLayouts(string app)
 		{
-			string dir = Environment.GetEnvironmentVariable("OFFICEHOST_DATA");
-			if (String.IsNullOrEmpty(dir))
-				dir = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "OfficeHost");
-			path = Path.Combine(dir, app + ".bars");
-			if (File.Exists(path))
-				foreach (string line in File.ReadAllLines(path))
+			key = "Software\\OfficeHost\\" + app;
+			using (RegistryKey k = Registry.CurrentUser.OpenSubKey(key))
+				foreach (string line in k != null ? (string[])k.GetValue("Bars", new string[0]) : new string[0])
 				{
 					string[] f = line.Split('\t');
 					if (!saved.ContainsKey(f[0])) saved[f[0]] = new ArrayList();
@@ -117,11 +114,12 @@ namespace OfficeHost
 
 		internal void Save()
 		{
-			Directory.CreateDirectory(Path.GetDirectoryName(path));
-			using (StreamWriter w = new StreamWriter(path))
-				foreach (ArrayList lines in saved.Values)
-					foreach (string[] f in lines)
-						w.WriteLine(String.Join("\t", f));
+			ArrayList all = new ArrayList();
+			foreach (ArrayList lines in saved.Values)
+				foreach (string[] f in lines)
+					all.Add(String.Join("\t", f));
+			using (RegistryKey k = Registry.CurrentUser.CreateSubKey(key))
+				k.SetValue("Bars", (string[])all.ToArray(typeof(string)), RegistryValueKind.MultiString);
 		}
 	}
 }
