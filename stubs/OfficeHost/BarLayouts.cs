@@ -112,6 +112,20 @@ namespace OfficeHost
 			Host.Log("kept bars and controls restored in " + bars.window + ": " + lines.Count + " entries");
 		}
 
+		/// <summary>
+		/// Forgets the kept bars named and the kept controls tagged as given, and the controls
+		/// on those bars.
+		/// </summary>
+		internal void Forget(Hashtable barNames, Hashtable tags)
+		{
+			if (barNames.Count + tags.Count == 0) return;
+			foreach (ArrayList lines in saved.Values)
+				foreach (string[] f in lines.ToArray())
+					if (f[1] == "bar" ? barNames.ContainsKey(f[2]) : tags.ContainsKey(f[7]) || barNames.ContainsKey(f[2].Split('>')[0]))
+						lines.Remove(f);
+			Save();
+		}
+
 		internal void Save()
 		{
 			ArrayList all = new ArrayList();

@@ -155,11 +155,44 @@ namespace OfficeHost
 			{
 				ProgIdAttribute progId = (ProgIdAttribute)Attribute.GetCustomAttribute(t, typeof(ProgIdAttribute));
 				if (progId == null || !t.IsClass || t.IsAbstract) continue;
+				Hashtable bars = new Hashtable(StringComparer.OrdinalIgnoreCase), tags = new Hashtable(StringComparer.OrdinalIgnoreCase);
+				Records(bars, tags);
 				CallRegisterFunction(t, typeof(ComUnregisterFunctionAttribute));
+				Hashtable barsLeft = new Hashtable(StringComparer.OrdinalIgnoreCase), tagsLeft = new Hashtable(StringComparer.OrdinalIgnoreCase);
+				Records(barsLeft, tagsLeft);
+				foreach (string name in barsLeft.Keys) bars.Remove(name);
+				foreach (string tag in tagsLeft.Keys) tags.Remove(tag);
+				// the bars and controls whose records the add-in removed go with it
+				layouts.Forget(bars, tags);
 				Registry.ClassesRoot.DeleteSubKeyTree(progId.Value, false);
 				Registry.ClassesRoot.DeleteSubKeyTree("CLSID\\" + t.GUID.ToString("B").ToUpperInvariant(), false);
 				Log("unregistered: " + progId.Value);
 			}
+		}
+
+		/// <summary>
+		/// The bars (by name) and controls (by tag) that the add-ins record under their AddIns keys.
+		/// </summary>
+		private void Records(Hashtable bars, Hashtable tags)
+		{
+			using (RegistryKey list = Registry.CurrentUser.OpenSubKey(AddInsKey))
+				if (list != null)
+					foreach (string addin in list.GetSubKeyNames())
+					{
+						using (RegistryKey k = list.OpenSubKey(addin + "\\CommandBars"))
+							if (k != null)
+								foreach (string tag in k.GetSubKeyNames())
+									using (RegistryKey bar = k.OpenSubKey(tag))
+										bars[Convert.ToString(bar.GetValue("", ""))] = true;
+						using (RegistryKey k = list.OpenSubKey(addin + "\\Controls"))
+							if (k != null)
+								foreach (string tag in k.GetSubKeyNames()) tags[tag] = true;
+					}
+		}
+
+		private string AddInsKey
+		{
+			get { return (key == "MapPoint" || key == "Visio" ? "Software\\Microsoft\\" : "Software\\Microsoft\\Office\\") + key + "\\AddIns"; }
 		}
 
 		private readonly ArrayList addinFolders = new ArrayList();
@@ -207,10 +240,9 @@ namespace OfficeHost
 			Log(name + " " + version + " started");
 			if (Application != null)
 				Application.Explorers.Add(Application.Session.GetDefaultFolder(OlDefaultFolders.olFolderInbox)).Activate();
-			string addIns = (key == "MapPoint" || key == "Visio" ? "Software\\Microsoft\\" : "Software\\Microsoft\\Office\\") + key + "\\AddIns";
 			Hashtable tried = new Hashtable(StringComparer.OrdinalIgnoreCase);
 			foreach (RegistryKey root in new RegistryKey[] { Registry.CurrentUser, Registry.LocalMachine })
-				using (RegistryKey list = root.OpenSubKey(addIns))
+				using (RegistryKey list = root.OpenSubKey(AddInsKey))
 					if (list != null)
 						foreach (string progId in list.GetSubKeyNames())
 							using (RegistryKey k = list.OpenSubKey(progId))
