@@ -95,15 +95,26 @@ namespace ObroVik.MSO.Tests
 	}
 
 	/// <summary>
-	/// An Outlook 2007 add-in with a task pane in every explorer and inspector.
+	/// An Outlook add-in with a task pane in every explorer and inspector (Outlook 2007) and a
+	/// group of Outlook Bar shortcuts.
 	/// </summary>
 	[ComVisible(true), ProgId("ObroVikMSOTests.OutlookPaneAddin"), Guid("9A7D2E15-3C48-4B6F-B0E2-51C8F4A6D392")]
 	public class OutlookPaneAddin : OBDELIXAddinModule
 	{
+		public static OutlookPaneAddin Last;
 		private Container components = new Container();
 
 		public OutlookPaneAddin()
 		{
+			Last = this;
+			OBDELIXOlBarShortcutManager bar = new OBDELIXOlBarShortcutManager(components);
+			OBDELIXOlBarGroup group = new OBDELIXOlBarGroup(components);
+			group.Caption = "ObroVik";
+			OBDELIXOlBarShortcut shortcut = new OBDELIXOlBarShortcut(components);
+			shortcut.Caption = "Mail";
+			shortcut.Target = "Personal Folders\\Inbox";
+			group.Shortcuts.Add(shortcut);
+			bar.Groups.Add(group);
 			OBDELIXTaskPane pane = new OBDELIXTaskPane(components);
 			pane.ControlProgID = "ObroVikMSOTests.PaneControl";
 			pane.Title = "Contacts";
@@ -176,15 +187,12 @@ namespace ObroVik.MSO.Tests
 
 		public Office12Tests()
 		{
-			string data = Path.Combine(Path.GetTempPath(), "obrovik-msotests-" + Guid.NewGuid().ToString("N"));
-			Directory.CreateDirectory(data);
-			Environment.SetEnvironmentVariable("OFFICEHOST_DATA", data);
 			OfficeHost.Host.Out = output;
 		}
 
-		private void Start(string name)
+		private void Start(string name, string version = "12.0")
 		{
-			host = new OfficeHost.Host(name, "12.0");
+			host = new OfficeHost.Host(name, version);
 			host.Install();
 			host.Register(assembly);
 			host.Start();
@@ -239,6 +247,20 @@ namespace ObroVik.MSO.Tests
 			host.Execute("close");
 			Assert.Single(host.TaskPanes);
 			Assert.Equal(1, PaneControl.Disposed);
+		}
+
+		[Fact]
+		public void OutlookBarGetsTheShortcutsWhichGoWhenTheUserUnloadsTheAddin()
+		{
+			Start("Outlook", "11.0");
+			Microsoft.Office.Interop.Outlook.OutlookBarGroups groups = host.Application.ActiveExplorer().Panes.Item("OutlookBar").Contents.Groups;
+			Microsoft.Office.Interop.Outlook.OutlookBarShortcut shortcut = groups.Item("ObroVik").Shortcuts.Item("Mail");
+			Assert.Same(host.Application.Session.GetDefaultFolder(Microsoft.Office.Interop.Outlook.OlDefaultFolders.olFolderInbox), shortcut.Target);
+
+			Array custom = new object[0];
+			((Extensibility.IDTExtensibility2)OutlookPaneAddin.Last).OnDisconnection(Extensibility.ext_DisconnectMode.ext_dm_UserClosed, ref custom);
+			Assert.Throws<ArgumentException>(() => groups.Item("ObroVik"));
+			Assert.Equal(1, groups.Count);
 		}
 
 		[Fact]
