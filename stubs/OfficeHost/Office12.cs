@@ -117,8 +117,8 @@ namespace OfficeHost
 		}
 
 		/// <summary>
-		/// The Office 2007 commands: ribbon, ribbonclick, panes, pane, calc, and Outlook's outlookbar
-		/// and shortcut (false for the others).
+		/// The Office 2007 commands: ribbon, ribbonclick, panes, pane, calc, and Outlook's outlookbar,
+		/// shortcut, options, properties, ok and cancel (false for the others).
 		/// </summary>
 		internal bool PerformOffice12(string command, string arg, ArrayList plain, Hashtable named)
 		{
@@ -169,7 +169,7 @@ namespace OfficeHost
 					Log("= " + Calculate(arg));
 					return true;
 			}
-			return Application != null && PerformOutlookBar(command, arg);
+			return Application != null && (PerformOutlookBar(command, arg) || PerformPages(command, arg));
 		}
 
 		internal object ActiveWindow()
