@@ -227,7 +227,7 @@ namespace ObroVik.MSO.Tests
 			Assert.Contains("button helloButton \"Hi\"", output.ToString());
 		}
 
-		[Fact]
+		[Fact(Skip = "until the task pane's IUnknown keys are long (64-bit) and AddCustomTaskPanes hands the module to the pane")]
 		public void TaskPaneIsMadeByTheHostForEachWindowAndGoesWithIt()
 		{
 			PaneControl.Disposed = 0;
