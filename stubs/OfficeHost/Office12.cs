@@ -52,15 +52,12 @@ namespace OfficeHost
 		internal void Connected(COMAddIn addin, object instance)
 		{
 			if (Major < 12) return;
-			if (instance is IRibbonExtensibility)
+			if (instance is IRibbonExtensibility && (key == "Word" || key == "Excel" || key == "PowerPoint" || key == "Access"))
+				LoadRibbon(addin, "Microsoft." + key + "." + (key == "Word" ? "Document" : key == "Excel" ? "Workbook" : key == "PowerPoint" ? "Presentation" : "Database"));
+			else if (key == "Outlook" && !inspectorsWatched)
 			{
-				if (key == "Word" || key == "Excel" || key == "PowerPoint" || key == "Access")
-					LoadRibbon(addin, "Microsoft." + key + "." + (key == "Word" ? "Document" : key == "Excel" ? "Workbook" : key == "PowerPoint" ? "Presentation" : "Database"));
-				else if (key == "Outlook" && !inspectorsWatched)
-				{
-					inspectorsWatched = true;
-					Advise(Application.Inspectors, "00063079-0000-0000-C000-000000000046", new WindowWatch(this, null));
-				}
+				inspectorsWatched = true;
+				Advise(Application.Inspectors, "00063079-0000-0000-C000-000000000046", new WindowWatch(this, null));
 			}
 			if (instance is ICustomTaskPaneConsumer && Array.IndexOf(new string[] { "Word", "Excel", "PowerPoint", "Access", "Outlook", "InfoPath" }, key) >= 0)
 			{
@@ -85,16 +82,55 @@ namespace OfficeHost
 		}
 
 		/// <summary>
-		/// The ribbon ID of an Outlook inspector: its item's kind, read or compose.
+		/// An Outlook inspector opens: the add-ins' ribbons for its kind of item (loaded once), then
+		/// the form regions registered for its message class.
 		/// </summary>
 		internal void InspectorOpened(Inspector inspector)
 		{
-			OutlookItem item = (OutlookItem)inspector.CurrentItem;
-			MailItem mail = item as MailItem;
-			string ribbonID = "Microsoft.Outlook." + (item is ContactItem ? "Contact" : mail != null && (mail.Sent || mail.ReceivedTime != DateTime.MinValue) ? "Mail.Read" : "Mail.Compose");
+			string ribbonID = RibbonIdOf(inspector);
 			foreach (COMAddIn addin in addins)
 				if (addin.Object is IRibbonExtensibility && FindRibbon(addin, ribbonID) == null)
 					LoadRibbon(addin, ribbonID);
+			ShowFormRegions(inspector);
+		}
+
+		/// <summary>
+		/// The form regions of HKCU\Software\Microsoft\Office\Outlook\FormRegions\<message class>
+		/// (region name = "=ProgID" of the add-in): Outlook asks the add-in for the region's manifest and
+		/// storage, then hands it the region before showing it.
+		/// </summary>
+		private void ShowFormRegions(Inspector inspector)
+		{
+			OutlookItem item = (OutlookItem)inspector.CurrentItem;
+			using (RegistryKey regions = Registry.CurrentUser.OpenSubKey("Software\\Microsoft\\Office\\Outlook\\FormRegions\\" + item.MessageClass))
+			{
+				if (regions == null) return;
+				foreach (string name in regions.GetValueNames())
+					foreach (COMAddIn addin in addins)
+					{
+						Type startup = addin.Object.GetType().GetInterface("IFormRegionStartup");
+						if (startup == null || String.Compare("=" + addin.ProgId, Convert.ToString(regions.GetValue(name)), true) != 0) continue;
+						try
+						{
+							string manifest = Convert.ToString(startup.GetMethod("GetFormRegionManifest").Invoke(addin.Object, new object[] { name, 1033 }));
+							if (manifest == "") continue;
+							XmlDocument doc = new XmlDocument();
+							doc.LoadXml(manifest);
+							XmlNode type = doc.SelectSingleNode("//*[local-name()='formRegionType']");
+							bool separate = type != null && type.InnerText != "adjoining";
+							ParameterInfo[] parameters = startup.GetMethod("GetFormRegionStorage").GetParameters();
+							FormRegion region = new FormRegion(inspector, item, name, RibbonIdOf(inspector).EndsWith("Read") ? 0 : 1);
+							startup.GetMethod("GetFormRegionStorage").Invoke(addin.Object, new object[] { name, item, 1033,
+								Enum.ToObject(parameters[3].ParameterType, region.FormRegionMode), Enum.ToObject(parameters[4].ParameterType, separate ? 0 : 1) });
+							startup.GetMethod("BeforeFormRegionShow").Invoke(addin.Object, new object[] { region });
+							Log("form region shown: " + name + " (" + (type != null ? type.InnerText : "adjoining") + ") in " + WindowName(inspector));
+						}
+						catch (Exception e)
+						{
+							Log("form region not shown: " + name + ": " + Message(e));
+						}
+					}
+			}
 		}
 
 		private Ribbon FindRibbon(COMAddIn addin, string ribbonID)
@@ -317,6 +353,30 @@ namespace OfficeHost
 				if (window == null || p.Window == window)
 					p.Destroy("closed with its window");
 		}
+	}
+
+	/// <summary>
+	/// A form region of an Outlook inspector, as the add-in gets it before it is shown.
+	/// </summary>
+	public class FormRegion
+	{
+		internal FormRegion(Inspector inspector, object item, string name, int mode)
+		{
+			Inspector = inspector;
+			Item = item;
+			InternalName = name;
+			FormRegionMode = mode;
+		}
+
+		public Inspector Inspector { get; private set; }
+		public object Item { get; private set; }
+		public string InternalName { get; private set; }
+
+		/// <summary>
+		/// Read (0) or compose (1).
+		/// </summary>
+		public int FormRegionMode { get; private set; }
+		public int Language { get { return 1033; } }
 	}
 
 	/// <summary>
