@@ -142,16 +142,6 @@ namespace Microsoft.Office.Core
 			}
 		}
 
-		public CommandBar ActiveMenuBar
-		{
-			get
-			{
-				foreach (CommandBar bar in list)
-					if (bar.Type == OBDELIXMsoBarType.obdelixMsoBarTypeMenuBar) return bar;
-				return null;
-			}
-		}
-
 		/// <summary>
 		/// A new bar; a name that is taken fails, as in Office.
 		/// </summary>
@@ -234,8 +224,6 @@ namespace Microsoft.Office.Core
 		public int Top { get; set; }
 		public int RowIndex { get; set; }
 		public OBDELIXMsoBarProtection Protection { get; set; }
-		public int Width { get; set; }
-		public int Height { get; set; }
 		public string Context { get; set; }
 		public object Parent { get { return parent; } }
 		public CommandBarControls Controls { get { return controls; } }
@@ -272,8 +260,6 @@ namespace Microsoft.Office.Core
 				throw new ArgumentException("A built-in bar cannot be deleted.");
 			parent.Remove(this);
 		}
-
-		public void Reset() { }
 
 		ICommandBarControls ICommandBar.Controls { get { return controls; } }
 		ICommandBarControl ICommandBar.FindControl(object Type, object Id, object Tag, object Visible, object Recursive) { return FindControl(Type, Id, Tag, Visible, Recursive); }
@@ -389,7 +375,6 @@ namespace Microsoft.Office.Core
 		public object OLEUsage { get; set; }
 		public int Priority { get; set; }
 		public int Width { get; set; }
-		public int Height { get; set; }
 		public bool Visible { get; set; }
 		public bool Enabled { get; set; }
 		public bool BeginGroup { get; set; }
@@ -417,10 +402,6 @@ namespace Microsoft.Office.Core
 		/// Runs the control as a click does.
 		/// </summary>
 		public virtual void Execute() { }
-
-		public void Reset() { }
-
-		public void SetFocus() { }
 
 		ICommandBar ICommandBarControl.Parent { get { return parent; } }
 		void ICommandBarControl.Move(object Bar, object Before) { Move(Bar, Before); }
@@ -496,50 +477,12 @@ namespace Microsoft.Office.Core
 		ICommandBarControls ICommandBarPopup.Controls { get { return bar.controls; } }
 	}
 
+	/// <summary>
+	/// An edit, drop-down or combo box; the add-ins here set nothing on it beyond the control.
+	/// </summary>
 	public class CommandBarComboBox : CommandBarControl, ICommandBarComboBox
 	{
-		private readonly ArrayList items = new ArrayList();
-		private string text = "";
-
 		internal CommandBarComboBox(CommandBar parent, MsoControlType type, int id, bool temporary, bool builtIn) : base(parent, type, id, temporary, builtIn) { }
-
-		public int ListCount { get { return items.Count; } }
-		public int DropDownLines { get; set; }
-		public int DropDownWidth { get; set; }
-		public int Style { get; set; }
-
-		public string Text
-		{
-			get { return text; }
-			set { text = value ?? ""; }
-		}
-
-		public int ListIndex
-		{
-			get { return items.IndexOf(text) + 1; }
-			set { Text = value >= 1 && value <= items.Count ? (string)items[value - 1] : ""; }
-		}
-
-		public void AddItem(string Text, object Index = null)
-		{
-			if (Host.Given(Index) && Convert.ToInt32(Index) >= 1 && Convert.ToInt32(Index) <= items.Count)
-				items.Insert(Convert.ToInt32(Index) - 1, Text);
-			else
-				items.Add(Text);
-		}
-
-		public void RemoveItem(int Index) { items.RemoveAt(Index - 1); }
-
-		public void Clear() { items.Clear(); text = ""; }
-
-		public string get_List(int Index) { return (string)items[Index - 1]; }
-
-		public void set_List(int Index, string value) { items[Index - 1] = value; }
-
-		internal override string Describe()
-		{
-			return "combo box \"" + Caption + "\"" + (Tag != "" ? " tag=\"" + Tag + "\"" : "") + " text=\"" + text + "\"";
-		}
 	}
 
 	/// <summary>
@@ -557,6 +500,5 @@ namespace Microsoft.Office.Core
 		public string Description { get; set; }
 		public bool Connect { get; set; }
 		public object Object { get; set; }
-		public string Guid { get; internal set; }
 	}
 }

@@ -102,7 +102,6 @@ namespace OfficeHost
 					if (named["to"] == null) mail.To = ns.CurrentUser.Name + " <" + ns.CurrentUser.Address + ">";
 					mail.Recipients.ResolveAll();
 					mail.ReceivedTime = DateTime.Now;
-					mail.UnRead = true;
 					mail.Saved = true;
 					foreach (string file in attach)
 						mail.Attachments.Add(file);

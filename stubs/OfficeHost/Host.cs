@@ -292,7 +292,6 @@ namespace OfficeHost
 					Assembly assembly = codeBase != "" ? LoadAddin(new Uri(codeBase).LocalPath) : Assembly.Load(Convert.ToString(s.GetValue("Assembly")));
 					instance = Activator.CreateInstance(assembly.GetType(Convert.ToString(s.GetValue("Class")), true));
 				}
-				addin.Guid = clsid;
 				addin.Object = instance;
 				Array custom = new object[0];
 				((IDTExtensibility2)instance).OnConnection(HostApplication, ext_ConnectMode.ext_cm_Startup, addin, ref custom);

@@ -301,8 +301,6 @@ namespace Microsoft.Office.Interop.Outlook
 
 		public void Activate() { application.Activate(this); }
 
-		public void Display() { Activate(); }
-
 		public void Close()
 		{
 			Fire("Close");
@@ -337,14 +335,6 @@ namespace Microsoft.Office.Interop.Outlook
 		public Application Application { get { return application; } }
 		public OlObjectClass Class { get { return OlObjectClass.olInspectors; } }
 		public Inspector Item(object Index) { return (Inspector)list[Convert.ToInt32(Index) - 1]; }
-
-		/// <summary>
-		/// The item's inspector, not yet shown.
-		/// </summary>
-		public Inspector Add(object Item)
-		{
-			return ((OutlookItem)Item).GetInspector;
-		}
 
 		internal void Opened(Inspector i)
 		{

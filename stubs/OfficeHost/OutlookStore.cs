@@ -163,11 +163,6 @@ namespace Microsoft.Office.Interop.Outlook
 			return item;
 		}
 
-		public void Remove(int Index)
-		{
-			((OutlookItem)Item(Index)).Delete();
-		}
-
 		/// <summary>
 		/// The items that meet a filter of conditions like [Name] = "value" or [Name] &lt;&gt; vbNullString,
 		/// joined with And and Or (And binds first).
@@ -262,13 +257,11 @@ namespace Microsoft.Office.Interop.Outlook
 		{
 			this.session = session;
 			this.folder = folder;
-			CreationTime = DateTime.Now;
 		}
 
 		public virtual string Subject { get; set; }
 		public string Body { get; set; }
 		public bool Saved { get; internal set; }
-		public DateTime CreationTime { get; private set; }
 		public abstract OlObjectClass Class { get; }
 		public abstract string MessageClass { get; }
 		public MAPIFolder Parent { get { return folder; } }
@@ -361,11 +354,6 @@ namespace Microsoft.Office.Interop.Outlook
 			GetInspector.Display();
 		}
 
-		public void Close(OlInspectorClose SaveMode)
-		{
-			if (inspector != null) inspector.Close(SaveMode);
-		}
-
 		internal string Describe()
 		{
 			return Class.ToString().Substring(2) + " \"" + Subject + "\"";
@@ -396,7 +384,6 @@ namespace Microsoft.Office.Interop.Outlook
 		public bool Sent { get; private set; }
 		public DateTime SentOn { get; private set; }
 		public DateTime ReceivedTime { get; internal set; }
-		public bool UnRead { get; set; }
 
 		public override int Size
 		{
@@ -646,8 +633,6 @@ namespace Microsoft.Office.Interop.Outlook
 			return r;
 		}
 
-		public void Remove(int Index) { list.Remove(Item(Index)); }
-
 		internal void Drop(Recipient r) { list.Remove(r); }
 
 		public bool ResolveAll()
@@ -855,8 +840,6 @@ namespace Microsoft.Office.Interop.Outlook
 			parent.Fire("AttachmentAdd", a);
 			return a;
 		}
-
-		public void Remove(int Index) { Item(Index).Delete(); }
 
 		public IEnumerator GetEnumerator() { return ((ArrayList)list.Clone()).GetEnumerator(); }
 
