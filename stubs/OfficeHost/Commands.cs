@@ -9,6 +9,7 @@
 //   bars [all]   rightclick   click <caption or Bar>Popup>Caption>
 //   forms   press <button text>   type <control> <text>   check <control>   choose <list> <entry>   closeform
 //   ribbon   ribbonclick <id or label>   panes   pane <title> show|hide   calc <Function>(args) (Office 12, Office12.cs)
+//   outlookbar   shortcut ... (OutlookBar.cs)   options   properties <folder>   ok   cancel (OptionPages.cs)
 //   event <name> [args...] (an application event)   echo <text>   wait <ms> (script only)   quit
 using System;
 using System.Collections;

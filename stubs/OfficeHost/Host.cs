@@ -223,7 +223,8 @@ namespace OfficeHost
 				foreach (MethodInfo m in c.GetMethods(BindingFlags.Static | BindingFlags.Public | BindingFlags.NonPublic | BindingFlags.DeclaredOnly))
 					if (m.IsDefined(attribute, false))
 					{
-						m.Invoke(null, new object[] { t });
+						// as regasm: the type, or for a string parameter the class's registry key
+						m.Invoke(null, new object[] { m.GetParameters()[0].ParameterType == typeof(string) ? (object)("HKEY_CLASSES_ROOT\\CLSID\\" + t.GUID.ToString("B").ToUpperInvariant()) : t });
 						return;
 					}
 		}

@@ -120,12 +120,16 @@ namespace Microsoft.Office.Interop.Outlook
 			((EventSource)window).Fire("Activate");
 		}
 
+		/// <summary>
+		/// When the active window closes, the window that takes its place is activated.
+		/// </summary>
 		internal void Closed(object window)
 		{
 			if (activeWindow != window) return;
 			activeWindow = null;
 			if (explorers.Count > 0) activeWindow = explorers.Item(explorers.Count);
 			else if (inspectors.Count > 0) activeWindow = inspectors.Item(inspectors.Count);
+			if (activeWindow != null) ((EventSource)activeWindow).Fire("Activate");
 		}
 	}
 
