@@ -797,7 +797,9 @@ namespace ObroVik.MSO
 				}
 				catch(Exception Exc)
 				{
-					this.AddinModule.DoError(this, Exc);
+					// Without the Windows GDI (user32/gdi32) the button keeps its caption and no face.
+					if ( !(Exc is EntryPointNotFoundException || Exc is DllNotFoundException) )
+						this.AddinModule.DoError(this, Exc);
 				}
 				finally
 				{
