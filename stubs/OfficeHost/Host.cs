@@ -83,6 +83,7 @@ namespace OfficeHost
 			key = keys[i];
 			progID = progIDs[i];
 			layouts = new BarLayouts(key.Replace(" ", ""));
+			AppDomain.CurrentDomain.AssemblyResolve += FromAddinFolders;
 			if (key == "Outlook")
 				HostApplication = Application = new Application(name, version);
 			else
@@ -105,6 +106,7 @@ namespace OfficeHost
 			}
 			using (RegistryKey k = Registry.ClassesRoot.CreateSubKey("CLSID\\" + clsid + "\\LocalServer32"))
 				k.SetValue("", Assembly.GetExecutingAssembly().Location);
+			InstallOffice12();
 		}
 
 		/// <summary>
@@ -113,7 +115,7 @@ namespace OfficeHost
 		/// </summary>
 		public void Register(string assemblyPath)
 		{
-			Assembly assembly = Assembly.LoadFrom(Path.GetFullPath(assemblyPath));
+			Assembly assembly = LoadAddin(assemblyPath);
 			foreach (Type t in assembly.GetExportedTypes())
 			{
 				ProgIdAttribute progId = (ProgIdAttribute)Attribute.GetCustomAttribute(t, typeof(ProgIdAttribute));
@@ -148,16 +150,71 @@ namespace OfficeHost
 		/// </summary>
 		public void Unregister(string assemblyPath)
 		{
-			Assembly assembly = Assembly.LoadFrom(Path.GetFullPath(assemblyPath));
+			Assembly assembly = LoadAddin(assemblyPath);
 			foreach (Type t in assembly.GetExportedTypes())
 			{
 				ProgIdAttribute progId = (ProgIdAttribute)Attribute.GetCustomAttribute(t, typeof(ProgIdAttribute));
 				if (progId == null || !t.IsClass || t.IsAbstract) continue;
+				Hashtable bars = new Hashtable(StringComparer.OrdinalIgnoreCase), tags = new Hashtable(StringComparer.OrdinalIgnoreCase);
+				Records(bars, tags);
 				CallRegisterFunction(t, typeof(ComUnregisterFunctionAttribute));
+				Hashtable barsLeft = new Hashtable(StringComparer.OrdinalIgnoreCase), tagsLeft = new Hashtable(StringComparer.OrdinalIgnoreCase);
+				Records(barsLeft, tagsLeft);
+				foreach (string name in barsLeft.Keys) bars.Remove(name);
+				foreach (string tag in tagsLeft.Keys) tags.Remove(tag);
+				// the bars and controls whose records the add-in removed go with it
+				layouts.Forget(bars, tags);
 				Registry.ClassesRoot.DeleteSubKeyTree(progId.Value, false);
 				Registry.ClassesRoot.DeleteSubKeyTree("CLSID\\" + t.GUID.ToString("B").ToUpperInvariant(), false);
 				Log("unregistered: " + progId.Value);
 			}
+		}
+
+		/// <summary>
+		/// The bars (by name) and controls (by tag) that the add-ins record under their AddIns keys.
+		/// </summary>
+		private void Records(Hashtable bars, Hashtable tags)
+		{
+			using (RegistryKey list = Registry.CurrentUser.OpenSubKey(AddInsKey))
+				if (list != null)
+					foreach (string addin in list.GetSubKeyNames())
+					{
+						using (RegistryKey k = list.OpenSubKey(addin + "\\CommandBars"))
+							if (k != null)
+								foreach (string tag in k.GetSubKeyNames())
+									using (RegistryKey bar = k.OpenSubKey(tag))
+										bars[Convert.ToString(bar.GetValue("", ""))] = true;
+						using (RegistryKey k = list.OpenSubKey(addin + "\\Controls"))
+							if (k != null)
+								foreach (string tag in k.GetSubKeyNames()) tags[tag] = true;
+					}
+		}
+
+		private string AddInsKey
+		{
+			get { return (key == "MapPoint" || key == "Visio" ? "Software\\Microsoft\\" : "Software\\Microsoft\\Office\\") + key + "\\AddIns"; }
+		}
+
+		private readonly ArrayList addinFolders = new ArrayList();
+
+		/// <summary>
+		/// An assembly that an add-in needs and the host's folder lacks comes from an add-in's own
+		/// folder, as COM's loading of the add-in from its code base finds it there.
+		/// </summary>
+		private Assembly FromAddinFolders(object sender, ResolveEventArgs e)
+		{
+			string file = new AssemblyName(e.Name).Name + ".dll";
+			foreach (string folder in addinFolders)
+				if (File.Exists(Path.Combine(folder, file)))
+					return Assembly.LoadFrom(Path.Combine(folder, file));
+			return null;
+		}
+
+		private Assembly LoadAddin(string path)
+		{
+			string folder = Path.GetDirectoryName(Path.GetFullPath(path));
+			if (!addinFolders.Contains(folder)) addinFolders.Add(folder);
+			return Assembly.LoadFrom(Path.GetFullPath(path));
 		}
 
 		private static void CallRegisterFunction(Type t, Type attribute)
@@ -166,33 +223,37 @@ namespace OfficeHost
 				foreach (MethodInfo m in c.GetMethods(BindingFlags.Static | BindingFlags.Public | BindingFlags.NonPublic | BindingFlags.DeclaredOnly))
 					if (m.IsDefined(attribute, false))
 					{
-						m.Invoke(null, new object[] { t });
+						// as regasm: the type, or for a string parameter the class's registry key
+						m.Invoke(null, new object[] { m.GetParameters()[0].ParameterType == typeof(string) ? (object)("HKEY_CLASSES_ROOT\\CLSID\\" + t.GUID.ToString("B").ToUpperInvariant()) : t });
 						return;
 					}
 		}
 
 		/// <summary>
 		/// Starts as Office does: opens the explorer, connects every add-in that the registry lists
-		/// with LoadBehavior 3 (OnConnection, OnAddInsUpdate), then calls OnStartupComplete.
+		/// with LoadBehavior 3 (OnConnection, OnAddInsUpdate), then calls OnStartupComplete. With
+		/// ProgIds given, only those of them are connected (for a test that must not load the
+		/// add-ins other runs left registered).
 		/// </summary>
-		public void Start()
+		public void Start(params string[] only)
 		{
 			started = true;
 			Log(name + " " + version + " started");
 			if (Application != null)
 				Application.Explorers.Add(Application.Session.GetDefaultFolder(OlDefaultFolders.olFolderInbox)).Activate();
-			string addIns = (key == "MapPoint" || key == "Visio" ? "Software\\Microsoft\\" : "Software\\Microsoft\\Office\\") + key + "\\AddIns";
 			Hashtable tried = new Hashtable(StringComparer.OrdinalIgnoreCase);
 			foreach (RegistryKey root in new RegistryKey[] { Registry.CurrentUser, Registry.LocalMachine })
-				using (RegistryKey list = root.OpenSubKey(addIns))
+				using (RegistryKey list = root.OpenSubKey(AddInsKey))
 					if (list != null)
 						foreach (string progId in list.GetSubKeyNames())
 							using (RegistryKey k = list.OpenSubKey(progId))
-								if (Convert.ToInt32(k.GetValue("LoadBehavior", 0)) == 3 && !tried.ContainsKey(progId))
+								if (Convert.ToInt32(k.GetValue("LoadBehavior", 0)) == 3 && !tried.ContainsKey(progId)
+									&& (only.Length == 0 || Array.Exists(only, p => String.Compare(p, progId, true) == 0)))
 								{
 									tried[progId] = true;
 									Connect(progId, Convert.ToString(k.GetValue("Description", "")));
 								}
+			ConnectAutomationAddIns();
 			Array custom = new object[0];
 			foreach (COMAddIn addin in addins)
 				try
@@ -213,23 +274,29 @@ namespace OfficeHost
 		/// </summary>
 		private void Connect(string progId, string description)
 		{
+			string clsid = null;
+			using (RegistryKey k = Registry.ClassesRoot.OpenSubKey(progId + "\\CLSID"))
+				if (k != null) clsid = Convert.ToString(k.GetValue(""));
+			// the CLSID's ProgId value keeps the ProgId's case (key names may not)
+			if (clsid != null)
+				using (RegistryKey k = Registry.ClassesRoot.OpenSubKey("CLSID\\" + clsid + "\\ProgId"))
+					if (k != null) progId = Convert.ToString(k.GetValue("", progId));
 			COMAddIn addin = new COMAddIn(progId, description);
 			try
 			{
-				string clsid;
-				using (RegistryKey k = Registry.ClassesRoot.OpenSubKey(progId + "\\CLSID"))
-					clsid = Convert.ToString(k.GetValue(""));
+				if (clsid == null)
+					throw new COMException("Class not registered", unchecked((int)0x80040154));
 				object instance;
 				using (RegistryKey s = Registry.ClassesRoot.OpenSubKey("CLSID\\" + clsid + "\\InprocServer32"))
 				{
 					string codeBase = Convert.ToString(s.GetValue("CodeBase", ""));
-					Assembly assembly = codeBase != "" ? Assembly.LoadFrom(new Uri(codeBase).LocalPath) : Assembly.Load(Convert.ToString(s.GetValue("Assembly")));
+					Assembly assembly = codeBase != "" ? LoadAddin(new Uri(codeBase).LocalPath) : Assembly.Load(Convert.ToString(s.GetValue("Assembly")));
 					instance = Activator.CreateInstance(assembly.GetType(Convert.ToString(s.GetValue("Class")), true));
 				}
-				addin.Guid = clsid;
 				addin.Object = instance;
 				Array custom = new object[0];
 				((IDTExtensibility2)instance).OnConnection(HostApplication, ext_ConnectMode.ext_cm_Startup, addin, ref custom);
+				Connected(addin, instance);
 				addin.Connect = true;
 				addins.Add(addin);
 				((IDTExtensibility2)instance).OnAddInsUpdate(ref custom);
@@ -248,9 +315,11 @@ namespace OfficeHost
 		/// A control just added is reported once its adder has set it up (after the call or
 		/// command that added it), so that the report shows its caption and tag.
 		/// </summary>
+		internal bool restoring;
+
 		internal void Added(CommandBarControl c)
 		{
-			added.Add(c);
+			if (!restoring) added.Add(c);
 		}
 
 		internal void ReportAdded()

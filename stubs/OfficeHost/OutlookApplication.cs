@@ -104,6 +104,7 @@ namespace Microsoft.Office.Interop.Outlook
 		internal OutlookItem NewItem(OlItemType type)
 		{
 			if (type == OlItemType.olContactItem) return new ContactItem(session, null);
+			if (type == OlItemType.olDistributionListItem) return new DistListItem(session, null);
 			if (type == OlItemType.olMailItem) return new MailItem(session, null);
 			throw new COMException("The stand-in makes mail and contact items only.");
 		}
@@ -119,12 +120,16 @@ namespace Microsoft.Office.Interop.Outlook
 			((EventSource)window).Fire("Activate");
 		}
 
+		/// <summary>
+		/// When the active window closes, the window that takes its place is activated.
+		/// </summary>
 		internal void Closed(object window)
 		{
 			if (activeWindow != window) return;
 			activeWindow = null;
 			if (explorers.Count > 0) activeWindow = explorers.Item(explorers.Count);
 			else if (inspectors.Count > 0) activeWindow = inspectors.Item(inspectors.Count);
+			if (activeWindow != null) ((EventSource)activeWindow).Fire("Activate");
 		}
 	}
 
@@ -194,7 +199,7 @@ namespace Microsoft.Office.Interop.Outlook
 
 		internal MAPIFolder DefaultFolderFor(OutlookItem item)
 		{
-			return GetDefaultFolder(item is ContactItem ? OlDefaultFolders.olFolderContacts : OlDefaultFolders.olFolderDrafts);
+			return GetDefaultFolder(item is ContactItem || item is DistListItem ? OlDefaultFolders.olFolderContacts : OlDefaultFolders.olFolderDrafts);
 		}
 
 		/// <summary>
@@ -250,7 +255,7 @@ namespace Microsoft.Office.Interop.Outlook
 		public IEnumerator GetEnumerator() { return ((ArrayList)list.Clone()).GetEnumerator(); }
 	}
 
-	public class Explorer : EventSource
+	public partial class Explorer : EventSource
 	{
 		private readonly Application application;
 		private MAPIFolder currentFolder;
@@ -300,8 +305,6 @@ namespace Microsoft.Office.Interop.Outlook
 
 		public void Activate() { application.Activate(this); }
 
-		public void Display() { Activate(); }
-
 		public void Close()
 		{
 			Fire("Close");
@@ -337,18 +340,11 @@ namespace Microsoft.Office.Interop.Outlook
 		public OlObjectClass Class { get { return OlObjectClass.olInspectors; } }
 		public Inspector Item(object Index) { return (Inspector)list[Convert.ToInt32(Index) - 1]; }
 
-		/// <summary>
-		/// The item's inspector, not yet shown.
-		/// </summary>
-		public Inspector Add(object Item)
-		{
-			return ((OutlookItem)Item).GetInspector;
-		}
-
 		internal void Opened(Inspector i)
 		{
 			list.Add(i);
-			Host.Log("inspector opened: " + i.Caption);
+			MailItem mail = i.CurrentItem as MailItem;
+			Host.Log("inspector opened: " + i.Caption + (mail != null ? " (" + mail.BodyFormat + ")" : ""));
 			Fire("NewInspector", i);
 		}
 

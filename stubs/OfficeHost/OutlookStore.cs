@@ -163,11 +163,6 @@ namespace Microsoft.Office.Interop.Outlook
 			return item;
 		}
 
-		public void Remove(int Index)
-		{
-			((OutlookItem)Item(Index)).Delete();
-		}
-
 		/// <summary>
 		/// The items that meet a filter of conditions like [Name] = "value" or [Name] &lt;&gt; vbNullString,
 		/// joined with And and Or (And binds first).
@@ -262,13 +257,11 @@ namespace Microsoft.Office.Interop.Outlook
 		{
 			this.session = session;
 			this.folder = folder;
-			CreationTime = DateTime.Now;
 		}
 
 		public virtual string Subject { get; set; }
 		public string Body { get; set; }
 		public bool Saved { get; internal set; }
-		public DateTime CreationTime { get; private set; }
 		public abstract OlObjectClass Class { get; }
 		public abstract string MessageClass { get; }
 		public MAPIFolder Parent { get { return folder; } }
@@ -361,11 +354,6 @@ namespace Microsoft.Office.Interop.Outlook
 			GetInspector.Display();
 		}
 
-		public void Close(OlInspectorClose SaveMode)
-		{
-			if (inspector != null) inspector.Close(SaveMode);
-		}
-
 		internal string Describe()
 		{
 			return Class.ToString().Substring(2) + " \"" + Subject + "\"";
@@ -396,7 +384,6 @@ namespace Microsoft.Office.Interop.Outlook
 		public bool Sent { get; private set; }
 		public DateTime SentOn { get; private set; }
 		public DateTime ReceivedTime { get; internal set; }
-		public bool UnRead { get; set; }
 
 		public override int Size
 		{
@@ -485,7 +472,12 @@ namespace Microsoft.Office.Interop.Outlook
 			Saved = true;
 			if (inspector != null) inspector.Close(OlInspectorClose.olDiscard);
 			StringBuilder to = new StringBuilder();
-			foreach (Recipient r in recipients) to.Append(to.Length > 0 ? "; " : "").Append(r.Address);
+			foreach (Recipient r in recipients)
+				if (r.AddressEntry.Members == null)
+					to.Append(to.Length > 0 ? "; " : "").Append(r.Address);
+				else
+					foreach (AddressEntry e in r.AddressEntry.Members)
+						to.Append(to.Length > 0 ? "; " : "").Append(e.Address);
 			Host.Log("mail sent: \"" + Subject + "\" to " + to + " (" + BodyFormat + ", " + attachments.Count + " attachment(s))");
 			Move(session.GetDefaultFolder(OlDefaultFolders.olFolderSentMail));
 		}
@@ -566,6 +558,55 @@ namespace Microsoft.Office.Interop.Outlook
 		}
 	}
 
+	/// <summary>
+	/// A distribution list in Contacts: a name for a group of addresses.
+	/// </summary>
+	public class DistListItem : OutlookItem
+	{
+		private readonly Recipients members;
+
+		internal DistListItem(NameSpace session, MAPIFolder folder) : base(session, folder)
+		{
+			members = new Recipients(null);
+			DLName = "";
+		}
+
+		public override OlObjectClass Class { get { return OlObjectClass.olDistributionList; } }
+		public override string MessageClass { get { return "IPM.DistList"; } }
+		public string DLName { get; set; }
+		public override string Subject { get { return DLName; } set { DLName = value; } }
+		public int MemberCount { get { return members.Count; } }
+
+		public Recipient GetMember(int Index) { return members.Item(Index); }
+
+		/// <summary>
+		/// Adds a member resolved as a recipient is (an address or a contact's name).
+		/// </summary>
+		public void AddMember(Recipient Recipient)
+		{
+			Recipient member = members.Add(Recipient.Name);
+			member.session = session;
+			if (!member.Resolve())
+				throw new COMException("Outlook does not recognize the member " + Recipient.Name + ".");
+		}
+
+		internal override OutlookItem MemberwiseCopy()
+		{
+			DistListItem copy = new DistListItem(session, folder);
+			copy.DLName = DLName;
+			foreach (Recipient r in members) copy.members.Add(r.Name).session = session;
+			return copy;
+		}
+
+		internal AddressEntries Entries()
+		{
+			AddressEntries entries = new AddressEntries();
+			foreach (Recipient r in members)
+				if (r.Resolve()) entries.list.Add(r.AddressEntry);
+			return entries;
+		}
+	}
+
 	public class Recipients : IEnumerable
 	{
 		private readonly MailItem parent;
@@ -592,8 +633,6 @@ namespace Microsoft.Office.Interop.Outlook
 			return r;
 		}
 
-		public void Remove(int Index) { list.Remove(Item(Index)); }
-
 		internal void Drop(Recipient r) { list.Remove(r); }
 
 		public bool ResolveAll()
@@ -606,7 +645,7 @@ namespace Microsoft.Office.Interop.Outlook
 
 		public IEnumerator GetEnumerator() { return ((ArrayList)list.Clone()).GetEnumerator(); }
 
-		internal NameSpace Session { get { return parent.Session; } }
+		internal NameSpace Session { get { return parent != null ? parent.Session : null; } }
 
 		internal string Names(OlMailRecipientType type)
 		{
@@ -633,6 +672,7 @@ namespace Microsoft.Office.Interop.Outlook
 	{
 		private readonly Recipients parent;
 		private AddressEntry entry;
+		internal NameSpace session;
 
 		internal Recipient(Recipients parent, string name)
 		{
@@ -658,12 +698,18 @@ namespace Microsoft.Office.Interop.Outlook
 			else if (Name.IndexOf('@') > 0 && Name.IndexOf(' ') < 0)
 				entry = new AddressEntry(Name, Name);
 			else
-				foreach (object o in parent.Session.GetDefaultFolder(OlDefaultFolders.olFolderContacts).Items)
+				foreach (object o in (session ?? parent.Session).GetDefaultFolder(OlDefaultFolders.olFolderContacts).Items)
 				{
 					ContactItem c = o as ContactItem;
 					if (c != null && c.Email1Address != "" && String.Compare(c.FullName, Name.Trim(), true) == 0)
 					{
 						entry = new AddressEntry(c.FullName, c.Email1Address);
+						break;
+					}
+					DistListItem list = o as DistListItem;
+					if (list != null && String.Compare(list.DLName, Name.Trim(), true) == 0)
+					{
+						entry = new AddressEntry(list.DLName, list.DLName) { members = list.Entries() };
 						break;
 					}
 				}
@@ -688,10 +734,12 @@ namespace Microsoft.Office.Interop.Outlook
 		public string ID { get { return "SMTP:" + Address.ToUpperInvariant(); } }
 		public OlObjectClass Class { get { return OlObjectClass.olAddressEntry; } }
 
+		internal AddressEntries members;
+
 		/// <summary>
-		/// A single address has no members; only a distribution list would.
+		/// The addresses of a distribution list; a single address has none.
 		/// </summary>
-		public AddressEntries Members { get { return null; } }
+		public AddressEntries Members { get { return members; } }
 
 		/// <summary>
 		/// The MAPI object behind the entry: in the stand-in, the entry itself.
@@ -792,8 +840,6 @@ namespace Microsoft.Office.Interop.Outlook
 			parent.Fire("AttachmentAdd", a);
 			return a;
 		}
-
-		public void Remove(int Index) { Item(Index).Delete(); }
 
 		public IEnumerator GetEnumerator() { return ((ArrayList)list.Clone()).GetEnumerator(); }
 

@@ -39,6 +39,14 @@ namespace OfficeHost
 			ui.CreateControl();
 			IntPtr handle = ui.Handle;
 			host.Quitted += delegate { System.Windows.Forms.Application.ExitThread(); };
+			System.Windows.Forms.Application.Idle += delegate
+			{
+				if (running > 0 && DialogOpen())
+				{
+					idleInDialog = true;
+					progress.Set();
+				}
+			};
 			TextReader input = script != null ? new StreamReader(script) : Console.In;
 			Thread reader = new Thread(delegate() { Feed(host, ui, input); });
 			reader.IsBackground = true;
@@ -48,18 +56,26 @@ namespace OfficeHost
 		}
 
 		/// <summary>
-		/// Hands each command to the UI thread and waits until it is done, or until the UI thread
-		/// is idle in a dialog that the command opened (the next commands then answer it).
+		/// Hands each command to the UI thread and waits until it and the commands it ran inside
+		/// of are done, or until the UI thread is idle in an open dialog (which the next commands
+		/// then answer).
 		/// </summary>
 		private static void Feed(Host host, Control ui, TextReader input)
 		{
-			// the start runs on the UI thread like a command, so that a dialog it shows can be
-			// answered by the first commands
-			Run(ui, host.Start);
+			// the commands that fill the store (folder, mail, contact, user) at the top of the input
+			// run before the add-ins start, as the store's content is there when Outlook starts;
+			// the start then runs on the UI thread like a command, so that a dialog it shows can
+			// be answered by the next commands
+			bool started = false;
 			string line;
 			while ((line = input.ReadLine()) != null)
 			{
 				string trimmed = line.Trim();
+				if (!started && !System.Text.RegularExpressions.Regex.IsMatch(trimmed, "^(#.*|folder\\b.*|mail\\b.*|contact\\b.*|distlist\\b.*|user\\b.*|echo\\b.*|)$"))
+				{
+					started = true;
+					Run(ui, delegate { host.Start(); });
+				}
 				if (trimmed.StartsWith("wait "))
 				{
 					Thread.Sleep(Int32.Parse(trimmed.Substring(5).Trim()));
@@ -69,6 +85,7 @@ namespace OfficeHost
 				Run(ui, delegate { host.Execute(trimmed); });
 				if (trimmed == "quit") return;
 			}
+			if (!started) Run(ui, delegate { host.Start(); });
 			Run(ui, host.Quit);
 		}
 
@@ -77,13 +94,17 @@ namespace OfficeHost
 			if (line != "> ") Host.Log(line);
 		}
 
+		private static int running;
+		private static volatile bool idleInDialog;
+		private static readonly AutoResetEvent progress = new AutoResetEvent(false);
+
 		private static void Run(Control ui, MethodInvoker step)
 		{
-			ManualResetEvent done = new ManualResetEvent(false);
-			EventHandler idle = delegate { done.Set(); };
+			bool finished = false;
+			idleInDialog = false;
+			Interlocked.Increment(ref running);
 			ui.BeginInvoke((MethodInvoker)delegate
 			{
-				System.Windows.Forms.Application.Idle += idle;
 				try
 				{
 					step();
@@ -94,11 +115,24 @@ namespace OfficeHost
 				}
 				finally
 				{
-					System.Windows.Forms.Application.Idle -= idle;
-					done.Set();
+					finished = true;
+					Interlocked.Decrement(ref running);
+					progress.Set();
 				}
 			});
-			done.WaitOne();
+			while (!(finished && running == 0) && !idleInDialog)
+				progress.WaitOne();
+		}
+
+		/// <summary>
+		/// Whether a modal dialog is open and not closing.
+		/// </summary>
+		private static bool DialogOpen()
+		{
+			foreach (Form form in System.Windows.Forms.Application.OpenForms)
+				if (form.Visible && form.Modal && form.DialogResult == DialogResult.None)
+					return true;
+			return false;
 		}
 	}
 }
