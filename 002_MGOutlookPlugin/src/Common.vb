@@ -323,7 +323,7 @@ Module Common
                 [IconVal] = 0
         End Select
 
-        Dim msgRetVal As DialogResult = MessageBox.Show([Message], [Caption], [ButtonsVal], [IconVal])
+        Dim msgRetVal As DialogResult = MessageBox.Show([Message], [Caption], CType([ButtonsVal], MessageBoxButtons), CType([IconVal], MessageBoxIcon))
         Dim response As String
 
         Select Case msgRetVal

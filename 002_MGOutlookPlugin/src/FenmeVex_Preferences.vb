@@ -27,12 +27,12 @@ Public Class MGPreferences
     Public MGDebugPhpServerAccount As String = "dev"
 
     ''' <summary>
-    ''' Private, so never written to the preferences file. GetUrl replaces #account# with
-    ''' MGDebugPhpServerAccount.
+    ''' The servers' addresses, kept in the preferences file like the flags that choose one.
+    ''' GetUrl replaces #account# with MGDebugPhpServerAccount.
     ''' </summary>
-    Private MGDebugUrl As String = "https://php.dev-server.example/#account#/"
-    Private MGStagingUrl As String = "https://staging.app-server.example/"
-    Private MGDeployUrl As String = "https://www.app-server.example/"
+    Public MGDebugUrl As String = "https://php.dev-server.example/#account#/"
+    Public MGStagingUrl As String = "https://staging.app-server.example/"
+    Public MGDeployUrl As String = "https://www.app-server.example/"
 
     '----------------------------------------------------------------------------------------------------
     Public Sub New()
@@ -73,6 +73,9 @@ Public Class MGPreferences
             MGDebugUseStagingServer = TestBooleanValue(theMGPreferences.MGDebugUseStagingServer, False)
             MGDebugUseDevServer = TestBooleanValue(theMGPreferences.MGDebugUseDevServer, False)
             MGDebugPhpServerAccount = theMGPreferences.MGDebugPhpServerAccount
+            MGDebugUrl = theMGPreferences.MGDebugUrl
+            MGStagingUrl = theMGPreferences.MGStagingUrl
+            MGDeployUrl = theMGPreferences.MGDeployUrl
 
             theMGPreferences = Nothing
             xml = Nothing
