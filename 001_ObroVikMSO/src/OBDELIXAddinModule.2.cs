@@ -653,16 +653,16 @@ namespace ObroVik.MSO
         // The previous command bars object is released before it is replaced; a value that is not
         // _ICommandBars is stored as null.
         if (this.icmdBars != null)
-          Marshal.ReleaseComObject(this.icmdBars);
+          Globals.ReleaseComObject(this.icmdBars);
         this.icmdBars = value as _ICommandBars;
       }
     }
 
     [Browsable(true)]
-    [Description("Returns an OBDELIXCustomTaskPaneCollection collection of custom task panes.")]
+    [Description("Returns an OBDELIXTaskPaneCollection collection of custom task panes.")]
     [DesignerSerializationVisibility(DesignerSerializationVisibility.Content)]
     [Editor(typeof(OBDELIXTaskPaneCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
-    public virtual OBDELIXCustomTaskPaneCollection TaskPanes
+    public virtual OBDELIXTaskPaneCollection TaskPanes
     {
       get { return taskPanes; }
     }
