@@ -271,7 +271,7 @@ Public Class AddinModule
         strExceptLink = e.OBDELIXError.HelpLink
         Dim strSource As String = e.OBDELIXError.Source
         Dim strStackTrace As String = e.OBDELIXError.StackTrace
-        Dim strTargetSite As String = e.OBDELIXError.TargetSite.Name()
+        Dim strTargetSite As String = e.OBDELIXError.TargetSite?.Name()
 
         strException = "SalesGenius plug-in exception thrown:" & vbCrLf & _
                        "Message = " & strExceptMsg & vbCrLf & _
