@@ -69,14 +69,19 @@ Public Class JobTests
         Assert.Equal(1, Folder(OlDefaultFolders.olFolderDrafts).Count)
     End Sub
 
+    ''' <summary>
+    ''' Help opens its page through the shell, which Mono cannot do here: the failure is the error
+    ''' that the framework reports and that goes to the debug file and the server.
+    ''' </summary>
     <Fact>
-    Public Sub StartupWritesTheDebugFileAndErrorsGoToTheServer()
+    Public Sub StartupWritesTheDebugFileAndHelpsErrorGoesToTheServer()
         Prefs()
-        Run("new contact FirstName=Carl", "click Send With SalesGenius")
+        Dim reports As Integer = Split(ServerData(), "<Kind>reportError</Kind>").Length
+        Run("click SalesGenius Plug-in Help")
         Dim debug As String = DebugFile()
         Assert.StartsWith("*** Startup at ", debug)
-        Assert.Contains("SalesGenius plug-in exception thrown:", debug)
-        Assert.Contains("<Kind>reportError</Kind>", ServerData())
+        Assert.Contains("SalesGenius plug-in exception thrown:" & vbCrLf & "Message = Cannot find the specified file", debug)
+        Assert.True(Split(ServerData(), "<Kind>reportError</Kind>").Length > reports)
     End Sub
 
     <Fact>

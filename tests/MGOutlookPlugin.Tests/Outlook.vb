@@ -51,12 +51,14 @@ Public Module Outlook
         Dim t As New Thread(Sub()
                                 Try
                                     OfficeHost.Program.Main(args.ToArray())
+                                Catch ex As ThreadAbortException
                                 Catch ex As Exception
                                     failure = ex
                                 End Try
                             End Sub)
         ' Under Mono the message loop of a thread other than the first keeps running after
-        ' Outlook has closed, so the run ends with Outlook's own last line.
+        ' Outlook has closed, so the run ends with Outlook's own last line and the loop is ended
+        ' (its idle events would answer the next run's commands).
         t.IsBackground = True
         t.SetApartmentState(ApartmentState.STA)
         t.Start()
@@ -64,6 +66,10 @@ Public Module Outlook
         Do Until t.Join(100) OrElse log.ToString().Contains("Outlook closed") OrElse waited > 1200
             waited += 1
         Loop
+        If t.IsAlive Then
+            t.Abort()
+            t.Join(5000)
+        End If
         Assert.Null(failure)
         Assert.True(waited <= 1200, "Outlook did not quit:" & vbLf & log.ToString())
         Return log.ToString()
