@@ -39,7 +39,15 @@ namespace OfficeHost
 			return o != null && !(o is Missing) && !(o is DBNull);
 		}
 
-		private readonly string key;
+		/// <summary>
+		/// The applications the framework serves: the key that names them in the registry, and
+		/// their ProgID (as in the framework's Consts).
+		/// </summary>
+		private static readonly string[] keys = { "Excel", "Word", "Outlook", "PowerPoint", "Access", "MS Project", "FrontPage", "MapPoint", "Visio", "Publisher", "InfoPath" };
+		private static readonly string[] progIDs = { "Excel.Application", "Word.Application", "Outlook.Application", "PowerPoint.Application", "Access.Application",
+			"MSProject.Application", "FrontPage.Application", "MapPoint.Application", "Visio.Application", "Publisher.Application", "InfoPath.Application" };
+
+		private readonly string key, progID, name, version;
 		private readonly ArrayList addins = new ArrayList();
 		internal readonly BarLayouts layouts;
 		private bool quitting;
@@ -50,20 +58,37 @@ namespace OfficeHost
 		/// </summary>
 		public event EventHandler Quitted;
 
+		/// <summary>
+		/// Outlook's application object (null when the host presents another application).
+		/// </summary>
 		public Application Application { get; private set; }
 
 		/// <summary>
-		/// A host that presents itself under the name and version given (Outlook, "11.0").
+		/// The application object that the add-ins get: Outlook's, or another application's.
+		/// </summary>
+		public EventSource HostApplication { get; private set; }
+
+		/// <summary>
+		/// A host that presents itself under the name and version given (Outlook, "11.0"; or
+		/// Word, Excel ... "Microsoft Word" and the like).
 		/// </summary>
 		public Host(string name, string version)
 		{
 			Current = this;
-			key = name.Replace("Microsoft ", "").Replace("Office ", "").Trim();
-			Application = new Application(name, version);
-			layouts = new BarLayouts(key);
+			this.name = name;
+			this.version = version;
+			int i = Array.FindIndex(keys, k => name.IndexOf(k, StringComparison.OrdinalIgnoreCase) >= 0 || name.IndexOf(k.Replace("MS ", ""), StringComparison.OrdinalIgnoreCase) >= 0);
+			if (i < 0)
+				throw new ArgumentException("not an Office application the framework serves: " + name);
+			key = keys[i];
+			progID = progIDs[i];
+			layouts = new BarLayouts(key.Replace(" ", ""));
+			AppDomain.CurrentDomain.AssemblyResolve += FromAddinFolders;
+			if (key == "Outlook")
+				HostApplication = Application = new Application(name, version);
+			else
+				HostApplication = new OfficeApplication(name, version);
 		}
-
-		private string ProgID { get { return key + ".Application"; } }
 
 		/// <summary>
 		/// Registers the host the way its setup does: its ProgID with the current version and its
@@ -71,16 +96,17 @@ namespace OfficeHost
 		/// </summary>
 		public void Install()
 		{
-			string clsid = key == "Outlook" ? "{0006F03A-0000-0000-C000-000000000046}" : new Guid(MD5.Create().ComputeHash(Encoding.UTF8.GetBytes(ProgID))).ToString("B").ToUpperInvariant();
-			string major = Application.Version.Split('.')[0];
-			using (RegistryKey k = Registry.ClassesRoot.CreateSubKey(ProgID))
+			string clsid = key == "Outlook" ? "{0006F03A-0000-0000-C000-000000000046}" : new Guid(MD5.Create().ComputeHash(Encoding.UTF8.GetBytes(progID))).ToString("B").ToUpperInvariant();
+			string major = version.Split('.')[0];
+			using (RegistryKey k = Registry.ClassesRoot.CreateSubKey(progID))
 			{
-				k.SetValue("", Application.Name);
+				k.SetValue("", name);
 				using (RegistryKey c = k.CreateSubKey("CLSID")) c.SetValue("", clsid);
-				using (RegistryKey c = k.CreateSubKey("CurVer")) c.SetValue("", ProgID + "." + major);
+				using (RegistryKey c = k.CreateSubKey("CurVer")) c.SetValue("", progID + "." + major);
 			}
 			using (RegistryKey k = Registry.ClassesRoot.CreateSubKey("CLSID\\" + clsid + "\\LocalServer32"))
 				k.SetValue("", Assembly.GetExecutingAssembly().Location);
+			InstallOffice12();
 		}
 
 		/// <summary>
@@ -89,7 +115,7 @@ namespace OfficeHost
 		/// </summary>
 		public void Register(string assemblyPath)
 		{
-			Assembly assembly = Assembly.LoadFrom(Path.GetFullPath(assemblyPath));
+			Assembly assembly = LoadAddin(assemblyPath);
 			foreach (Type t in assembly.GetExportedTypes())
 			{
 				ProgIdAttribute progId = (ProgIdAttribute)Attribute.GetCustomAttribute(t, typeof(ProgIdAttribute));
@@ -124,16 +150,71 @@ namespace OfficeHost
 		/// </summary>
 		public void Unregister(string assemblyPath)
 		{
-			Assembly assembly = Assembly.LoadFrom(Path.GetFullPath(assemblyPath));
+			Assembly assembly = LoadAddin(assemblyPath);
 			foreach (Type t in assembly.GetExportedTypes())
 			{
 				ProgIdAttribute progId = (ProgIdAttribute)Attribute.GetCustomAttribute(t, typeof(ProgIdAttribute));
 				if (progId == null || !t.IsClass || t.IsAbstract) continue;
+				Hashtable bars = new Hashtable(StringComparer.OrdinalIgnoreCase), tags = new Hashtable(StringComparer.OrdinalIgnoreCase);
+				Records(bars, tags);
 				CallRegisterFunction(t, typeof(ComUnregisterFunctionAttribute));
+				Hashtable barsLeft = new Hashtable(StringComparer.OrdinalIgnoreCase), tagsLeft = new Hashtable(StringComparer.OrdinalIgnoreCase);
+				Records(barsLeft, tagsLeft);
+				foreach (string name in barsLeft.Keys) bars.Remove(name);
+				foreach (string tag in tagsLeft.Keys) tags.Remove(tag);
+				// the bars and controls whose records the add-in removed go with it
+				layouts.Forget(bars, tags);
 				Registry.ClassesRoot.DeleteSubKeyTree(progId.Value, false);
 				Registry.ClassesRoot.DeleteSubKeyTree("CLSID\\" + t.GUID.ToString("B").ToUpperInvariant(), false);
 				Log("unregistered: " + progId.Value);
 			}
+		}
+
+		/// <summary>
+		/// The bars (by name) and controls (by tag) that the add-ins record under their AddIns keys.
+		/// </summary>
+		private void Records(Hashtable bars, Hashtable tags)
+		{
+			using (RegistryKey list = Registry.CurrentUser.OpenSubKey(AddInsKey))
+				if (list != null)
+					foreach (string addin in list.GetSubKeyNames())
+					{
+						using (RegistryKey k = list.OpenSubKey(addin + "\\CommandBars"))
+							if (k != null)
+								foreach (string tag in k.GetSubKeyNames())
+									using (RegistryKey bar = k.OpenSubKey(tag))
+										bars[Convert.ToString(bar.GetValue("", ""))] = true;
+						using (RegistryKey k = list.OpenSubKey(addin + "\\Controls"))
+							if (k != null)
+								foreach (string tag in k.GetSubKeyNames()) tags[tag] = true;
+					}
+		}
+
+		private string AddInsKey
+		{
+			get { return (key == "MapPoint" || key == "Visio" ? "Software\\Microsoft\\" : "Software\\Microsoft\\Office\\") + key + "\\AddIns"; }
+		}
+
+		private readonly ArrayList addinFolders = new ArrayList();
+
+		/// <summary>
+		/// An assembly that an add-in needs and the host's folder lacks comes from an add-in's own
+		/// folder, as COM's loading of the add-in from its code base finds it there.
+		/// </summary>
+		private Assembly FromAddinFolders(object sender, ResolveEventArgs e)
+		{
+			string file = new AssemblyName(e.Name).Name + ".dll";
+			foreach (string folder in addinFolders)
+				if (File.Exists(Path.Combine(folder, file)))
+					return Assembly.LoadFrom(Path.Combine(folder, file));
+			return null;
+		}
+
+		private Assembly LoadAddin(string path)
+		{
+			string folder = Path.GetDirectoryName(Path.GetFullPath(path));
+			if (!addinFolders.Contains(folder)) addinFolders.Add(folder);
+			return Assembly.LoadFrom(Path.GetFullPath(path));
 		}
 
 		private static void CallRegisterFunction(Type t, Type attribute)
@@ -149,26 +230,35 @@ namespace OfficeHost
 
 		/// <summary>
 		/// Starts as Office does: opens the explorer, connects every add-in that the registry lists
-		/// with LoadBehavior 3 (OnConnection, OnAddInsUpdate), then calls OnStartupComplete.
+		/// with LoadBehavior 3 (OnConnection, OnAddInsUpdate), then calls OnStartupComplete. With
+		/// ProgIds given, only those of them are connected (for a test that must not load the
+		/// add-ins other runs left registered).
 		/// </summary>
-		public void Start()
+		public void Start(params string[] only)
 		{
 			started = true;
-			Log(Application.Name + " " + Application.Version + " started");
-			Explorer explorer = Application.Explorers.Add(Application.Session.GetDefaultFolder(OlDefaultFolders.olFolderInbox));
-			explorer.Activate();
+			Log(name + " " + version + " started");
+			if (Application != null)
+				Application.Explorers.Add(Application.Session.GetDefaultFolder(OlDefaultFolders.olFolderInbox)).Activate();
+			Hashtable tried = new Hashtable(StringComparer.OrdinalIgnoreCase);
 			foreach (RegistryKey root in new RegistryKey[] { Registry.CurrentUser, Registry.LocalMachine })
-				using (RegistryKey list = root.OpenSubKey("Software\\Microsoft\\Office\\" + key + "\\AddIns"))
+				using (RegistryKey list = root.OpenSubKey(AddInsKey))
 					if (list != null)
 						foreach (string progId in list.GetSubKeyNames())
 							using (RegistryKey k = list.OpenSubKey(progId))
-								if (Convert.ToInt32(k.GetValue("LoadBehavior", 0)) == 3 && Find(progId) == null)
+								if (Convert.ToInt32(k.GetValue("LoadBehavior", 0)) == 3 && !tried.ContainsKey(progId)
+									&& (only.Length == 0 || Array.Exists(only, p => String.Compare(p, progId, true) == 0)))
+								{
+									tried[progId] = true;
 									Connect(progId, Convert.ToString(k.GetValue("Description", "")));
+								}
+			ConnectAutomationAddIns();
 			Array custom = new object[0];
 			foreach (COMAddIn addin in addins)
 				try
 				{
 					((IDTExtensibility2)addin.Object).OnStartupComplete(ref custom);
+					ReportAdded();
 					Log("add-in started: " + addin.ProgId);
 				}
 				catch (Exception e)
@@ -177,45 +267,66 @@ namespace OfficeHost
 				}
 		}
 
-		private COMAddIn Find(string progId)
-		{
-			foreach (COMAddIn addin in addins)
-				if (String.Compare(addin.ProgId, progId, true) == 0) return addin;
-			return null;
-		}
-
 		/// <summary>
 		/// Creates the add-in by its ProgId (ProgId, CLSID, InprocServer32's code base and class)
 		/// and connects it.
 		/// </summary>
 		private void Connect(string progId, string description)
 		{
+			string clsid = null;
+			using (RegistryKey k = Registry.ClassesRoot.OpenSubKey(progId + "\\CLSID"))
+				if (k != null) clsid = Convert.ToString(k.GetValue(""));
+			// the CLSID's ProgId value keeps the ProgId's case (key names may not)
+			if (clsid != null)
+				using (RegistryKey k = Registry.ClassesRoot.OpenSubKey("CLSID\\" + clsid + "\\ProgId"))
+					if (k != null) progId = Convert.ToString(k.GetValue("", progId));
 			COMAddIn addin = new COMAddIn(progId, description);
 			try
 			{
-				string clsid;
-				using (RegistryKey k = Registry.ClassesRoot.OpenSubKey(progId + "\\CLSID"))
-					clsid = Convert.ToString(k.GetValue(""));
+				if (clsid == null)
+					throw new COMException("Class not registered", unchecked((int)0x80040154));
 				object instance;
 				using (RegistryKey s = Registry.ClassesRoot.OpenSubKey("CLSID\\" + clsid + "\\InprocServer32"))
 				{
 					string codeBase = Convert.ToString(s.GetValue("CodeBase", ""));
-					Assembly assembly = codeBase != "" ? Assembly.LoadFrom(new Uri(codeBase).LocalPath) : Assembly.Load(Convert.ToString(s.GetValue("Assembly")));
+					Assembly assembly = codeBase != "" ? LoadAddin(new Uri(codeBase).LocalPath) : Assembly.Load(Convert.ToString(s.GetValue("Assembly")));
 					instance = Activator.CreateInstance(assembly.GetType(Convert.ToString(s.GetValue("Class")), true));
 				}
 				addin.Guid = clsid;
 				addin.Object = instance;
 				Array custom = new object[0];
-				((IDTExtensibility2)instance).OnConnection(Application, ext_ConnectMode.ext_cm_Startup, addin, ref custom);
+				((IDTExtensibility2)instance).OnConnection(HostApplication, ext_ConnectMode.ext_cm_Startup, addin, ref custom);
+				Connected(addin, instance);
 				addin.Connect = true;
 				addins.Add(addin);
 				((IDTExtensibility2)instance).OnAddInsUpdate(ref custom);
+				ReportAdded();
 				Log("add-in connected: " + progId);
 			}
 			catch (Exception e)
 			{
 				Log("add-in not loaded: " + progId + ": " + Message(e));
 			}
+		}
+
+		private readonly ArrayList added = new ArrayList();
+
+		/// <summary>
+		/// A control just added is reported once its adder has set it up (after the call or
+		/// command that added it), so that the report shows its caption and tag.
+		/// </summary>
+		internal bool restoring;
+
+		internal void Added(CommandBarControl c)
+		{
+			if (!restoring) added.Add(c);
+		}
+
+		internal void ReportAdded()
+		{
+			foreach (CommandBarControl c in added)
+				Log("control added to " + c.parent.parent.window + " \"" + (c.parent.owner != null ? c.parent.owner.Caption.Replace("&", "") : c.parent.Name) + "\": " + c.Describe());
+			added.Clear();
 		}
 
 		internal static string Message(Exception e)
@@ -232,15 +343,19 @@ namespace OfficeHost
 		{
 			if (quitting) return;
 			quitting = true;
-			foreach (Inspector i in Application.Inspectors)
-				i.Close(OlInspectorClose.olDiscard);
-			foreach (Explorer e in Application.Explorers)
-				e.Close();
+			if (Application != null)
+			{
+				foreach (Inspector i in Application.Inspectors)
+					i.Close(OlInspectorClose.olDiscard);
+				foreach (Explorer e in Application.Explorers)
+					e.Close();
+			}
+			else layouts.Keep(((OfficeApplication)HostApplication).CommandBars);
 			Array custom = new object[0];
 			foreach (COMAddIn addin in addins)
 				try { ((IDTExtensibility2)addin.Object).OnBeginShutdown(ref custom); }
 				catch (Exception e) { Log("add-in failed in OnBeginShutdown: " + addin.ProgId + ": " + Message(e)); }
-			Application.Fire("Quit");
+			HostApplication.Fire("Quit");
 			foreach (COMAddIn addin in addins)
 				try
 				{
@@ -250,7 +365,7 @@ namespace OfficeHost
 				}
 				catch (Exception e) { Log("add-in failed in OnDisconnection: " + addin.ProgId + ": " + Message(e)); }
 			layouts.Save();
-			Log(Application.Name + " closed");
+			Log(name + " closed");
 			if (Quitted != null) Quitted(this, EventArgs.Empty);
 		}
 
@@ -285,6 +400,11 @@ namespace OfficeHost
 		private ArrayList AllCommandBars()
 		{
 			ArrayList all = new ArrayList();
+			if (Application == null)
+			{
+				all.Add(((OfficeApplication)HostApplication).CommandBars);
+				return all;
+			}
 			foreach (Explorer e in Application.Explorers) all.Add(e.CommandBars);
 			foreach (Inspector i in Application.Inspectors) all.Add(i.CommandBars);
 			return all;
@@ -308,6 +428,7 @@ namespace OfficeHost
 				case "Close": Execute("close"); break;
 				case "New": case "New Mail Message": Execute("new"); break;
 				case "Open":
+					if (Application == null) break;
 					Explorer e = Application.ActiveExplorer();
 					if (e != null && e.Selection.Count > 0) ((OutlookItem)e.Selection.Item(1)).Display();
 					break;
