@@ -9,7 +9,7 @@ Public Class JobTests
     Public Sub PreferencesTestTheLoginAndSaveIt()
         Prefs("", "")
         Dim log As String = Run("click SalesGenius Preferences", "type FieldMGLogin tester@example.com", "type FieldMGPassword secret",
-                                "press Test Login", "forms", "press OK", "press OK")
+                                "press Test Login", "wait 300", "forms", "press OK", "press OK")
         Assert.Contains("Login to SalesGenius was successful.", log)
         Dim p As New MGPreferences()
         p.ReadPreferences()
@@ -21,7 +21,7 @@ Public Class JobTests
     <Fact>
     Public Sub PreferencesSendTheDebugFileAndChooseTheServer()
         Prefs()
-        Dim log As String = Run("click SalesGenius Preferences", "press Send Debug", "forms", "press OK",
+        Dim log As String = Run("click SalesGenius Preferences", "press Send Debug", "wait 300", "forms", "press OK",
                                 "press Server Prefs", "check RadioButton3", "type TextBox1 staging", "press OK", "press Cancel")
         Assert.Contains("Your debug file was successfully sent to SalesGenius.", log)
         Assert.Contains("<Kind>sendDebugData</Kind>", ServerData())
