@@ -74,20 +74,8 @@ Public Class MGSendEmail
 
     Private Sub ProgressDialogHide()
         If TheProgressDialog IsNot Nothing Then
-            OnDialogThread(Sub() TheProgressDialog.Visible = False)
+            TheProgressDialog.Invoke(New MethodInvoker(Sub() TheProgressDialog.Visible = False))
             Thread.Sleep(10)
-        End If
-    End Sub
-
-    ''' <summary>
-    ''' Runs an action on the progress dialog's own thread, which the send thread must not act on
-    ''' directly.
-    ''' </summary>
-    Private Sub OnDialogThread(ByVal action As MethodInvoker)
-        If TheProgressDialog.InvokeRequired Then
-            TheProgressDialog.Invoke(action)
-        Else
-            action()
         End If
     End Sub
 
