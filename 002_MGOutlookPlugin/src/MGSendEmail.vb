@@ -39,7 +39,7 @@ Public Class MGSendEmail
     End Sub
 
     ''' <summary>
-    ''' Only sets a flag. The worker acts on it at its next check, so the current step finishes
+    ''' Only sets a flag. The send acts on it at its next check, so the current step finishes
     ''' first.
     ''' </summary>
     Private Sub CancelProcess()
@@ -74,7 +74,7 @@ Public Class MGSendEmail
 
     Private Sub ProgressDialogHide()
         If TheProgressDialog IsNot Nothing Then
-            TheProgressDialog.Invoke(New MethodInvoker(Sub() TheProgressDialog.Visible = False))
+            TheProgressDialog.Visible = False
             Thread.Sleep(10)
         End If
     End Sub
@@ -123,7 +123,6 @@ Public Class MGSendEmail
         End If
 
         'Show the progress diaglog box
-        Dim myThread As Thread
         Dim msg As String
 
         If MGIsTestEmail Then
@@ -133,10 +132,10 @@ Public Class MGSendEmail
         End If
         TheProgressDialog.TopMessage.Text = msg
 
-        myThread = New Thread(AddressOf SendEmailThread)
-        myThread.Start()
-        ' The worker is started before ShowDialog because ShowDialog blocks until the dialog
-        ' closes. The worker's exit paths close it through ProgressDialogDone.
+        ' The send starts once the dialog is shown, on the dialog's own thread, the only one that
+        ' may use its controls and Outlook's objects. Its exit paths close the dialog through
+        ' ProgressDialogDone.
+        AddHandler TheProgressDialog.Shown, Sub() SendEmailThread()
         TheProgressDialog.ShowDialog()
     End Sub
 
