@@ -44,11 +44,11 @@ Public Class JobTests
     <Fact>
     Public Sub SendMakesOneMailPerRecipientWithTheServersBody()
         Prefs()
-        Dim ann As String = Unique("ann"), bob As String = Unique("bob")
-        Run("contact FirstName=Ann LastName=Lee Email1Address=" & ann & " CompanyName=Acme",
-            NewMail(ann & "; " & bob, "Offer", Offer), "click Send With SalesGenius", "wait 1000")
+        Dim ann As String = Unique("ann"), bob As String = Unique("bob"), carl As String = Unique("carl")
+        Run("contact FirstName=Ann LastName=Lee Email1Address=" & ann & " CompanyName=Acme", "distlist Team ""Ann Lee"" " & bob,
+            NewMail("Team; " & carl, "Offer", Offer), "click Send With SalesGenius", "wait 1000")
         Dim sent As Items = Folder(OlDefaultFolders.olFolderSentMail)
-        Assert.Equal(2, sent.Count)
+        Assert.Equal(3, sent.Count)
         For Each mail As MailItem In sent
             Assert.Contains(ServerUrl & "t/", mail.HTMLBody)
             Assert.DoesNotContain("www.example.com", mail.HTMLBody)
