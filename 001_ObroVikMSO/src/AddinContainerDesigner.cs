@@ -697,7 +697,10 @@ internal class AddinContainerDesigner : System.Windows.Forms.Design.ComponentDoc
 			iComponentChangeService.ComponentRemoving -=
 				new System.ComponentModel.Design.ComponentEventHandler(ComponentRemoving);
 		}
-		base.Dispose(disposing);
+		// The base does nothing for the finalizer; Mono's ComponentDocumentDesigner throws there,
+		// which would end the process after a designer stopped at the licence check.
+		if (disposing)
+			base.Dispose(disposing);
 	}
 }
 #endregion

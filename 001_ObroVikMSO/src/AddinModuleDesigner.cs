@@ -2525,7 +2525,10 @@ namespace ObroVik.MSO
 				iComponentChangeService.ComponentRemoving -= new ComponentEventHandler(this.ComponentRemoving);
 			}
 
-			base.Dispose(disposing);
+			// The base does nothing for the finalizer; Mono's ComponentDocumentDesigner throws there,
+			// which would end the process after a designer stopped at the licence check.
+			if(disposing)
+				base.Dispose(disposing);
 			#endregion
 		}
 

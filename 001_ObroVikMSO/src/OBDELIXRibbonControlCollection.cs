@@ -8,9 +8,11 @@ namespace ObroVik.MSO
 	/// The child controls (or items) of a ribbon control. Each member gets a back-reference to this
 	/// collection, so it can reach its owner (Collection.Owner). The owner decides which control
 	/// types it takes (IsControlAllowed), and the restricted count given by the owner is the most
-	/// members the collection holds (0 means no limit).
+	/// members the collection holds (0 means no limit). The ribbon designer's Controls verb edits it
+	/// in the ribbon collection editor.
 	/// </summary>
 	[ComVisible(false)]
+	[System.ComponentModel.Editor(typeof(OBDELIXRibbonCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
 	public class OBDELIXRibbonControlCollection : CollectionBase, IDisposable
 	{
 		public enum Action { Insert, Remove, Set, Clear }

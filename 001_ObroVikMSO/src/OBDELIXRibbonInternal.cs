@@ -49,6 +49,15 @@ namespace ObroVik.MSO {
 			this.module = host.RootComponent as OBDELIXAddinModule;
 		}
 
+		public override DesignerVerbCollection Verbs {
+			get {
+				if (this.verbCollection == null) {
+					this.verbCollection = new DesignerVerbCollection(new DesignerVerb[] { new DesignerVerb("Controls...", new EventHandler(this.OnVerbControls)) });
+				}
+				return this.verbCollection;
+			}
+		}
+
 		protected void OnVerbControls(object sender, EventArgs e) {
 			PropertyDescriptor pd = TypeDescriptor.GetProperties(this.instance)["Controls"];
 			if (pd != null) {
@@ -519,6 +528,15 @@ namespace ObroVik.MSO {
 			this.iComponentChangeService = (System.ComponentModel.Design.IComponentChangeService)GetService(typeof(System.ComponentModel.Design.IComponentChangeService));
 			if (iComponentChangeService != null) {
 				iComponentChangeService.ComponentChanged += new System.ComponentModel.Design.ComponentChangedEventHandler(this.ComponentPropertyChanged);
+			}
+		}
+
+		public override DesignerVerbCollection Verbs {
+			get {
+				if (this.verbCollection == null) {
+					this.verbCollection = new DesignerVerbCollection(new DesignerVerb[] { new DesignerVerb("Controls...", new EventHandler(this.OnVerbControls)) });
+				}
+				return this.verbCollection;
 			}
 		}
 
