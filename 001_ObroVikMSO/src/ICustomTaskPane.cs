@@ -11,7 +11,7 @@ namespace ObroVik.MSO
     public interface ICustomTaskPane
     {
         OBDELIXAddinModule AddinModule { get; set; }
-        int[] InstancesList { get; }
+        long[] InstancesList { get; }
         bool LockUpdates { get; set; }
     }
 }

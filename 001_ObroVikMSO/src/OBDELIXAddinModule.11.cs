@@ -733,6 +733,7 @@ namespace ObroVik.MSO
 				}
 				try
 				{
+					pane.AsCTP.AddinModule = this;
 					object ctp = ctpFactory.CreateCTP(pane.ControlProgID, pane.Title, window == null ? Type.Missing : window);
 					pane.Connect(ctp);
 					if (window != null)

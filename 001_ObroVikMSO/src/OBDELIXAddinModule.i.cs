@@ -28,7 +28,7 @@ public partial class OBDELIXAddinModule : Component, Extensibility.IDTExtensibil
 			if (pane.IsConnected) {
 				wins =  HostApplication.GetType().InvokeMember("Windows",  BindingFlags.GetProperty , null , HostApplication, null);
 				iCount = Convert.ToInt32(wins.GetType().InvokeMember("Count", BindingFlags.GetProperty , null , wins, null));
-				foreach (int pnPane in pane.AsCTP.InstancesList) {
+				foreach (long pnPane in pane.AsCTP.InstancesList) {
 					bFound = false;
 					iWindow = IntPtr.Zero;
 					for (int i = 0; i < iCount; i++) {
@@ -39,7 +39,7 @@ public partial class OBDELIXAddinModule : Component, Extensibility.IDTExtensibil
 							// GetIUnknownForObject adds a reference, so the finally block releases
 							// it. Only the pointer's numeric value is kept for the comparison.
 							iWindow =  Marshal.GetIUnknownForObject(oPane);
-							if (iWindow.ToInt32() == pnPane) {
+							if (iWindow.ToInt64() == pnPane) {
 								bFound = true;
 								break;
 							}
@@ -75,10 +75,10 @@ public partial class OBDELIXAddinModule : Component, Extensibility.IDTExtensibil
 	/// needed.
 	/// </summary>
 	internal void SynchronizePanes(object outlookWindow) {
-		int iHandle = 0;
+		long iHandle = 0;
 		if (HostType == OBDELIXOfficeHostApp.ohaOutlook) {
 			try {
-				iHandle =  Marshal.GetIUnknownForObject(outlookWindow).ToInt32();
+				iHandle =  Marshal.GetIUnknownForObject(outlookWindow).ToInt64();
 			}
 			finally {
 				if (iHandle != 0) {

@@ -176,7 +176,7 @@ namespace ObroVik.MSO
 						// hidden at once; otherwise only the active window's copy changes visibly.
 						if (AsCTP.AddinModule.ShowWindowsInTaskbar)
 						{
-							foreach (int hwnd in instances.GetKeyList()) 
+							foreach (long hwnd in instances.GetKeyList()) 
 							{
 								try 
 								{				
@@ -194,8 +194,8 @@ namespace ObroVik.MSO
 							// The key is the IUnknown pointer of the active window, matching how
 							// Connect keys the instances list; the reference taken here is not
 							// released in this setter.
-							int activeHWND = System.Runtime.InteropServices.Marshal.GetIUnknownForObject(activeWindow).ToInt32();
-							foreach (int hwnd in instances.GetKeyList()) 
+							long activeHWND = System.Runtime.InteropServices.Marshal.GetIUnknownForObject(activeWindow).ToInt64();
+							foreach (long hwnd in instances.GetKeyList()) 
 							{
 								try 
 								{
@@ -264,7 +264,7 @@ namespace ObroVik.MSO
 					this.height = value;
 					if (IsConnected) 
 					{
-						foreach(int hwnd in instances.GetKeyList()) 
+						foreach (long hwnd in instances.GetKeyList()) 
 						{
 							try 
 							{
@@ -289,7 +289,7 @@ namespace ObroVik.MSO
 			{
 				// Zero means the window could not be keyed; the lookup then falls through to the
 				// first instance, so a null or non-COM window still returns a pane when any exist.
-				int x = 0;
+				long x = 0;
 				try
 				{
 			
@@ -297,7 +297,7 @@ namespace ObroVik.MSO
 					{
 						Type tp = window.GetType();
 						if (tp.IsCOMObject)
-							x = System.Runtime.InteropServices.Marshal.GetIUnknownForObject(window).ToInt32();
+							x = System.Runtime.InteropServices.Marshal.GetIUnknownForObject(window).ToInt64();
 					}
 				}
 				catch{}
@@ -344,7 +344,7 @@ namespace ObroVik.MSO
 					this.width = value;
 					if (IsConnected) 
 					{
-						foreach(int hwnd in instances.GetKeyList()) 
+						foreach (long hwnd in instances.GetKeyList()) 
 						{
 							try 
 							{
@@ -376,7 +376,7 @@ namespace ObroVik.MSO
 					if (IsConnected) 
 					{
 						this.lockUpdates = true;
-						foreach(int hwnd in instances.GetKeyList()) 
+						foreach (long hwnd in instances.GetKeyList()) 
 						{
 							try 
 							{
@@ -406,7 +406,7 @@ namespace ObroVik.MSO
 				this.dockPositionRestrict = value;
 				if (IsConnected) 
 				{
-					foreach(int hwnd in instances.GetKeyList())
+					foreach (long hwnd in instances.GetKeyList())
 					{
 						try 
 						{
@@ -453,7 +453,7 @@ namespace ObroVik.MSO
 			{
 				if (IsConnected) 
 				{
-					foreach(int key in instances.GetKeyList()) 
+					foreach (long key in instances.GetKeyList()) 
 					{							
 						try 
 						{
@@ -476,7 +476,7 @@ namespace ObroVik.MSO
 			}
 		}
 
-		internal void DeleteByKey(int hwnd)
+		internal void DeleteByKey(long hwnd)
 		{
 			try
 			{
@@ -519,9 +519,9 @@ namespace ObroVik.MSO
 				{
 					// A pane with no window is stored under key zero, so only one such instance
 					// can be held at a time.
-					int hwnd = 0;
+					long hwnd = 0;
 					if (pane.Window != null)
-						hwnd = System.Runtime.InteropServices.Marshal.GetIUnknownForObject(pane.Window).ToInt32();
+						hwnd = System.Runtime.InteropServices.Marshal.GetIUnknownForObject(pane.Window).ToInt64();
 
 					try 
 					{
@@ -569,10 +569,10 @@ namespace ObroVik.MSO
 		{
 			if (parent != null)
 			{
-				int hwnd = 0;
+				long hwnd = 0;
 				try
 				{
-					hwnd = System.Runtime.InteropServices.Marshal.GetIUnknownForObject(parent).ToInt32();
+					hwnd = System.Runtime.InteropServices.Marshal.GetIUnknownForObject(parent).ToInt64();
 					if (instances.ContainsKey(hwnd))
 					{
 						// toContinue stays true unless the stored pane still belongs to this very
@@ -585,7 +585,7 @@ namespace ObroVik.MSO
 						{
 							if (instance.Window != null)
 							{
-								if (System.Runtime.InteropServices.Marshal.GetIUnknownForObject(instance.Window).ToInt32() != hwnd)
+								if (System.Runtime.InteropServices.Marshal.GetIUnknownForObject(instance.Window).ToInt64() != hwnd)
 									toRemove = true;
 								else
 									toContinue = false;
@@ -629,14 +629,14 @@ namespace ObroVik.MSO
 
 		internal void Update(object window)
 		{
-			int hwnd = 0;
+			long hwnd = 0;
 			try 
 			{				
 				if (window == null)
 				{
 					this.lockUpdates = true;					
 					// With no window, every copy is restored to its remembered state.
-					foreach (int key in instances.GetKeyList()) 
+					foreach (long key in instances.GetKeyList()) 
 					{						
 						(instances[key] as IADXCustomTaskPaneInstanceAdapter).ApplyVisibility();
 					}
@@ -649,11 +649,11 @@ namespace ObroVik.MSO
 
 						System.IntPtr pUnk = System.Runtime.InteropServices.Marshal.GetIUnknownForObject(window);	
 	
-						hwnd = pUnk.ToInt32();
+						hwnd = pUnk.ToInt64();
 
 						// InstancesList is a copy of the keys, so entries can be removed inside
 						// the loop.
-						foreach (int key in this.AsCTP.InstancesList) 
+						foreach (long key in this.AsCTP.InstancesList) 
 						{								
 							IADXCustomTaskPaneInstanceAdapter pis = instances[key] as IADXCustomTaskPaneInstanceAdapter;
 							try 
@@ -679,11 +679,11 @@ namespace ObroVik.MSO
 					this.lockUpdates = true;					
 					System.IntPtr windowUnk = System.Runtime.InteropServices.Marshal.GetIUnknownForObject(window);	
 	
-					hwnd = windowUnk.ToInt32();
+					hwnd = windowUnk.ToInt64();
 
 					// All panes not in the newly active window are hidden; the active window's
 					// copy is then shown or hidden from its remembered state.
-					foreach (int key in this.AsCTP.InstancesList) 
+					foreach (long key in this.AsCTP.InstancesList) 
 						if (hwnd != key)
 						{				
 							IADXCustomTaskPaneInstanceAdapter pis = instances[key] as IADXCustomTaskPaneInstanceAdapter;
@@ -722,12 +722,12 @@ namespace ObroVik.MSO
 			get {return this.addinModule;}
 		}
 
-		int[] ICustomTaskPane.InstancesList
+		long[] ICustomTaskPane.InstancesList
 		{
 			get 
 			{
 				// A copy of the keys lets callers remove entries while iterating.
-				int[] result = new int[this.instances.GetKeyList().Count];
+				long[] result = new long[this.instances.GetKeyList().Count];
 				this.instances.GetKeyList().CopyTo(result, 0);
 				return result;
 			}
@@ -735,10 +735,10 @@ namespace ObroVik.MSO
 
 		internal void ChangeVisibilityFlag(object window, bool state)
 		{	
-			int hwnd = 0;
+			long hwnd = 0;
 			try 
 			{
-				hwnd = System.Runtime.InteropServices.Marshal.GetIUnknownForObject(window).ToInt32();
+				hwnd = System.Runtime.InteropServices.Marshal.GetIUnknownForObject(window).ToInt64();
 				if (instances.ContainsKey(hwnd))
 				{
 					(instances[hwnd] as IADXCustomTaskPaneInstanceAdapter).Visibility = state;
@@ -779,20 +779,20 @@ namespace ObroVik.MSO
 
 		internal void RemovePaneRegistration(CustomTaskPane pane)
 		{
-			int key2;
-			int indx = -1;
-			int hwnd = 0;
+			long key2;
+			long indx = -1;
+			long hwnd = 0;
 			try
 			{
 				// Panes are matched by comparing IUnknown pointers, the only reliable COM identity
 				// test; each temporary reference is released in the finally below.
-				hwnd = System.Runtime.InteropServices.Marshal.GetIUnknownForObject(pane).ToInt32();
-				foreach (int key in this.AsCTP.InstancesList)
+				hwnd = System.Runtime.InteropServices.Marshal.GetIUnknownForObject(pane).ToInt64();
+				foreach (long key in this.AsCTP.InstancesList)
 				{
 					key2 = 0;
 					try 
 					{
-						key2 = System.Runtime.InteropServices.Marshal.GetIUnknownForObject((instances[key] as IADXCustomTaskPaneInstanceAdapter).CTP).ToInt32();
+						key2 = System.Runtime.InteropServices.Marshal.GetIUnknownForObject((instances[key] as IADXCustomTaskPaneInstanceAdapter).CTP).ToInt64();
 						if (hwnd == key2)
 						{
 							indx = key;
@@ -824,18 +824,18 @@ namespace ObroVik.MSO
 		
 		private void ChangePaneVisibility(CustomTaskPane pane)
 		{
-			int key2;
-			int indx = -1;
-			int hwnd = 0;
+			long key2;
+			long indx = -1;
+			long hwnd = 0;
 			try
 			{
-				hwnd = System.Runtime.InteropServices.Marshal.GetIUnknownForObject(pane).ToInt32();
-				foreach (int key in this.AsCTP.InstancesList)
+				hwnd = System.Runtime.InteropServices.Marshal.GetIUnknownForObject(pane).ToInt64();
+				foreach (long key in this.AsCTP.InstancesList)
 				{
 					key2 = 0;
 					try 
 					{
-						key2 = System.Runtime.InteropServices.Marshal.GetIUnknownForObject((instances[key] as IADXCustomTaskPaneInstanceAdapter).CTP).ToInt32();
+						key2 = System.Runtime.InteropServices.Marshal.GetIUnknownForObject((instances[key] as IADXCustomTaskPaneInstanceAdapter).CTP).ToInt64();
 						if (hwnd == key2)
 						{
 							indx = key;
