@@ -5,6 +5,7 @@ using System.IO;
 using System.Runtime.InteropServices;
 using System.Windows.Forms;
 using System.Xml;
+using Microsoft.Win32;
 using ObroVik.MSO;
 using Xunit;
 
@@ -25,6 +26,22 @@ namespace ObroVik.MSO.Tests
 		{
 			if (disposing) Disposed++;
 			base.Dispose(disposing);
+		}
+	}
+
+	/// <summary>
+	/// The test add-in's page in Outlook's Options and in a folder's Properties.
+	/// </summary>
+	[ComVisible(true), ProgId("ObroVikMSOTests.OptionsPage"), Guid("5D2B8E47-9A13-4C6E-B7F0-3A1C9E2D4B68")]
+	public class OptionsPage : OBDELIXOlPropertyPage
+	{
+		public static int Applied;
+		public bool Changed;
+
+		public OptionsPage()
+		{
+			Dirty += delegate(object sender, OBDELIXDirtyEventArgs e) { e.Dirty = Changed; };
+			Apply += delegate { Applied++; };
 		}
 	}
 
@@ -65,6 +82,10 @@ namespace ObroVik.MSO.Tests
 			group.Controls.Add(check);
 			tab.Controls.Add(group);
 			tab.Ribbons = OBDELIXRibbons.msrPowerPointPresentation;
+			OBDELIXRibbonCommand save = new OBDELIXRibbonCommand(components);
+			save.IdMso = "FileSave";
+			save.Ribbons = OBDELIXRibbons.msrPowerPointPresentation;
+			save.OnAction += delegate(object sender, IRibbonControl control, bool pressed, OBDELIXCancelEventArgs e) { e.Cancel = true; };
 			Pane = new OBDELIXTaskPane(components);
 			Pane.ControlProgID = "ObroVikMSOTests.PaneControl";
 			Pane.Title = "Notes";
@@ -102,6 +123,7 @@ namespace ObroVik.MSO.Tests
 	public class OutlookPaneAddin : OBDELIXAddinModule
 	{
 		public static OutlookPaneAddin Last;
+		public object Region;
 		private Container components = new Container();
 
 		public OutlookPaneAddin()
@@ -115,6 +137,19 @@ namespace ObroVik.MSO.Tests
 			shortcut.Target = "Personal Folders\\Inbox";
 			group.Shortcuts.Add(shortcut);
 			bar.Groups.Add(group);
+			PageProgID = "ObroVikMSOTests.OptionsPage";
+			PageTitle = "ObroVik";
+			OBDELIXOlFolderPage inboxPage = new OBDELIXOlFolderPage();
+			inboxPage.FolderName = "Personal Folders\\Inbox";
+			inboxPage.PageProgID = "ObroVikMSOTests.OptionsPage";
+			inboxPage.PageTitle = "ObroVik Inbox";
+			FolderPages.Add(inboxPage);
+			OBDELIXOutlookAppEvents events = new OBDELIXOutlookAppEvents(components);
+			events.OnGetFormRegionManifest += delegate(object sender, OBDELIXOlGetFormRegionManifestEventArgs e)
+			{
+				e.Manifest = "<FormRegion xmlns=\"http://schemas.microsoft.com/office/outlook/12/formregion.xsd\"><name>" + e.FormRegionName + "</name><formRegionType>adjoining</formRegionType></FormRegion>";
+			};
+			events.OnBeforeFormRegionShow += delegate(object sender, object formRegion) { Region = formRegion; };
 			OBDELIXTaskPane pane = new OBDELIXTaskPane(components);
 			pane.ControlProgID = "ObroVikMSOTests.PaneControl";
 			pane.Title = "Contacts";
@@ -219,6 +254,9 @@ namespace ObroVik.MSO.Tests
 			Assert.Equal(1, PowerPointAddin.Last.Clicks);
 			host.Execute("ribbonclick Show");
 			Assert.True(PowerPointAddin.Last.Checked);
+			// A repurposed built-in command's handler cancels Office's own action.
+			host.Execute("ribbonclick FileSave");
+			Assert.Contains("built-in action cancelled: FileSave", output.ToString());
 
 			// A changed caption reaches the host once the control is invalidated.
 			PowerPointAddin.Last.Button.Caption = "Hi";
@@ -227,7 +265,7 @@ namespace ObroVik.MSO.Tests
 			Assert.Contains("button helloButton \"Hi\"", output.ToString());
 		}
 
-		[Fact(Skip = "until the task pane's IUnknown keys are long (64-bit) and AddCustomTaskPanes hands the module to the pane")]
+		[Fact]
 		public void TaskPaneIsMadeByTheHostForEachWindowAndGoesWithIt()
 		{
 			PaneControl.Disposed = 0;
@@ -261,6 +299,47 @@ namespace ObroVik.MSO.Tests
 			((Extensibility.IDTExtensibility2)OutlookPaneAddin.Last).OnDisconnection(Extensibility.ext_DisconnectMode.ext_dm_UserClosed, ref custom);
 			Assert.Throws<ArgumentException>(() => groups.Item("ObroVik"));
 			Assert.Equal(1, groups.Count);
+		}
+
+		[Fact]
+		public void FormRegionIsShownInTheInspectorsOfItsMessageClass()
+		{
+			const string regions = @"Software\Microsoft\Office\Outlook\FormRegions\IPM.Note";
+			using (RegistryKey k = Registry.CurrentUser.CreateSubKey(regions))
+				k.SetValue("ObroVikRegion", "=ObroVikMSOTests.OutlookPaneAddin");
+			try
+			{
+				Start("Outlook");
+				host.Execute("new");
+				OfficeHost.FormRegion region = Assert.IsType<OfficeHost.FormRegion>(OutlookPaneAddin.Last.Region);
+				Assert.Same(host.Application.ActiveInspector(), region.Inspector);
+				Assert.Equal("ObroVikRegion", region.InternalName);
+			}
+			finally
+			{
+				Registry.CurrentUser.DeleteSubKey(regions, false);
+			}
+		}
+
+		[Fact]
+		public void OptionsAndFolderPropertiesGetTheAddinsPages()
+		{
+			OptionsPage.Applied = 0;
+			Start("Outlook", "11.0");
+			host.Execute("options");
+			OptionsPage page = Assert.IsType<OptionsPage>(Assert.Single(host.OpenPages));
+			page.Changed = true;
+			host.Execute("ok");
+			Assert.Equal(1, OptionsPage.Applied);
+
+			// A folder page only for its folder.
+			host.Execute("properties Inbox");
+			Assert.Single(host.OpenPages);
+			host.Execute("cancel");
+			host.Execute("properties \"Sent Items\"");
+			Assert.Empty(host.OpenPages);
+			host.Execute("cancel");
+			Assert.Equal(1, OptionsPage.Applied);
 		}
 
 		[Fact]
