@@ -3,11 +3,11 @@
 // inspector), whose callbacks the host calls by name as Office does, keeping their answers until
 // the add-in invalidates them through the IRibbonUI it got in onLoad. Custom task panes made by the
 // host's ICTPFactory: the content control is created by its ProgId, and it is disposed when the
-// pane is deleted or its window closes. And Excel's automation add-ins (the OPEN values under
-// Excel's Options key), whose public methods are worksheet functions.
+// pane is deleted or its window closes. Outlook's form regions, shown in the inspectors of their
+// message class. And Excel's automation add-ins (the OPEN values under Excel's Options key), whose
+// public methods are worksheet functions.
 using System;
 using System.Collections;
-using System.IO;
 using System.Reflection;
 using System.Runtime.InteropServices;
 using System.Text.RegularExpressions;
@@ -220,7 +220,7 @@ namespace OfficeHost
 		{
 			if (Application == null) return null;
 			Inspector i = Application.ActiveWindow() as Inspector;
-			return i != null && FindRibbon(r.addin, r.ribbonID) == r && RibbonIdOf(i) == r.ribbonID ? i : null;
+			return i != null && RibbonIdOf(i) == r.ribbonID ? i : null;
 		}
 
 		private string RibbonIdOf(Inspector inspector)
