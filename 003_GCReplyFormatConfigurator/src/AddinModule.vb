@@ -34,15 +34,61 @@ Partial Public Class AddinModule
 
     Private Sub ConfigureComposeinHTML_Click(ByVal sender As System.Object) Handles ConfigureComposeinHTML.Click
 
-        Dim myFrmConfigureCompose As frmConfigureCompose
+        ' Inside this class the name ConfigureComposeInHTML is the button, so the form is named in full.
+        Dim myFrmConfigureCompose As Global.GC___Reply_Format_Configurator.ConfigureComposeInHTML
 
-        myFrmConfigureCompose = New frmConfigureCompose
+        myFrmConfigureCompose = New Global.GC___Reply_Format_Configurator.ConfigureComposeInHTML
 
         myFrmConfigureCompose.Show()
 
     End Sub
 
     Private canConnect As Boolean
+
+    ''' <summary>
+    ''' Each context-menu item makes the reply, reply to all or forward of the first selected item
+    ''' in the format its caption names (the captions are modMain's constants), and shows it.
+    ''' </summary>
+    Private Sub Compose_Click(ByVal sender As System.Object)
+        Dim objItem As Object
+        Dim objResponse As Object
+
+        objItem = OutlookApp.ActiveExplorer.Selection.Item(1)
+        Select Case sender.Caption
+            Case REPLY_IN_HTML, REPLY_IN_RICH_TEXT, REPLY_IN_PLAIN_TEXT
+                objResponse = objItem.Reply()
+            Case REPLY_ALL_IN_HTML, REPLY_ALL_IN_RICH_TEXT, REPLY_ALL_IN_PLAIN_TEXT
+                objResponse = objItem.ReplyAll()
+            Case FORWARD_IN_HTML, FORWARD_IN_RICH_TEXT, FORWARD_IN_PLAIN_TEXT
+                objResponse = objItem.Forward()
+            Case Else
+                Exit Sub
+        End Select
+        Select Case sender.Caption
+            Case REPLY_IN_HTML, REPLY_ALL_IN_HTML, FORWARD_IN_HTML
+                SetBodyFormat(objResponse, REG_VALUE_HTML)
+            Case REPLY_IN_RICH_TEXT, REPLY_ALL_IN_RICH_TEXT, FORWARD_IN_RICH_TEXT
+                SetBodyFormat(objResponse, REG_VALUE_RICH_TEXT)
+            Case Else
+                SetBodyFormat(objResponse, REG_VALUE_PLAIN_TEXT)
+        End Select
+        objResponse.Display()
+    End Sub
+
+    ''' <summary>
+    ''' The item events follow the first selected item, so its Reply, ReplyAll and Forward get the
+    ''' saved format.
+    ''' </summary>
+    Private Sub obdelixOutlookEvents_ExplorerSelectionChange(ByVal sender As System.Object, ByVal explorer As System.Object) Handles obdelixOutlookEvents.ExplorerSelectionChange
+        Dim objSel As Outlook.Selection
+
+        If itemEvents Is Nothing Then itemEvents = New OutlookItemEventsClass(Me)
+        itemEvents.RemoveConnection()
+        objSel = explorer.Selection
+        If objSel.Count > 0 Then
+            itemEvents.ConnectTo(objSel.Item(1), True)
+        End If
+    End Sub
 
 #Region "Commandbar events"
 

@@ -1,7 +1,7 @@
 Imports Microsoft.Win32
 ''' <summary>
-''' This is the item event sink. Every handler is empty, so no event is cancelled and no item is
-''' changed.
+''' This is the item event sink. Reply, ReplyAll and Forward give the new item the saved format
+''' unless the default action is chosen; every other handler is empty, so no event is cancelled.
 ''' </summary>
 Public Class OutlookItemEventsClass
     Inherits ObroVik.MSO.OBDELIXOutlookItemEvents
@@ -76,6 +76,21 @@ Public Class OutlookItemEventsClass
     End Sub
 
     Public Overrides Sub ProcessBeforeAutoSave(ByVal E As ObroVik.MSO.OBDELIXCancelEventArgs)
+    End Sub
+
+    Public Overrides Sub ProcessReply(ByVal Response As Object, ByVal E As ObroVik.MSO.OBDELIXCancelEventArgs)
+        ReadReplyFormats(regKey)
+        If Not USE_DEFAULT Then SetBodyFormat(Response, REPLY_FORMAT)
+    End Sub
+
+    Public Overrides Sub ProcessReplyAll(ByVal Response As Object, ByVal E As ObroVik.MSO.OBDELIXCancelEventArgs)
+        ReadReplyFormats(regKey)
+        If Not USE_DEFAULT Then SetBodyFormat(Response, REPLY_ALL_FORMAT)
+    End Sub
+
+    Public Overrides Sub ProcessForward(ByVal Forward As Object, ByVal E As ObroVik.MSO.OBDELIXCancelEventArgs)
+        ReadReplyFormats(regKey)
+        If Not USE_DEFAULT Then SetBodyFormat(Forward, FORWARD_FORMAT)
     End Sub
 
 End Class
