@@ -83,7 +83,6 @@ Partial Public Class AddinModule
         Dim objSel As Outlook.Selection
 
         If itemEvents Is Nothing Then itemEvents = New OutlookItemEventsClass(Me)
-        itemEvents.RemoveConnection()
         objSel = explorer.Selection
         If objSel.Count > 0 Then
             itemEvents.ConnectTo(objSel.Item(1), True)
@@ -159,7 +158,7 @@ Partial Public Class AddinModule
                         ' The release is in Finally, so the COM reference is freed even if
                         ' building the menu throws.
                         If Not mainCommandBar Is Nothing Then
-                            System.Runtime.InteropServices.Marshal.ReleaseComObject(mainCommandBar)
+                            ObroVik.MSO.Globals.ReleaseComObject(mainCommandBar)
                         End If
                     End Try
 
@@ -169,7 +168,7 @@ Partial Public Class AddinModule
 
             Finally
                 If Not objSel Is Nothing Then
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(objSel)
+                    ObroVik.MSO.Globals.ReleaseComObject(objSel)
                 End If
             End Try
 

@@ -322,7 +322,7 @@ Public Class AddinModule
                     eventHandler.FolderName = folderPath
                     eventHandler.SavePath = savePath
                     eventHandler.ConnectTo(folderObj, True)
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(folderObj)
+                    ObroVik.MSO.Globals.ReleaseComObject(folderObj)
                     ' Cleared here so the Finally block does not release the same reference a
                     ' second time.
                     folderObj = Nothing
@@ -339,7 +339,7 @@ Public Class AddinModule
                 End If
             Finally
                 If (Not (folderObj Is Nothing)) Then
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(folderObj)
+                    ObroVik.MSO.Globals.ReleaseComObject(folderObj)
                 End If
             End Try
         Next
@@ -365,7 +365,7 @@ Public Class AddinModule
             If i = 0 Then
                 tmpFolderObj = oMapi.GetNamespace("MAPI").Folders
                 folderObj = tmpFolderObj.Item(pathArray(i))
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(tmpFolderObj)
+                ObroVik.MSO.Globals.ReleaseComObject(tmpFolderObj)
             Else
                 'Dispose of each extra folder object as they add a reference each time
                 If Not (folderObj Is Nothing) Then
@@ -373,9 +373,9 @@ Public Class AddinModule
                     ' The parent is released once its Folders collection has been taken, so only
                     ' the last folder found is returned still referenced. The caller owns and must
                     ' release it.
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(folderObj)
+                    ObroVik.MSO.Globals.ReleaseComObject(folderObj)
                     folderObj = tmpFolderObj.Item(pathArray(i))
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(tmpFolderObj)
+                    ObroVik.MSO.Globals.ReleaseComObject(tmpFolderObj)
                 End If
             End If
         Next
@@ -410,7 +410,7 @@ Public Class AddinModule
                 oMailObj = CType(oMail, Outlook.MailItem)
             Catch exc As Exception
                 If (Not (oMail Is Nothing)) Then
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(oMail)
+                    ObroVik.MSO.Globals.ReleaseComObject(oMail)
                 End If
                 Exit Sub
             End Try
@@ -462,18 +462,18 @@ Public Class AddinModule
                                 ex.Message())
                 Finally
                     If (Not (tmpAttachment Is Nothing)) Then
-                        System.Runtime.InteropServices.Marshal.ReleaseComObject(tmpAttachment)
+                        ObroVik.MSO.Globals.ReleaseComObject(tmpAttachment)
                     End If
                     If (Not (refItem Is Nothing)) Then
-                        System.Runtime.InteropServices.Marshal.ReleaseComObject(refItem)
+                        ObroVik.MSO.Globals.ReleaseComObject(refItem)
                     End If
                 End Try
             Next
             If (Not (oMailObj Is Nothing)) Then
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(oMailObj)
+                ObroVik.MSO.Globals.ReleaseComObject(oMailObj)
             End If
             If (Not (oAttachments Is Nothing)) Then
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(oAttachments)
+                ObroVik.MSO.Globals.ReleaseComObject(oAttachments)
             End If
         End If
     End Sub
@@ -548,14 +548,14 @@ Public Class AddinModule
             Catch
             Finally
                 If (Not (OutlookAttachments Is Nothing)) Then
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(OutlookAttachments)
+                    ObroVik.MSO.Globals.ReleaseComObject(OutlookAttachments)
                 End If
                 If (Not (olMailItem Is Nothing)) Then
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(olMailItem)
+                    ObroVik.MSO.Globals.ReleaseComObject(olMailItem)
                 End If
             End Try
         Next
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(olFolder)
+        ObroVik.MSO.Globals.ReleaseComObject(olFolder)
         ' Forces cleanup of COM wrappers created by chained calls such as olFolder.Items and
         ' olMailItem.Attachments that are not released explicitly above.
         System.GC.Collect()
@@ -582,7 +582,7 @@ Public Class AddinModule
             olHandledFolders = Nothing
         End If
         If Not (oMapi Is Nothing) Then
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(oMapi)
+            ObroVik.MSO.Globals.ReleaseComObject(oMapi)
         End If
     End Sub
 
