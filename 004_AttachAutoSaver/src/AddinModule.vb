@@ -179,10 +179,8 @@ Public Class AddinModule
 
         Me.assemblyPath = System.Reflection.Assembly.GetExecutingAssembly().Location
 
-        Me.serializePath = assemblyPath.ToLower()
-        ' The path is lowercased first because Replace is case-sensitive. pref.bin is kept next to
-        ' the DLL.
-        Me.serializePath = serializePath.Replace("attachautosaver.dll", "pref.bin")
+        ' pref.bin is kept next to the DLL.
+        Me.serializePath = Path.Combine(Path.GetDirectoryName(assemblyPath), "pref.bin")
 
         Me.SetIsLicensedVersion()
         Me.SetTrialPeriodExpired()
