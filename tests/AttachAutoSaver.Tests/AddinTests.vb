@@ -3,7 +3,7 @@ Imports System.Runtime.Serialization.Formatters.Binary
 Imports System.Windows.Forms
 Imports Xunit
 Imports Outlook = Microsoft.Office.Interop.Outlook
-Imports AddinModule = Global.AttachAutoSaver.AddinModule
+Imports AddinModule = AttachAutoSaver.AddinModule
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -30,7 +30,10 @@ Public Class AddinTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If host IsNot Nothing Then host.Quit()
+        If host IsNot Nothing Then
+            host.Quit()
+            host.Unregister(GetType(AddinModule).Assembly.Location)
+        End If
         File.Delete(prefBin)
         Directory.Delete(work, True)
     End Sub

@@ -28,7 +28,10 @@ Friend Class Dialogs
                 f.DialogResult = Answer
             ElseIf f.Modal AndAlso onForm IsNot Nothing AndAlso Not seen.Contains(f) Then
                 seen.Add(f)
-                onForm(f)
+                ' Run outside this tick, so that the timer goes on answering the message boxes
+                ' that the test's own steps open.
+                Dim form As Form = f
+                f.BeginInvoke(New Action(Sub() onForm(form)))
             End If
         Next
     End Sub

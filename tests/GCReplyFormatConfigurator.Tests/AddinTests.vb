@@ -3,7 +3,8 @@ Imports System.Windows.Forms
 Imports Microsoft.Win32
 Imports Xunit
 Imports Outlook = Microsoft.Office.Interop.Outlook
-Imports Global.GC___Reply_Format_Configurator
+Imports Office = Microsoft.Office.Core
+Imports GC___Reply_Format_Configurator
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -25,13 +26,16 @@ Public Class AddinTests
         host = New OfficeHost.Host("Outlook", "11.0")
         host.Install()
         host.Register(GetType(AddinModule).Assembly.Location)
-        host.Start()
+        Using New Dialogs()
+            host.Start()
+        End Using
         host.Execute("mail subject=Hello format=plain body=text")
         host.Execute("select 1")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         host.Quit()
+        host.Unregister(GetType(AddinModule).Assembly.Location)
         Registry.CurrentUser.DeleteSubKeyTree(RegPath, False)
         If Directory.Exists(work) Then Directory.Delete(work, True)
     End Sub
@@ -53,9 +57,11 @@ Public Class AddinTests
         End Using
     End Sub
 
+    ''' <summary>The new item that a command shows; its window is closed again.</summary>
     Private Function Answer(ByVal command As String) As Outlook.MailItem
         host.Execute(command)
-        Return host.Application.ActiveInspector().CurrentItem
+        Answer = host.Application.ActiveInspector().CurrentItem
+        host.Execute("close")
     End Function
 
     <Fact>
@@ -94,8 +100,8 @@ Public Class AddinTests
     <Fact>
     Public Sub ContextMenuHoldsNineItemsThatAnswerInTheirFormat()
         host.Execute("rightclick")
-        Dim popup As Object = host.Application.ActiveExplorer().CommandBars("Context Menu").Controls("Reply Format Configurator")
-        Dim items = popup.Controls.Cast(Of Object)().Select(Function(c) c.Caption & "|" & c.Tag & "|" & c.BeginGroup).ToArray()
+        Dim popup As Office.CommandBarPopup = host.Application.ActiveExplorer().CommandBars("Context Menu").Controls("Reply Format Configurator")
+        Dim items = popup.Controls.Cast(Of Office.CommandBarControl)().Select(Function(c) c.Caption & "|" & c.Tag & "|" & c.BeginGroup)
         Assert.Equal({"Reply in HTML|MY_UNIQUE_TAG 102|False", "Reply All in HTML|MY_UNIQUE_TAG 103|False", "Forward in HTML|MY_UNIQUE_TAG 104|False",
                       "Reply in Rich Text|MY_UNIQUE_TAG 108|True", "Reply All in Rich Text|MY_UNIQUE_TAG 109|False", "Forward in Rich Text|MY_UNIQUE_TAG 110|False",
                       "Reply in Plain Text|MY_UNIQUE_TAG 105|True", "Reply All in Plain Text|MY_UNIQUE_TAG 106|False", "Forward in Plain Text|MY_UNIQUE_TAG 107|False"}, items)
@@ -125,7 +131,9 @@ Public Class AddinTests
                                          host.Execute("press Cancel")
                                      End Sub)
             dialogs.Answer = DialogResult.Yes
-            Call New RegistrationForm.InstallerClass().Install(New Hashtable)
+            ' The installer engine calls OnBeforeInstall (Mono's Installer.Install does not).
+            Dim installer As New RegistrationForm.InstallerClass
+            installer.GetType().GetMethod("OnBeforeInstall", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(installer, {New Hashtable})
             Assert.Equal({"Enter the Mandatory Fields.", "Key is invalid, please try again", "Are you sure do you want to Quit?"}, dialogs.Messages)
         End Using
     End Sub
