@@ -66,6 +66,26 @@ namespace Microsoft.Office.Core
 			return bars;
 		}
 
+		/// <summary>
+		/// The built-in bars of another Office application: its menu bar and two toolbars.
+		/// </summary>
+		internal static CommandBars ForApplication(string app)
+		{
+			CommandBars bars = new CommandBars(app);
+			CommandBar menu = bars.BuiltIn("Menu Bar", 6);
+			bars.Menu(menu, "File", "New...", "Open...", "Close", "Save", "Save As...", "Print...", "Exit");
+			bars.Menu(menu, "Edit", "Undo", "Cut", "Copy", "Paste", "Find...");
+			bars.Menu(menu, "View", "Normal", "Toolbars", "Zoom...");
+			bars.Menu(menu, "Insert", "Picture", "Object...");
+			bars.Menu(menu, "Format", "Font...", "Style...");
+			bars.Menu(menu, "Tools", "Spelling...", "Macro", "COM Add-Ins...", "Customize...", "Options...");
+			bars.Menu(menu, "Help", "Microsoft Office Help");
+			bars.Buttons(bars.BuiltIn("Standard", 1), "New", "Open", "Save", "Print", "Cut", "Copy", "Paste", "Undo");
+			bars.Buttons(bars.BuiltIn("Formatting", 1), "Font", "Font Size", "Bold", "Italic", "Underline");
+			Host.Current.layouts.Apply(bars);
+			return bars;
+		}
+
 		private CommandBar BuiltIn(string name, int position)
 		{
 			CommandBar bar = new CommandBar(this, name, position, false, true);
@@ -144,7 +164,8 @@ namespace Microsoft.Office.Core
 			CommandBar added = new CommandBar(this, name, Host.Given(Position) ? Convert.ToInt32(Position) : 4,
 				Host.Given(Temporary) && Convert.ToBoolean(Temporary), false);
 			list.Add(added);
-			Host.Log("bar added to " + window + ": \"" + name + "\"" + (added.Temporary ? " (temporary)" : ""));
+			if (!Host.Current.restoring)
+				Host.Log("bar added to " + window + ": \"" + name + "\"" + (added.Temporary ? " (temporary)" : ""));
 			return added;
 		}
 
@@ -316,7 +337,7 @@ namespace Microsoft.Office.Core
 			}
 			if (Host.Given(Parameter)) c.Parameter = Convert.ToString(Parameter);
 			Insert(c, Host.Given(Before) ? Convert.ToInt32(Before) : 0);
-			Host.Log("control added to " + parent.parent.window + " \"" + parent.Name + "\": " + c.Describe());
+			Host.Current.Added(c);
 			return c;
 		}
 

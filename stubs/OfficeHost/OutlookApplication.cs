@@ -104,6 +104,7 @@ namespace Microsoft.Office.Interop.Outlook
 		internal OutlookItem NewItem(OlItemType type)
 		{
 			if (type == OlItemType.olContactItem) return new ContactItem(session, null);
+			if (type == OlItemType.olDistributionListItem) return new DistListItem(session, null);
 			if (type == OlItemType.olMailItem) return new MailItem(session, null);
 			throw new COMException("The stand-in makes mail and contact items only.");
 		}
@@ -194,7 +195,7 @@ namespace Microsoft.Office.Interop.Outlook
 
 		internal MAPIFolder DefaultFolderFor(OutlookItem item)
 		{
-			return GetDefaultFolder(item is ContactItem ? OlDefaultFolders.olFolderContacts : OlDefaultFolders.olFolderDrafts);
+			return GetDefaultFolder(item is ContactItem || item is DistListItem ? OlDefaultFolders.olFolderContacts : OlDefaultFolders.olFolderDrafts);
 		}
 
 		/// <summary>
@@ -250,7 +251,7 @@ namespace Microsoft.Office.Interop.Outlook
 		public IEnumerator GetEnumerator() { return ((ArrayList)list.Clone()).GetEnumerator(); }
 	}
 
-	public class Explorer : EventSource
+	public partial class Explorer : EventSource
 	{
 		private readonly Application application;
 		private MAPIFolder currentFolder;
@@ -348,7 +349,8 @@ namespace Microsoft.Office.Interop.Outlook
 		internal void Opened(Inspector i)
 		{
 			list.Add(i);
-			Host.Log("inspector opened: " + i.Caption);
+			MailItem mail = i.CurrentItem as MailItem;
+			Host.Log("inspector opened: " + i.Caption + (mail != null ? " (" + mail.BodyFormat + ")" : ""));
 			Fire("NewInspector", i);
 		}
 

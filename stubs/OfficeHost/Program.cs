@@ -1,8 +1,7 @@
 // Office stand-in host: the start. OfficeHost [--name Outlook] [--version 11.0] [--script file]
-// [--unregister] <add-in assembly>... installs the host, registers the add-ins, starts, and runs
-// a Windows Forms message loop on its main thread while the commands (from the script or from
-// standard input) are carried out on that thread, one after the other; the end of the input
-// quits.
+// [--unregister] <add-in assembly>... installs the host, registers the add-ins and runs a Windows
+// Forms message loop on its main thread, on which the start and then the commands (from the
+// script or from standard input) are carried out one after the other; the end of the input quits.
 using System;
 using System.Collections;
 using System.IO;
@@ -40,7 +39,14 @@ namespace OfficeHost
 			ui.CreateControl();
 			IntPtr handle = ui.Handle;
 			host.Quitted += delegate { System.Windows.Forms.Application.ExitThread(); };
-			host.Start();
+			System.Windows.Forms.Application.Idle += delegate
+			{
+				if (running > 0 && DialogOpen())
+				{
+					idleInDialog = true;
+					progress.Set();
+				}
+			};
 			TextReader input = script != null ? new StreamReader(script) : Console.In;
 			Thread reader = new Thread(delegate() { Feed(host, ui, input); });
 			reader.IsBackground = true;
@@ -50,25 +56,37 @@ namespace OfficeHost
 		}
 
 		/// <summary>
-		/// Hands each command to the UI thread and waits until it is done, or until the UI thread
-		/// is idle in a dialog that the command opened (the next commands then answer it).
+		/// Hands each command to the UI thread and waits until it and the commands it ran inside
+		/// of are done, or until the UI thread is idle in an open dialog (which the next commands
+		/// then answer).
 		/// </summary>
 		private static void Feed(Host host, Control ui, TextReader input)
 		{
+			// the commands that fill the store (folder, mail, contact, user) at the top of the input
+			// run before the add-ins start, as the store's content is there when Outlook starts;
+			// the start then runs on the UI thread like a command, so that a dialog it shows can
+			// be answered by the next commands
+			bool started = false;
 			string line;
 			while ((line = input.ReadLine()) != null)
 			{
 				string trimmed = line.Trim();
+				if (!started && !System.Text.RegularExpressions.Regex.IsMatch(trimmed, "^(#.*|folder\\b.*|mail\\b.*|contact\\b.*|distlist\\b.*|user\\b.*|echo\\b.*|)$"))
+				{
+					started = true;
+					Run(ui, delegate { host.Start(); });
+				}
 				if (trimmed.StartsWith("wait "))
 				{
 					Thread.Sleep(Int32.Parse(trimmed.Substring(5).Trim()));
 					continue;
 				}
 				Log("> " + trimmed);
-				Run(host, ui, trimmed);
+				Run(ui, delegate { host.Execute(trimmed); });
 				if (trimmed == "quit") return;
 			}
-			Run(host, ui, "quit");
+			if (!started) Run(ui, delegate { host.Start(); });
+			Run(ui, host.Quit);
 		}
 
 		private static void Log(string line)
@@ -76,16 +94,20 @@ namespace OfficeHost
 			if (line != "> ") Host.Log(line);
 		}
 
-		private static void Run(Host host, Control ui, string line)
+		private static int running;
+		private static volatile bool idleInDialog;
+		private static readonly AutoResetEvent progress = new AutoResetEvent(false);
+
+		private static void Run(Control ui, MethodInvoker step)
 		{
-			ManualResetEvent done = new ManualResetEvent(false);
-			EventHandler idle = delegate { done.Set(); };
+			bool finished = false;
+			idleInDialog = false;
+			Interlocked.Increment(ref running);
 			ui.BeginInvoke((MethodInvoker)delegate
 			{
-				System.Windows.Forms.Application.Idle += idle;
 				try
 				{
-					host.Execute(line);
+					step();
 				}
 				catch (Exception e)
 				{
@@ -93,11 +115,24 @@ namespace OfficeHost
 				}
 				finally
 				{
-					System.Windows.Forms.Application.Idle -= idle;
-					done.Set();
+					finished = true;
+					Interlocked.Decrement(ref running);
+					progress.Set();
 				}
 			});
-			done.WaitOne();
+			while (!(finished && running == 0) && !idleInDialog)
+				progress.WaitOne();
+		}
+
+		/// <summary>
+		/// Whether a modal dialog is open and not closing.
+		/// </summary>
+		private static bool DialogOpen()
+		{
+			foreach (Form form in System.Windows.Forms.Application.OpenForms)
+				if (form.Visible && form.Modal && form.DialogResult == DialogResult.None)
+					return true;
+			return false;
 		}
 	}
 }
