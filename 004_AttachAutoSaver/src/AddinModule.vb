@@ -370,8 +370,9 @@ Public Class AddinModule
                     tmpFolderObj = folderObj.Folders
                     ' The parent is released once its Folders collection has been taken, so only
                     ' the last folder found is returned still referenced. The caller owns and must
-                    ' release it.
+                    ' release it. If a segment is not found, folderObj is left Nothing.
                     ObroVik.MSO.Globals.ReleaseComObject(folderObj)
+                    folderObj = Nothing
                     folderObj = tmpFolderObj.Item(pathArray(i))
                     ObroVik.MSO.Globals.ReleaseComObject(tmpFolderObj)
                 End If

@@ -41,6 +41,7 @@ Partial Class frmFolderSelection
         'lblFolders
         '
         Me.lblFolders.Location = New System.Drawing.Point(12, 9)
+        Me.lblFolders.Name = "lblFolders"
         Me.lblFolders.Size = New System.Drawing.Size(220, 16)
         Me.lblFolders.Text = "Outlook folder:"
         '
@@ -48,6 +49,7 @@ Partial Class frmFolderSelection
         '
         Me.tvFolders.HideSelection = False
         Me.tvFolders.Location = New System.Drawing.Point(12, 28)
+        Me.tvFolders.Name = "tvFolders"
         Me.tvFolders.PathSeparator = "\"
         Me.tvFolders.Size = New System.Drawing.Size(220, 250)
         Me.tvFolders.TabIndex = 0
@@ -55,18 +57,21 @@ Partial Class frmFolderSelection
         'lblSavePath
         '
         Me.lblSavePath.Location = New System.Drawing.Point(244, 9)
+        Me.lblSavePath.Name = "lblSavePath"
         Me.lblSavePath.Size = New System.Drawing.Size(300, 16)
         Me.lblSavePath.Text = "Save attachments to:"
         '
         'txtSavePath
         '
         Me.txtSavePath.Location = New System.Drawing.Point(244, 28)
+        Me.txtSavePath.Name = "txtSavePath"
         Me.txtSavePath.Size = New System.Drawing.Size(220, 20)
         Me.txtSavePath.TabIndex = 1
         '
         'btnBrowse
         '
         Me.btnBrowse.Location = New System.Drawing.Point(470, 26)
+        Me.btnBrowse.Name = "btnBrowse"
         Me.btnBrowse.Size = New System.Drawing.Size(75, 23)
         Me.btnBrowse.TabIndex = 2
         Me.btnBrowse.Text = "Browse..."
@@ -74,6 +79,7 @@ Partial Class frmFolderSelection
         'btnAdd
         '
         Me.btnAdd.Location = New System.Drawing.Point(244, 56)
+        Me.btnAdd.Name = "btnAdd"
         Me.btnAdd.Size = New System.Drawing.Size(75, 23)
         Me.btnAdd.TabIndex = 3
         Me.btnAdd.Text = "Add"
@@ -81,6 +87,7 @@ Partial Class frmFolderSelection
         'lblPairs
         '
         Me.lblPairs.Location = New System.Drawing.Point(244, 90)
+        Me.lblPairs.Name = "lblPairs"
         Me.lblPairs.Size = New System.Drawing.Size(300, 16)
         Me.lblPairs.Text = "Watched folders:"
         '
@@ -88,12 +95,14 @@ Partial Class frmFolderSelection
         '
         Me.lstPairs.HorizontalScrollbar = True
         Me.lstPairs.Location = New System.Drawing.Point(244, 109)
+        Me.lstPairs.Name = "lstPairs"
         Me.lstPairs.Size = New System.Drawing.Size(301, 134)
         Me.lstPairs.TabIndex = 4
         '
         'btnRemove
         '
         Me.btnRemove.Location = New System.Drawing.Point(244, 255)
+        Me.btnRemove.Name = "btnRemove"
         Me.btnRemove.Size = New System.Drawing.Size(75, 23)
         Me.btnRemove.TabIndex = 5
         Me.btnRemove.Text = "Remove"
@@ -101,6 +110,7 @@ Partial Class frmFolderSelection
         'btnSaveNow
         '
         Me.btnSaveNow.Location = New System.Drawing.Point(325, 255)
+        Me.btnSaveNow.Name = "btnSaveNow"
         Me.btnSaveNow.Size = New System.Drawing.Size(139, 23)
         Me.btnSaveNow.TabIndex = 6
         Me.btnSaveNow.Text = "Save Existing Now"
@@ -109,6 +119,7 @@ Partial Class frmFolderSelection
         '
         Me.btnClose.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.btnClose.Location = New System.Drawing.Point(470, 255)
+        Me.btnClose.Name = "btnClose"
         Me.btnClose.Size = New System.Drawing.Size(75, 23)
         Me.btnClose.TabIndex = 7
         Me.btnClose.Text = "Close"
@@ -131,6 +142,7 @@ Partial Class frmFolderSelection
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
         Me.MinimizeBox = False
+        Me.Name = "frmFolderSelection"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Attachment Auto Saver - Preferences"
         Me.ResumeLayout(False)

@@ -59,7 +59,7 @@ Public Class frmFolderSelection
         p.olFolderPath = tvFolders.SelectedNode.FullPath
         p.savePath = savePath
         pairHolder.pairs.Add(p)
-        lstPairs.Items.Add(PairText(p))
+        lstPairs.SelectedIndex = lstPairs.Items.Add(PairText(p))
     End Sub
 
     Private Sub btnRemove_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnRemove.Click

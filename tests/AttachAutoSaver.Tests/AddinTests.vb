@@ -51,6 +51,8 @@ Public Class AddinTests
         End If
         host = New OfficeHost.Host("Outlook", "11.0")
         host.Install()
+        ' A run that was stopped leaves the add-in's registry keys behind.
+        host.Unregister(GetType(AddinModule).Assembly.Location)
         host.Register(GetType(AddinModule).Assembly.Location)
         host.Start()
     End Sub

@@ -25,6 +25,8 @@ Public Class AddinTests
         OfficeHost.Host.Out = New StringWriter
         host = New OfficeHost.Host("Outlook", "11.0")
         host.Install()
+        ' A run that was stopped leaves the add-in's registry keys behind.
+        host.Unregister(GetType(AddinModule).Assembly.Location)
         host.Register(GetType(AddinModule).Assembly.Location)
         Using New Dialogs()
             host.Start()
