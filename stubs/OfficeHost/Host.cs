@@ -223,7 +223,8 @@ namespace OfficeHost
 				foreach (MethodInfo m in c.GetMethods(BindingFlags.Static | BindingFlags.Public | BindingFlags.NonPublic | BindingFlags.DeclaredOnly))
 					if (m.IsDefined(attribute, false))
 					{
-						m.Invoke(null, new object[] { t });
+						// as regasm: the type, or for a string parameter the class's registry key
+						m.Invoke(null, new object[] { m.GetParameters()[0].ParameterType == typeof(string) ? (object)("HKEY_CLASSES_ROOT\\CLSID\\" + t.GUID.ToString("B").ToUpperInvariant()) : t });
 						return;
 					}
 		}
@@ -292,7 +293,6 @@ namespace OfficeHost
 					Assembly assembly = codeBase != "" ? LoadAddin(new Uri(codeBase).LocalPath) : Assembly.Load(Convert.ToString(s.GetValue("Assembly")));
 					instance = Activator.CreateInstance(assembly.GetType(Convert.ToString(s.GetValue("Class")), true));
 				}
-				addin.Guid = clsid;
 				addin.Object = instance;
 				Array custom = new object[0];
 				((IDTExtensibility2)instance).OnConnection(HostApplication, ext_ConnectMode.ext_cm_Startup, addin, ref custom);

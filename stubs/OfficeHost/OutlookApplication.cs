@@ -120,12 +120,16 @@ namespace Microsoft.Office.Interop.Outlook
 			((EventSource)window).Fire("Activate");
 		}
 
+		/// <summary>
+		/// When the active window closes, the window that takes its place is activated.
+		/// </summary>
 		internal void Closed(object window)
 		{
 			if (activeWindow != window) return;
 			activeWindow = null;
 			if (explorers.Count > 0) activeWindow = explorers.Item(explorers.Count);
 			else if (inspectors.Count > 0) activeWindow = inspectors.Item(inspectors.Count);
+			if (activeWindow != null) ((EventSource)activeWindow).Fire("Activate");
 		}
 	}
 
@@ -301,8 +305,6 @@ namespace Microsoft.Office.Interop.Outlook
 
 		public void Activate() { application.Activate(this); }
 
-		public void Display() { Activate(); }
-
 		public void Close()
 		{
 			Fire("Close");
@@ -337,14 +339,6 @@ namespace Microsoft.Office.Interop.Outlook
 		public Application Application { get { return application; } }
 		public OlObjectClass Class { get { return OlObjectClass.olInspectors; } }
 		public Inspector Item(object Index) { return (Inspector)list[Convert.ToInt32(Index) - 1]; }
-
-		/// <summary>
-		/// The item's inspector, not yet shown.
-		/// </summary>
-		public Inspector Add(object Item)
-		{
-			return ((OutlookItem)Item).GetInspector;
-		}
 
 		internal void Opened(Inspector i)
 		{
