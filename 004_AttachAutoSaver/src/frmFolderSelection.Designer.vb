@@ -13,6 +13,7 @@ Partial Class frmFolderSelection
 
     Friend WithEvents lblFolders As System.Windows.Forms.Label
     Friend WithEvents tvFolders As System.Windows.Forms.TreeView
+    Friend WithEvents txtFolderPath As System.Windows.Forms.TextBox
     Friend WithEvents lblSavePath As System.Windows.Forms.Label
     Friend WithEvents txtSavePath As System.Windows.Forms.TextBox
     Friend WithEvents btnBrowse As System.Windows.Forms.Button
@@ -27,6 +28,7 @@ Partial Class frmFolderSelection
     Private Sub InitializeComponent()
         Me.lblFolders = New System.Windows.Forms.Label
         Me.tvFolders = New System.Windows.Forms.TreeView
+        Me.txtFolderPath = New System.Windows.Forms.TextBox
         Me.lblSavePath = New System.Windows.Forms.Label
         Me.txtSavePath = New System.Windows.Forms.TextBox
         Me.btnBrowse = New System.Windows.Forms.Button
@@ -51,8 +53,15 @@ Partial Class frmFolderSelection
         Me.tvFolders.Location = New System.Drawing.Point(12, 28)
         Me.tvFolders.Name = "tvFolders"
         Me.tvFolders.PathSeparator = "\"
-        Me.tvFolders.Size = New System.Drawing.Size(220, 250)
+        Me.tvFolders.Size = New System.Drawing.Size(220, 224)
         Me.tvFolders.TabIndex = 0
+        '
+        'txtFolderPath
+        '
+        Me.txtFolderPath.Location = New System.Drawing.Point(12, 258)
+        Me.txtFolderPath.Name = "txtFolderPath"
+        Me.txtFolderPath.Size = New System.Drawing.Size(220, 20)
+        Me.txtFolderPath.TabIndex = 1
         '
         'lblSavePath
         '
@@ -130,6 +139,7 @@ Partial Class frmFolderSelection
         Me.ClientSize = New System.Drawing.Size(557, 290)
         Me.Controls.Add(Me.lblFolders)
         Me.Controls.Add(Me.tvFolders)
+        Me.Controls.Add(Me.txtFolderPath)
         Me.Controls.Add(Me.lblSavePath)
         Me.Controls.Add(Me.txtSavePath)
         Me.Controls.Add(Me.btnBrowse)

@@ -2,9 +2,10 @@ Imports System.IO
 Imports System.Windows.Forms
 
 ''' <summary>
-''' The Preferences dialog: the user picks an Outlook folder in the tree and a directory to save
-''' its attachments to, and adds or removes such pairs in the module's PairHolder. A pair's mails
-''' already in the folder can be processed at once through AddinModule.ManualInvoke.
+''' The Preferences dialog: the user picks an Outlook folder in the tree (or types its path) and
+''' a directory to save its attachments to, and adds or removes such pairs in the module's
+''' PairHolder. A pair's mails already in the folder can be processed at once through
+''' AddinModule.ManualInvoke.
 ''' </summary>
 Public Class frmFolderSelection
 
@@ -33,6 +34,10 @@ Public Class frmFolderSelection
         Return p.olFolderPath & "  ->  " & p.savePath
     End Function
 
+    Private Sub tvFolders_AfterSelect(ByVal sender As Object, ByVal e As TreeViewEventArgs) Handles tvFolders.AfterSelect
+        txtFolderPath.Text = e.Node.FullPath
+    End Sub
+
     Private Sub btnBrowse_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnBrowse.Click
         Dim dlg As New FolderBrowserDialog
         dlg.SelectedPath = txtSavePath.Text
@@ -42,8 +47,9 @@ Public Class frmFolderSelection
     End Sub
 
     Private Sub btnAdd_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnAdd.Click
+        Dim folderPath As String = txtFolderPath.Text.Trim()
         Dim savePath As String = txtSavePath.Text.Trim()
-        If tvFolders.SelectedNode Is Nothing Or savePath = "" Then
+        If folderPath = "" Or savePath = "" Then
             MessageBox.Show("Select an Outlook folder and a directory to save its attachments to.", "Attachment Auto Saver")
             Return
         End If
@@ -56,7 +62,7 @@ Public Class frmFolderSelection
             savePath = savePath & Path.DirectorySeparatorChar
         End If
         Dim p As New Pair
-        p.olFolderPath = tvFolders.SelectedNode.FullPath
+        p.olFolderPath = folderPath
         p.savePath = savePath
         pairHolder.pairs.Add(p)
         lstPairs.SelectedIndex = lstPairs.Items.Add(PairText(p))
