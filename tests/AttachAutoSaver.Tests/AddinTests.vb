@@ -54,7 +54,7 @@ Public Class AddinTests
         ' A run that was stopped leaves the add-in's registry keys behind.
         host.Unregister(GetType(AddinModule).Assembly.Location)
         host.Register(GetType(AddinModule).Assembly.Location)
-        host.Start()
+        host.Start("AttachAutoSaver.AddinModule")
     End Sub
 
     Private Sub Restart()

@@ -28,10 +28,7 @@ Public Class AddinTests
         ' A run that was stopped leaves the add-in's registry keys behind.
         host.Unregister(GetType(AddinModule).Assembly.Location)
         host.Register(GetType(AddinModule).Assembly.Location)
-        ' Answers a message box that any add-in in the registry may show at its start.
-        Using New Dialogs()
-            host.Start()
-        End Using
+        host.Start("GCReplyConfiguration.AddinModule")
         host.Execute("mail subject=Hello format=plain body=text")
         host.Execute("select 1")
     End Sub
