@@ -58,6 +58,21 @@ namespace ObroVik.MSO
 		}
 
 		/// <summary>
+		/// An add-in's key under the host's add-in keys: Software\Microsoft\Office\{host}\AddIns\{ProgID};
+		/// MapPoint and Visio keep theirs directly under Software\Microsoft\{host}\AddIns\{ProgID}.
+		/// A value that is not a single host gives an empty string.
+		/// </summary>
+		internal static string GetRegKey(OBDELIXOfficeHostApp host, string pID)
+		{
+			int index = IndexOfApp(host);
+			if (index < 0 || index >= Consts.obdelixOfficeAppKeys.Length)
+				return String.Empty;
+			if (host == OBDELIXOfficeHostApp.ohaMapPoint || host == OBDELIXOfficeHostApp.ohaVisio)
+				return String.Format(@"Software\Microsoft\{0}\AddIns\{1}", Consts.obdelixOfficeAppKeys[index], pID);
+			return String.Format(@"Software\Microsoft\Office\{0}\AddIns\{1}", Consts.obdelixOfficeAppKeys[index], pID);
+		}
+
+		/// <summary>
 		/// A host counts as installed when its application ProgID is registered.
 		/// </summary>
 		internal static bool IsHostAppInstalled(OBDELIXOfficeHostApp app)

@@ -520,17 +520,11 @@ namespace ObroVik.MSO
 		#region Helpers the other parts call
 
 		/// <summary>
-		/// The add-in's key under the host's add-in keys: Software\Microsoft\Office\{host}\AddIns\{ProgID},
-		/// for MapPoint and Visio Software\Microsoft\{host}\AddIns\{ProgID}.
+		/// The add-in's key under the host's add-in keys (Globals.GetRegKey).
 		/// </summary>
 		internal string GetRegKey(OBDELIXOfficeHostApp host, string pID)
 		{
-			int index = Globals.IndexOfApp(host);
-			if (index < 0 || index >= Consts.obdelixOfficeAppKeys.Length)
-				return String.Empty;
-			if (host == OBDELIXOfficeHostApp.ohaMapPoint || host == OBDELIXOfficeHostApp.ohaVisio)
-				return String.Format(@"Software\Microsoft\{0}\AddIns\{1}", Consts.obdelixOfficeAppKeys[index], pID);
-			return String.Format(@"Software\Microsoft\Office\{0}\AddIns\{1}", Consts.obdelixOfficeAppKeys[index], pID);
+			return Globals.GetRegKey(host, pID);
 		}
 
 		/// <summary>

@@ -301,24 +301,6 @@ namespace ObroVik.MSO {
 			}
 		}
 
-		private int IndexOfApp(OBDELIXOfficeHostApp host) {
-			// This gives the position of the enum member among the enum's public static fields.
-			// GetRegKey uses that position to index Consts.obdelixOfficeAppKeys, so the array must
-			// list keys in the same order as the enum members.
-			return Array.IndexOf(host.GetType().GetFields(BindingFlags.Public | BindingFlags.Static), host.GetType().GetField(host.ToString(), BindingFlags.Public | BindingFlags.Static));
-		}
-
-		private string GetRegKey(OBDELIXOfficeHostApp host, string pID) {
-			int index = IndexOfApp(host);
-			// MapPoint and Visio keep their add-in keys directly under Software\Microsoft rather
-			// than under Software\Microsoft\Office.
-			if (host == OBDELIXOfficeHostApp.ohaMapPoint || host == OBDELIXOfficeHostApp.ohaVisio) {
-				return string.Format(@"Software\Microsoft\{0}\AddIns\{1}", Consts.obdelixOfficeAppKeys[index], pID);
-			}
-			else {
-				return string.Format(@"Software\Microsoft\Office\{0}\AddIns\{1}", Consts.obdelixOfficeAppKeys[index], pID);
-			}
-		}
 		private bool PerformAddinRegistration(object addin, int opMode) {
 			bool res = false;
 			string progid = Convert.ToString(addin.GetType().InvokeMember("GetProgID", BindingFlags.InvokeMethod, null, addin, null));
@@ -338,10 +320,10 @@ namespace ObroVik.MSO {
 				for (int i = 1; i <= 512; i *= 2) {
 					if (Globals.IsHostAppInstalled((OBDELIXOfficeHostApp)i)) {
 						try {
-							using (OBDELIXRegistry AddInKey = OBDELIXRegistry.CurrentUser.OpenKey(this.GetRegKey((OBDELIXOfficeHostApp)i, progid), false)) {
+							using (OBDELIXRegistry AddInKey = OBDELIXRegistry.CurrentUser.OpenKey(Globals.GetRegKey((OBDELIXOfficeHostApp)i, progid), false)) {
 								if (AddInKey.CurrentKey != null) {
 									AddInKey.CurrentKey.Close();
-									using (OBDELIXRegistry RegKey = OBDELIXRegistry.CurrentUser.OpenKey(this.GetRegKey((OBDELIXOfficeHostApp)i, string.Empty), true)) {
+									using (OBDELIXRegistry RegKey = OBDELIXRegistry.CurrentUser.OpenKey(Globals.GetRegKey((OBDELIXOfficeHostApp)i, string.Empty), true)) {
 										if (RegKey.CurrentKey != null) {
 											RegKey.CurrentKey.DeleteSubKeyTree(progid);
 										}
@@ -352,10 +334,10 @@ namespace ObroVik.MSO {
 						catch { }
 						if (forAllUsers) {
 							try {
-								using (OBDELIXRegistry AddInKey = OBDELIXRegistry.LocalMachine.OpenKey(this.GetRegKey((OBDELIXOfficeHostApp)i, progid), false)) {
+								using (OBDELIXRegistry AddInKey = OBDELIXRegistry.LocalMachine.OpenKey(Globals.GetRegKey((OBDELIXOfficeHostApp)i, progid), false)) {
 									if (AddInKey.CurrentKey != null) {
 										AddInKey.CurrentKey.Close();
-										using (OBDELIXRegistry RegKey = OBDELIXRegistry.LocalMachine.OpenKey(this.GetRegKey((OBDELIXOfficeHostApp)i, string.Empty), true)) {
+										using (OBDELIXRegistry RegKey = OBDELIXRegistry.LocalMachine.OpenKey(Globals.GetRegKey((OBDELIXOfficeHostApp)i, string.Empty), true)) {
 											if (RegKey.CurrentKey != null) {
 												RegKey.CurrentKey.DeleteSubKeyTree(progid);
 											}
@@ -379,7 +361,7 @@ namespace ObroVik.MSO {
 						for (int i = 1; i <= 512; i *= 2) {
 							if ((supported & i) == i && Globals.IsHostAppInstalled((OBDELIXOfficeHostApp)i)) {
 								try {
-									using (OBDELIXRegistry AddInKey = OBDELIXRegistry.CurrentUser.CreateKey(this.GetRegKey((OBDELIXOfficeHostApp)i, progid))) {
+									using (OBDELIXRegistry AddInKey = OBDELIXRegistry.CurrentUser.CreateKey(Globals.GetRegKey((OBDELIXOfficeHostApp)i, progid))) {
 										if (AddInKey.CurrentKey != null) {
 											// If no add-in name is given, the type name is used as
 											// FriendlyName.
@@ -397,7 +379,7 @@ namespace ObroVik.MSO {
 								catch { }
 								if (forAllUsers) {
 									try {
-										using (OBDELIXRegistry AddInKey = OBDELIXRegistry.LocalMachine.CreateKey(this.GetRegKey((OBDELIXOfficeHostApp)i, progid))) {
+										using (OBDELIXRegistry AddInKey = OBDELIXRegistry.LocalMachine.CreateKey(Globals.GetRegKey((OBDELIXOfficeHostApp)i, progid))) {
 											if (AddInKey.CurrentKey != null) {
 												AddInKey.CurrentKey.SetValue("FriendlyName", (friendlyName != String.Empty ? friendlyName : addin.GetType().Name));
 												AddInKey.CurrentKey.SetValue("Description", description);
