@@ -88,24 +88,5 @@ namespace ObroVik.MSO.Tests
 			Assert.True(pressedSeen);
 			Assert.True(args.CancelDefault);
 		}
-
-		private class Context : ITypeDescriptorContext
-		{
-			private object instance;
-			private PropertyDescriptor property;
-
-			public Context(object instance, PropertyDescriptor property)
-			{
-				this.instance = instance;
-				this.property = property;
-			}
-
-			public IContainer Container { get { return null; } }
-			public object Instance { get { return this.instance; } }
-			public PropertyDescriptor PropertyDescriptor { get { return this.property; } }
-			public void OnComponentChanged() { }
-			public bool OnComponentChanging() { return true; }
-			public object GetService(Type serviceType) { return null; }
-		}
 	}
 }
