@@ -704,22 +704,24 @@ namespace ObroVik.MSO
 		internal void AddCustomTaskPanes(object window, string folderName)
 		{
 			if (ctpFactory == null) return;
+			// An Outlook window is an explorer when it has a CurrentFolder, else an inspector.
+			ADXCTPOutlookWindow outlookWindow = ADXCTPOutlookWindow.olNone;
+			if (applicationType == OBDELIXOfficeHostApp.ohaOutlook && window != null)
+			{
+				outlookWindow = ADXCTPOutlookWindow.olInspectors;
+				try
+				{
+					window.GetType().InvokeMember("CurrentFolder", BindingFlags.GetProperty, null, window, null);
+					outlookWindow = ADXCTPOutlookWindow.olExplorers;
+				}
+				catch { }
+			}
 			foreach (OBDELIXTaskPane pane in TaskPanes)
 			{
 				if ((pane.SupportedApps & applicationType) != applicationType || pane.ControlProgID == String.Empty)
 					continue;
-				if (applicationType == OBDELIXOfficeHostApp.ohaOutlook && window != null)
-				{
-					bool isExplorer = false;
-					try
-					{
-						window.GetType().InvokeMember("CurrentFolder", BindingFlags.GetProperty, null, window, null);
-						isExplorer = true;
-					}
-					catch { }
-					if ((pane.OutlookWindows & (isExplorer ? ADXCTPOutlookWindow.olExplorers : ADXCTPOutlookWindow.olInspectors)) == 0)
-						continue;
-				}
+				if (outlookWindow != ADXCTPOutlookWindow.olNone && (pane.OutlookWindows & outlookWindow) == 0)
+					continue;
 				if (window != null && pane.IsTaskPaneAdded(window))
 				{
 					pane.Update(window);
