@@ -286,13 +286,7 @@ namespace OfficeHost
 			{
 				if (clsid == null)
 					throw new COMException("Class not registered", unchecked((int)0x80040154));
-				object instance;
-				using (RegistryKey s = Registry.ClassesRoot.OpenSubKey("CLSID\\" + clsid + "\\InprocServer32"))
-				{
-					string codeBase = Convert.ToString(s.GetValue("CodeBase", ""));
-					Assembly assembly = codeBase != "" ? LoadAddin(new Uri(codeBase).LocalPath) : Assembly.Load(Convert.ToString(s.GetValue("Assembly")));
-					instance = Activator.CreateInstance(assembly.GetType(Convert.ToString(s.GetValue("Class")), true));
-				}
+				object instance = CreateByClsid(clsid);
 				addin.Object = instance;
 				Array custom = new object[0];
 				((IDTExtensibility2)instance).OnConnection(HostApplication, ext_ConnectMode.ext_cm_Startup, addin, ref custom);
@@ -306,6 +300,34 @@ namespace OfficeHost
 			catch (Exception e)
 			{
 				Log("add-in not loaded: " + progId + ": " + Message(e));
+			}
+		}
+
+		/// <summary>
+		/// Creates a COM class by its ProgId as Office does: the registry's CLSID, then the class.
+		/// </summary>
+		internal object CreateByProgId(string progId)
+		{
+			string clsid;
+			using (RegistryKey k = Registry.ClassesRoot.OpenSubKey(progId + "\\CLSID"))
+			{
+				if (k == null) throw new COMException("Class not registered: " + progId, unchecked((int)0x80040154));
+				clsid = Convert.ToString(k.GetValue(""));
+			}
+			return CreateByClsid(clsid);
+		}
+
+		/// <summary>
+		/// Creates a registered COM class from the InprocServer32 code base and class that regasm
+		/// wrote; the code base's folder then serves the assemblies it needs.
+		/// </summary>
+		private object CreateByClsid(string clsid)
+		{
+			using (RegistryKey s = Registry.ClassesRoot.OpenSubKey("CLSID\\" + clsid + "\\InprocServer32"))
+			{
+				string codeBase = Convert.ToString(s.GetValue("CodeBase", ""));
+				Assembly assembly = codeBase != "" ? LoadAddin(new Uri(codeBase).LocalPath) : Assembly.Load(Convert.ToString(s.GetValue("Assembly")));
+				return Activator.CreateInstance(assembly.GetType(Convert.ToString(s.GetValue("Class")), true));
 			}
 		}
 

@@ -238,26 +238,6 @@ namespace OfficeHost
 		}
 
 		/// <summary>
-		/// Creates a COM class by its ProgId as Office does: the registry's CLSID, then the
-		/// InprocServer32 code base and class that regasm wrote.
-		/// </summary>
-		internal static object CreateByProgId(string progId)
-		{
-			string clsid;
-			using (RegistryKey k = Registry.ClassesRoot.OpenSubKey(progId + "\\CLSID"))
-			{
-				if (k == null) throw new COMException("Class not registered: " + progId, unchecked((int)0x80040154));
-				clsid = Convert.ToString(k.GetValue(""));
-			}
-			using (RegistryKey s = Registry.ClassesRoot.OpenSubKey("CLSID\\" + clsid + "\\InprocServer32"))
-			{
-				string codeBase = Convert.ToString(s.GetValue("CodeBase", ""));
-				Assembly assembly = codeBase != "" ? Assembly.LoadFrom(new Uri(codeBase).LocalPath) : Assembly.Load(Convert.ToString(s.GetValue("Assembly")));
-				return Activator.CreateInstance(assembly.GetType(Convert.ToString(s.GetValue("Class")), true));
-			}
-		}
-
-		/// <summary>
 		/// Excel loads the automation add-ins its Options key lists (OPEN, OPEN1 ... = /A "ProgID");
 		/// one that implements IDTExtensibility2 is driven like a COM add-in.
 		/// </summary>
@@ -607,7 +587,7 @@ namespace OfficeHost
 		public CustomTaskPane CreateCTP(string CTPAxID, string CTPTitle, object CTPParentWindow)
 		{
 			object window = Host.Given(CTPParentWindow) ? CTPParentWindow : host.ActiveWindow();
-			Control control = Host.CreateByProgId(CTPAxID) as Control;
+			Control control = host.CreateByProgId(CTPAxID) as Control;
 			if (control == null)
 				throw new COMException("Not an ActiveX control: " + CTPAxID, unchecked((int)0x80004002));
 			TaskPane pane = new TaskPane(host, CTPTitle, window, control);

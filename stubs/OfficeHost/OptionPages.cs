@@ -24,7 +24,7 @@ namespace Microsoft.Office.Interop.Outlook
 		/// </summary>
 		public void Add(object Page, string Title)
 		{
-			object page = Page is string ? Host.CreateByProgId((string)Page) : Page;
+			object page = Page is string ? Host.Current.CreateByProgId((string)Page) : Page;
 			if (!(page is Control))
 				throw new ArgumentException("not a property page: " + Page);
 			pages.Add(page);
