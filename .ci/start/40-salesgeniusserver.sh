@@ -4,15 +4,10 @@
 # tester@example.com / secret, then waits until it answers.
 set -euo pipefail
 cd "$(dirname "$0")/../.."
+source .ci/stand-in.bash
 out=/tmp/salesgenius-server
 data=/tmp/salesgenius-data
-dotnet build stubs/SalesGeniusServer/SalesGeniusServer.csproj -o $out >/dev/null
+build_stand_in SalesGeniusServer $out
 rm -rf $data
 mono $out/SalesGeniusServer.exe adduser $data tester@example.com secret "Test User"
-(nohup mono $out/SalesGeniusServer.exe 8642 $data >/tmp/salesgenius-server.log 2>&1 &)
-for i in $(seq 1 60); do
-  curl -sf "http://127.0.0.1:8642/outlook/v1/entryPoint.php?fn=getSeed" >/dev/null && exit 0
-  sleep 1
-done
-echo "SalesGenius stand-in server did not start" >&2
-exit 1
+start_stand_in $out/SalesGeniusServer.exe 8642 /tmp/salesgenius-server.log $data
