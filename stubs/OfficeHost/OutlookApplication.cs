@@ -223,20 +223,33 @@ namespace Microsoft.Office.Interop.Outlook
 		}
 	}
 
-	public class Explorers : EventSource, IEnumerable
+	/// <summary>
+	/// The open windows of one kind, explorers or inspectors, by their position from 1.
+	/// </summary>
+	public abstract class WindowList<T> : EventSource, IEnumerable
 	{
-		private readonly Application application;
-		private readonly ArrayList list = new ArrayList();
+		protected readonly Application application;
+		protected readonly ArrayList list = new ArrayList();
 
-		internal Explorers(Application application) : base("00063078-0000-0000-C000-000000000046")
+		protected WindowList(Application application, string iid) : base(iid)
 		{
 			this.application = application;
 		}
 
 		public int Count { get { return list.Count; } }
 		public Application Application { get { return application; } }
+		public T Item(object Index) { return (T)list[Convert.ToInt32(Index) - 1]; }
+
+		internal void Remove(T window) { list.Remove(window); }
+
+		public IEnumerator GetEnumerator() { return ((ArrayList)list.Clone()).GetEnumerator(); }
+	}
+
+	public class Explorers : WindowList<Explorer>
+	{
+		internal Explorers(Application application) : base(application, "00063078-0000-0000-C000-000000000046") { }
+
 		public OlObjectClass Class { get { return OlObjectClass.olExplorers; } }
-		public Explorer Item(object Index) { return (Explorer)list[Convert.ToInt32(Index) - 1]; }
 
 		/// <summary>
 		/// A new explorer on a folder; NewExplorer fires before it is shown.
@@ -249,10 +262,6 @@ namespace Microsoft.Office.Interop.Outlook
 			Fire("NewExplorer", e);
 			return e;
 		}
-
-		internal void Remove(Explorer e) { list.Remove(e); }
-
-		public IEnumerator GetEnumerator() { return ((ArrayList)list.Clone()).GetEnumerator(); }
 	}
 
 	public partial class Explorer : EventSource
@@ -325,20 +334,11 @@ namespace Microsoft.Office.Interop.Outlook
 		public IEnumerator GetEnumerator() { return ((ArrayList)list.Clone()).GetEnumerator(); }
 	}
 
-	public class Inspectors : EventSource, IEnumerable
+	public class Inspectors : WindowList<Inspector>
 	{
-		private readonly Application application;
-		private readonly ArrayList list = new ArrayList();
+		internal Inspectors(Application application) : base(application, "00063079-0000-0000-C000-000000000046") { }
 
-		internal Inspectors(Application application) : base("00063079-0000-0000-C000-000000000046")
-		{
-			this.application = application;
-		}
-
-		public int Count { get { return list.Count; } }
-		public Application Application { get { return application; } }
 		public OlObjectClass Class { get { return OlObjectClass.olInspectors; } }
-		public Inspector Item(object Index) { return (Inspector)list[Convert.ToInt32(Index) - 1]; }
 
 		internal void Opened(Inspector i)
 		{
@@ -347,10 +347,6 @@ namespace Microsoft.Office.Interop.Outlook
 			Host.Log("inspector opened: " + i.Caption + (mail != null ? " (" + mail.BodyFormat + ")" : ""));
 			Fire("NewInspector", i);
 		}
-
-		internal void Remove(Inspector i) { list.Remove(i); }
-
-		public IEnumerator GetEnumerator() { return ((ArrayList)list.Clone()).GetEnumerator(); }
 	}
 
 	/// <summary>
