@@ -497,7 +497,6 @@ namespace OfficeHost
 		/// </summary>
 		internal XmlElement Find(string idOrLabel, object context)
 		{
-			XmlNamespaceManager ns = new XmlNamespaceManager(markup.NameTable);
 			foreach (XmlElement e in markup.SelectNodes("//*[@id or @idQ or @idMso]"))
 				if (IdOf(e) == idOrLabel) return e;
 			foreach (XmlElement e in markup.SelectNodes("//*[@label or @getLabel]"))
