@@ -7,11 +7,8 @@ namespace SeriousBit.Licensing
 	{
 		public SerialsManager(string productName, string publicKey)
 		{
-			ProductName = productName;
 			PublicKey = publicKey;
 		}
-
-		public string ProductName { get; private set; }
 
 		public string PublicKey { get; set; }
 
