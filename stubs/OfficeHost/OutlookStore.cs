@@ -575,9 +575,6 @@ namespace Microsoft.Office.Interop.Outlook
 		public override string MessageClass { get { return "IPM.DistList"; } }
 		public string DLName { get; set; }
 		public override string Subject { get { return DLName; } set { DLName = value; } }
-		public int MemberCount { get { return members.Count; } }
-
-		public Recipient GetMember(int Index) { return members.Item(Index); }
 
 		/// <summary>
 		/// Adds a member resolved as a recipient is (an address or a contact's name).
