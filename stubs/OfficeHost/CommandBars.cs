@@ -126,19 +126,10 @@ namespace Microsoft.Office.Core
 		{
 			get
 			{
-				if (Index is string)
-				{
-					foreach (CommandBar bar in list)
-						if (String.Compare(bar.Name, (string)Index, true) == 0)
-							return bar;
-				}
-				else
-				{
-					int i = Convert.ToInt32(Index);
-					if (i >= 1 && i <= list.Count)
-						return (CommandBar)list[i - 1];
-				}
-				throw new ArgumentException("Invalid procedure call or argument (" + Index + ").");
+				CommandBar bar = (CommandBar)Host.ByIndex(list, Index, o => String.Compare(((CommandBar)o).Name, (string)Index, true) == 0);
+				if (bar == null)
+					throw new ArgumentException("Invalid procedure call or argument (" + Index + ").");
+				return bar;
 			}
 		}
 
@@ -282,19 +273,11 @@ namespace Microsoft.Office.Core
 		{
 			get
 			{
-				if (Index is string)
-				{
-					foreach (CommandBarControl c in list)
-						if (String.Compare(c.Caption.Replace("&", ""), ((string)Index).Replace("&", ""), true) == 0)
-							return c;
-				}
-				else
-				{
-					int i = Convert.ToInt32(Index);
-					if (i >= 1 && i <= list.Count)
-						return (CommandBarControl)list[i - 1];
-				}
-				throw new ArgumentException("Invalid procedure call or argument (" + Index + ").");
+				CommandBarControl c = (CommandBarControl)Host.ByIndex(list, Index,
+					o => String.Compare(((CommandBarControl)o).Caption.Replace("&", ""), ((string)Index).Replace("&", ""), true) == 0);
+				if (c == null)
+					throw new ArgumentException("Invalid procedure call or argument (" + Index + ").");
+				return c;
 			}
 		}
 

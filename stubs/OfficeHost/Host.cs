@@ -40,6 +40,22 @@ namespace OfficeHost
 		}
 
 		/// <summary>
+		/// An entry of a collection by its position (from 1) or, for a string, the first entry
+		/// that is named so; null when there is none.
+		/// </summary>
+		internal static object ByIndex(IList list, object index, Predicate<object> named)
+		{
+			if (index is string)
+			{
+				foreach (object o in list)
+					if (named(o)) return o;
+				return null;
+			}
+			int i = Convert.ToInt32(index);
+			return i >= 1 && i <= list.Count ? list[i - 1] : null;
+		}
+
+		/// <summary>
 		/// The applications the framework serves: the key that names them in the registry, and
 		/// their ProgID (as in the framework's Consts).
 		/// </summary>

@@ -77,19 +77,10 @@ namespace Microsoft.Office.Interop.Outlook
 		/// </summary>
 		public MAPIFolder Item(object Index)
 		{
-			if (Index is string)
-			{
-				foreach (MAPIFolder f in list)
-					if (String.Compare(f.Name, (string)Index, true) == 0)
-						return f;
-			}
-			else
-			{
-				int i = Convert.ToInt32(Index);
-				if (i >= 1 && i <= list.Count)
-					return (MAPIFolder)list[i - 1];
-			}
-			throw new COMException("The operation failed. An object could not be found.", unchecked((int)0x8004010F));
+			MAPIFolder f = (MAPIFolder)Host.ByIndex(list, Index, o => String.Compare(((MAPIFolder)o).Name, (string)Index, true) == 0);
+			if (f == null)
+				throw new COMException("The operation failed. An object could not be found.", unchecked((int)0x8004010F));
+			return f;
 		}
 
 		public MAPIFolder Add(string Name, object Type = null)
@@ -134,22 +125,12 @@ namespace Microsoft.Office.Interop.Outlook
 		/// </summary>
 		public object Item(object Index)
 		{
+			object item;
 			lock (list)
-			{
-				if (Index is string)
-				{
-					foreach (OutlookItem item in list)
-						if (String.Compare(item.Subject, (string)Index, true) == 0)
-							return item;
-				}
-				else
-				{
-					int i = Convert.ToInt32(Index);
-					if (i >= 1 && i <= list.Count)
-						return list[i - 1];
-				}
-			}
-			throw new COMException("Array index out of bounds.", unchecked((int)0x8002000B));
+				item = Host.ByIndex(list, Index, o => String.Compare(((OutlookItem)o).Subject, (string)Index, true) == 0);
+			if (item == null)
+				throw new COMException("Array index out of bounds.", unchecked((int)0x8002000B));
+			return item;
 		}
 
 		/// <summary>
