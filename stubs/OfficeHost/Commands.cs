@@ -229,7 +229,7 @@ namespace OfficeHost
 				case "type":
 				{
 					Control c = FindOnForm((string)plain[0]);
-					c.Text = String.Join(" ", (string[])plain.GetRange(1, plain.Count - 1).ToArray(typeof(string)));
+					c.Text = Rest(plain);
 					break;
 				}
 				case "check":
@@ -241,7 +241,7 @@ namespace OfficeHost
 					break;
 				}
 				case "choose":
-					Choose(FindOnForm((string)plain[0]), String.Join(" ", (string[])plain.GetRange(1, plain.Count - 1).ToArray(typeof(string))));
+					Choose(FindOnForm((string)plain[0]), Rest(plain));
 					break;
 				case "closeform":
 					TopForm().Close();
@@ -252,6 +252,14 @@ namespace OfficeHost
 				default:
 					throw new ArgumentException("unknown command " + command);
 			}
+		}
+
+		/// <summary>
+		/// The plain words of a command after the first, joined with blanks.
+		/// </summary>
+		private static string Rest(ArrayList plain)
+		{
+			return String.Join(" ", (string[])plain.GetRange(1, plain.Count - 1).ToArray(typeof(string)));
 		}
 
 		/// <summary>

@@ -176,7 +176,7 @@ namespace OfficeHost
 						if (context == null && key == "Outlook") continue;
 						XmlElement e = r.Find((string)plain[0], context);
 						if (e == null) continue;
-						r.Click(e, plain.Count > 1 ? String.Join(" ", (string[])plain.GetRange(1, plain.Count - 1).ToArray(typeof(string))) : null, context);
+						r.Click(e, plain.Count > 1 ? Rest(plain) : null, context);
 						return true;
 					}
 					throw new ArgumentException("no ribbon control " + plain[0]);
