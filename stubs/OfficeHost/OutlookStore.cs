@@ -585,24 +585,37 @@ namespace Microsoft.Office.Interop.Outlook
 		}
 	}
 
-	public class Recipients : IEnumerable
+	/// <summary>
+	/// The recipients or the attachments of a mail, by their position from 1.
+	/// </summary>
+	public abstract class MailItemList<T> : IEnumerable
 	{
-		private readonly MailItem parent;
-		private readonly ArrayList list = new ArrayList();
+		protected readonly MailItem parent;
+		protected readonly ArrayList list = new ArrayList();
 
-		internal Recipients(MailItem parent) { this.parent = parent; }
+		protected MailItemList(MailItem parent) { this.parent = parent; }
 
 		public MailItem Parent { get { return parent; } }
 		public int Count { get { return list.Count; } }
-		public OlObjectClass Class { get { return OlObjectClass.olRecipients; } }
 
-		public Recipient Item(object Index)
+		public T Item(object Index)
 		{
 			int i = Convert.ToInt32(Index);
 			if (i < 1 || i > list.Count)
 				throw new COMException("Array index out of bounds.", unchecked((int)0x8002000B));
-			return (Recipient)list[i - 1];
+			return (T)list[i - 1];
 		}
+
+		internal void Drop(T entry) { list.Remove(entry); }
+
+		public IEnumerator GetEnumerator() { return ((ArrayList)list.Clone()).GetEnumerator(); }
+	}
+
+	public class Recipients : MailItemList<Recipient>
+	{
+		internal Recipients(MailItem parent) : base(parent) { }
+
+		public OlObjectClass Class { get { return OlObjectClass.olRecipients; } }
 
 		public Recipient Add(string Name)
 		{
@@ -611,8 +624,6 @@ namespace Microsoft.Office.Interop.Outlook
 			return r;
 		}
 
-		internal void Drop(Recipient r) { list.Remove(r); }
-
 		public bool ResolveAll()
 		{
 			bool all = true;
@@ -620,8 +631,6 @@ namespace Microsoft.Office.Interop.Outlook
 				all &= r.Resolve();
 			return all;
 		}
-
-		public IEnumerator GetEnumerator() { return ((ArrayList)list.Clone()).GetEnumerator(); }
 
 		internal NameSpace Session { get { return parent != null ? parent.Session : null; } }
 
@@ -770,24 +779,11 @@ namespace Microsoft.Office.Interop.Outlook
 		public IEnumerator GetEnumerator() { return list.GetEnumerator(); }
 	}
 
-	public class Attachments : IEnumerable
+	public class Attachments : MailItemList<Attachment>
 	{
-		private readonly MailItem parent;
-		private readonly ArrayList list = new ArrayList();
+		internal Attachments(MailItem parent) : base(parent) { }
 
-		internal Attachments(MailItem parent) { this.parent = parent; }
-
-		public MailItem Parent { get { return parent; } }
-		public int Count { get { return list.Count; } }
 		public OlObjectClass Class { get { return OlObjectClass.olAttachments; } }
-
-		public Attachment Item(object Index)
-		{
-			int i = Convert.ToInt32(Index);
-			if (i < 1 || i > list.Count)
-				throw new COMException("Array index out of bounds.", unchecked((int)0x8002000B));
-			return (Attachment)list[i - 1];
-		}
 
 		/// <summary>
 		/// Attaches a file (by value: its content is read now; by reference: its path) or an
@@ -819,11 +815,7 @@ namespace Microsoft.Office.Interop.Outlook
 			return a;
 		}
 
-		public IEnumerator GetEnumerator() { return ((ArrayList)list.Clone()).GetEnumerator(); }
-
 		internal void Insert(Attachment a) { list.Add(a); }
-
-		internal void Drop(Attachment a) { list.Remove(a); }
 
 		internal int IndexOf(Attachment a) { return list.IndexOf(a) + 1; }
 	}
