@@ -176,7 +176,7 @@ namespace OfficeHost
 						if (context == null && key == "Outlook") continue;
 						XmlElement e = r.Find((string)plain[0], context);
 						if (e == null) continue;
-						r.Click(e, plain.Count > 1 ? String.Join(" ", (string[])plain.GetRange(1, plain.Count - 1).ToArray(typeof(string))) : null, context);
+						r.Click(e, plain.Count > 1 ? Rest(plain) : null, context);
 						return true;
 					}
 					throw new ArgumentException("no ribbon control " + plain[0]);
@@ -235,26 +235,6 @@ namespace OfficeHost
 			if (window is Explorer) return "explorer \"" + ((Explorer)window).Caption + "\"";
 			if (window is Inspector) return "inspector \"" + ((Inspector)window).Caption + "\"";
 			return "window \"" + ((Window)window).Caption + "\"";
-		}
-
-		/// <summary>
-		/// Creates a COM class by its ProgId as Office does: the registry's CLSID, then the
-		/// InprocServer32 code base and class that regasm wrote.
-		/// </summary>
-		internal static object CreateByProgId(string progId)
-		{
-			string clsid;
-			using (RegistryKey k = Registry.ClassesRoot.OpenSubKey(progId + "\\CLSID"))
-			{
-				if (k == null) throw new COMException("Class not registered: " + progId, unchecked((int)0x80040154));
-				clsid = Convert.ToString(k.GetValue(""));
-			}
-			using (RegistryKey s = Registry.ClassesRoot.OpenSubKey("CLSID\\" + clsid + "\\InprocServer32"))
-			{
-				string codeBase = Convert.ToString(s.GetValue("CodeBase", ""));
-				Assembly assembly = codeBase != "" ? Assembly.LoadFrom(new Uri(codeBase).LocalPath) : Assembly.Load(Convert.ToString(s.GetValue("Assembly")));
-				return Activator.CreateInstance(assembly.GetType(Convert.ToString(s.GetValue("Class")), true));
-			}
 		}
 
 		/// <summary>
@@ -517,7 +497,6 @@ namespace OfficeHost
 		/// </summary>
 		internal XmlElement Find(string idOrLabel, object context)
 		{
-			XmlNamespaceManager ns = new XmlNamespaceManager(markup.NameTable);
 			foreach (XmlElement e in markup.SelectNodes("//*[@id or @idQ or @idMso]"))
 				if (IdOf(e) == idOrLabel) return e;
 			foreach (XmlElement e in markup.SelectNodes("//*[@label or @getLabel]"))
@@ -607,7 +586,7 @@ namespace OfficeHost
 		public CustomTaskPane CreateCTP(string CTPAxID, string CTPTitle, object CTPParentWindow)
 		{
 			object window = Host.Given(CTPParentWindow) ? CTPParentWindow : host.ActiveWindow();
-			Control control = Host.CreateByProgId(CTPAxID) as Control;
+			Control control = host.CreateByProgId(CTPAxID) as Control;
 			if (control == null)
 				throw new COMException("Not an ActiveX control: " + CTPAxID, unchecked((int)0x80004002));
 			TaskPane pane = new TaskPane(host, CTPTitle, window, control);
