@@ -11,6 +11,18 @@ namespace GarsaVik
         public Hashtable CompanyFieldTranslations;
         public Hashtable LearnerFieldTranslations;
 
+        /// <summary>
+        /// Drops the rows and columns of a table of dataSet1 that a lookup fills, so that the next
+        /// fill holds only that lookup's rows (a fill adds to what the table already holds). A
+        /// table not filled yet is left alone.
+        /// </summary>
+        protected void ResetTable(string name)
+        {
+            DataTable table = dataSet1.Tables[name];
+            if (table != null)
+                table.Reset();
+        }
+
         #region Connector
         public Connector()
 		{

@@ -190,8 +190,7 @@ namespace GarsaVik
             {
                 MySQLConn.Close();
             }
-            if (dataSet1.Tables["contmoddate"] != null)
-                dataSet1.Tables["contmoddate"].Reset();
+            ResetTable("contmoddate");
             return ModDate;
         }
 
@@ -428,7 +427,7 @@ namespace GarsaVik
             try
             {
                 MySQLConn.Open();
-                if (dataSet1.Tables["userid"] != null) dataSet1.Tables["userid"].Reset();
+                ResetTable("userid");
                 MySQLAdapter.Fill(dataSet1, "userid");
 
             }
@@ -501,7 +500,7 @@ namespace GarsaVik
             try
             {
                 MySQLConn.Open();
-                if (dataSet1.Tables["ACL_id"] != null) dataSet1.Tables["ACL_id"].Reset();
+                ResetTable("ACL_id");
                 MySQLAdapter.Fill(dataSet1, "ACL_id");
 
             }
@@ -572,7 +571,7 @@ namespace GarsaVik
             try
             {
                 MySQLConn.Open();
-                if (dataSet1.Tables["externalcontact"] != null) dataSet1.Tables["externalcontact"].Reset();
+                ResetTable("externalcontact");
                 MySQLAdapter.Fill(dataSet1, "externalcontact");
                 Row = dataSet1.Tables["externalcontact"].Rows[0];
                 StoreVal = Row["id"].ToString();

@@ -558,7 +558,7 @@ namespace GarsaVik
 			try
 			{
 				MySQLConn.Open();
-				if(this.dataSet1.Tables["userid"] != null) this.dataSet1.Tables["userid"].Reset();
+				this.ResetTable("userid");
 				this.MySQLAdapter.Fill(this.dataSet1,"userid");
 			}
 			catch(System.Exception)
@@ -643,7 +643,7 @@ namespace GarsaVik
 			try
 			{
 				MySQLConn.Open();
-				if(this.dataSet1.Tables["ACL_id"] != null) this.dataSet1.Tables["ACL_id"].Reset();
+				this.ResetTable("ACL_id");
 				this.MySQLAdapter.Fill(this.dataSet1,"ACL_id");
 			}
 			catch(System.Exception)
@@ -715,7 +715,7 @@ namespace GarsaVik
 			try
 			{
 				this.MySQLConn.Open();
-				if(this.dataSet1.Tables["externalcontact"] != null) this.dataSet1.Tables["externalcontact"].Reset();
+				this.ResetTable("externalcontact");
 				this.MySQLAdapter.Fill(this.dataSet1,"externalcontact");
 				// Returns the first matching profile id, or "0" if there is none or the query
 				// fails.

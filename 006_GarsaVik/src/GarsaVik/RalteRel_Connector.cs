@@ -295,7 +295,7 @@ namespace GarsaVik
 			}
 
 			this.odbcDataAdapter1.SelectCommand.CommandText = string.Format(ConfigurationSettings.AppSettings["GetModifiedDateSQL"],cleantable,"date_mod",idfield,EscapeSqlValue(id));
-			if (dataSet1.Tables["contmoddate"] != null) dataSet1.Tables["contmoddate"].Reset();
+			ResetTable("contmoddate");
 			this.odbcDataAdapter1.Fill(this.dataSet1,"contmoddate");
 
 
@@ -687,7 +687,7 @@ namespace GarsaVik
 			if (email.Equals("")) {email = "nonespecifieddonotmatchme";}
 
 			this.odbcDataAdapter1.SelectCommand.CommandText = string.Format(ConfigurationSettings.AppSettings["FindExternalContact"],EscapeSqlValue(name),EscapeSqlValue(firstname),EscapeSqlValue(email));
-			if (dataSet1.Tables["externalcontact"] != null) dataSet1.Tables["externalcontact"].Reset();
+			ResetTable("externalcontact");
 			this.odbcDataAdapter1.Fill(this.dataSet1,"externalcontact");
 
 
@@ -725,7 +725,7 @@ namespace GarsaVik
 			if (email.Equals("")) {email = "nonespecifieddonotmatchme";}
 
 			this.odbcDataAdapter1.SelectCommand.CommandText = string.Format(ConfigurationSettings.AppSettings["FindExternalCompany"],EscapeSqlValue(name),EscapeSqlValue(email));
-			if (dataSet1.Tables["externalcompany"] != null) dataSet1.Tables["externalcompany"].Reset();
+			ResetTable("externalcompany");
 			this.odbcDataAdapter1.Fill(this.dataSet1,"externalcompany");
 
 
@@ -769,7 +769,7 @@ namespace GarsaVik
 
 
 			this.odbcDataAdapter1.SelectCommand.CommandText = cont_cy_query;
-			if (dataSet1.Tables["cycontlink"] != null) dataSet1.Tables["cycontlink"].Reset();
+			ResetTable("cycontlink");
 			this.odbcDataAdapter1.Fill(this.dataSet1,"cycontlink");
 
 

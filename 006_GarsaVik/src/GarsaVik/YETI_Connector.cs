@@ -292,7 +292,7 @@ namespace GarsaVik {
 			string sqlString = System.Configuration.ConfigurationSettings.AppSettings["GetModifiedDateSQL"];
 
 			odbcDataAdapter1.SelectCommand.CommandText = string.Format(sqlString,db_table,"date_mod",db_field,EscapeSqlValue(id));
-			if (dataSet1.Tables["contmoddate"] != null) dataSet1.Tables["contmoddate"].Reset();
+			ResetTable("contmoddate");
 			odbcDataAdapter1.Fill(this.dataSet1,"contmoddate");
 
 			DateTime modDate;
@@ -345,7 +345,7 @@ namespace GarsaVik {
 			String queryString = String.Format(System.Configuration.ConfigurationSettings.AppSettings["FindExternalContact"],EscapeSqlValue(name), EscapeSqlValue(firstname), EscapeSqlValue(email));
 
 			odbcDataAdapter1.SelectCommand.CommandText = queryString;
-			if (dataSet1.Tables["externalcontact"] != null) dataSet1.Tables["externalcontact"].Reset();
+			ResetTable("externalcontact");
 			odbcDataAdapter1.Fill(this.dataSet1, "externalcontact");
 			String returnString = "0";
 			try {
@@ -363,7 +363,7 @@ namespace GarsaVik {
 			if ( email.Equals("") ) email = "nonespecifieddonotmatchme" ;
 			String queryString = String.Format(System.Configuration.ConfigurationSettings.AppSettings["FindExternalCompany"],EscapeSqlValue(name), EscapeSqlValue(email));
 			odbcDataAdapter1.SelectCommand.CommandText = queryString;
-			if (dataSet1.Tables["externalcompany"] != null) dataSet1.Tables["externalcompany"].Reset();
+			ResetTable("externalcompany");
 			odbcDataAdapter1.Fill(this.dataSet1, "externalcompany");
 			String returnString = "0";
 			try {
@@ -379,7 +379,7 @@ namespace GarsaVik {
 
 			String queryString = String.Format(System.Configuration.ConfigurationSettings.AppSettings["CheckCyContLink"],EscapeSqlValue(idcontact),EscapeSqlValue(idcompany));
 			this.odbcDataAdapter1.SelectCommand.CommandText = queryString;
-			if (dataSet1.Tables["cycontlink"] != null) dataSet1.Tables["cycontlink"].Reset();
+			ResetTable("cycontlink");
 			this.odbcDataAdapter1.Fill(this.dataSet1,"cycontlink");
 			try {
 				DataRow dr = dataSet1.Tables["cycontlink"].Rows[0];
