@@ -30,10 +30,7 @@ Public Class AddinTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If host IsNot Nothing Then
-            host.Quit()
-            host.Unregister(GetType(AddinModule).Assembly.Location)
-        End If
+        If host IsNot Nothing Then QuitOutlook(host, GetType(AddinModule))
         File.Delete(prefBin)
         Directory.Delete(work, True)
     End Sub
@@ -49,12 +46,7 @@ Public Class AddinTests
                 Call New BinaryFormatter().Serialize(stream, holder)
             End Using
         End If
-        host = New OfficeHost.Host("Outlook", "11.0")
-        host.Install()
-        ' A run that was stopped leaves the add-in's registry keys behind.
-        host.Unregister(GetType(AddinModule).Assembly.Location)
-        host.Register(GetType(AddinModule).Assembly.Location)
-        host.Start("AttachAutoSaver.AddinModule")
+        host = StartOutlookWith(GetType(AddinModule), "AttachAutoSaver.AddinModule")
     End Sub
 
     Private Sub Restart()

@@ -23,19 +23,13 @@ Public Class AddinTests
         Registry.CurrentUser.DeleteSubKeyTree(RegPath, False)
         Environment.SetEnvironmentVariable("OFFICEHOST_DATA", work)
         OfficeHost.Host.Out = New StringWriter
-        host = New OfficeHost.Host("Outlook", "11.0")
-        host.Install()
-        ' A run that was stopped leaves the add-in's registry keys behind.
-        host.Unregister(GetType(AddinModule).Assembly.Location)
-        host.Register(GetType(AddinModule).Assembly.Location)
-        host.Start("GCReplyConfiguration.AddinModule")
+        host = StartOutlookWith(GetType(AddinModule), "GCReplyConfiguration.AddinModule")
         host.Execute("mail subject=Hello format=plain body=text")
         host.Execute("select 1")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        host.Quit()
-        host.Unregister(GetType(AddinModule).Assembly.Location)
+        QuitOutlook(host, GetType(AddinModule))
         Registry.CurrentUser.DeleteSubKeyTree(RegPath, False)
         If Directory.Exists(work) Then Directory.Delete(work, True)
     End Sub
