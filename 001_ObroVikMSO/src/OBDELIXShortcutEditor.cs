@@ -8,7 +8,8 @@ namespace ObroVik.MSO
 {
 	/// <summary>
 	/// Takes a shortcut by its keys: pressing a key combination in the drop-down writes it as
-	/// "Ctrl+Shift+Alt+X" (Escape keeps the old value, Delete clears it).
+	/// "Ctrl+Shift+Alt+X", with the key's name as the keyboard hook reads it ("Ctrl+D1" for the
+	/// digit 1; Escape keeps the old value, Delete clears it).
 	/// </summary>
 	internal class OBDELIXShortcutEditor : UITypeEditor
 	{
@@ -21,8 +22,6 @@ namespace ObroVik.MSO
 			if ((keyData & Keys.Control) == Keys.Control) text += "Ctrl+";
 			if ((keyData & Keys.Shift) == Keys.Shift) text += "Shift+";
 			if ((keyData & Keys.Alt) == Keys.Alt) text += "Alt+";
-			if (key >= Keys.D0 && key <= Keys.D9)
-				return text + ((int)(key - Keys.D0)).ToString();
 			return text + key.ToString();
 		}
 
