@@ -48,13 +48,19 @@ namespace OfficeHost
 		}
 
 		/// <summary>
-		/// Raises an event on every advised sink; ref arguments are updated in args.
+		/// Raises an event on every advised sink; ref arguments are updated in args. With args
+		/// null each parameter takes the object that ArgumentFor gives for it.
 		/// </summary>
 		internal void Fire(string name, params object[] args)
 		{
 			foreach (ConnectionPoint point in points)
 				point.Fire(name, args);
 		}
+
+		/// <summary>
+		/// The host's own object for an event parameter (its document or window), null if none.
+		/// </summary>
+		internal virtual object ArgumentFor(ParameterInfo parameter) { return null; }
 	}
 
 	internal class ConnectionPoint : UCOMIConnectionPoint
@@ -117,19 +123,22 @@ namespace OfficeHost
 					}
 				if (method == null)
 					method = sink.GetType().GetMethod(name);
-				if (method == null || method.GetParameters().Length != args.Length)
+				if (method == null)
 					continue;
 				ParameterInfo[] parameters = method.GetParameters();
-				for (int i = 0; i < args.Length; i++)
+				object[] values = args ?? Array.ConvertAll(parameters, owner.ArgumentFor);
+				if (parameters.Length != values.Length)
+					continue;
+				for (int i = 0; i < values.Length; i++)
 				{
 					// a value typed in a command (event Name true 3) takes the parameter's type
 					Type type = parameters[i].ParameterType.IsByRef ? parameters[i].ParameterType.GetElementType() : parameters[i].ParameterType;
-					if (args[i] is string && type != typeof(string) && type != typeof(object))
-						args[i] = type.IsEnum ? Enum.Parse(type, (string)args[i], true) : Convert.ChangeType(args[i], type);
+					if (values[i] is string && type != typeof(string) && type != typeof(object))
+						values[i] = type.IsEnum ? Enum.Parse(type, (string)values[i], true) : Convert.ChangeType(values[i], type);
 				}
 				try
 				{
-					method.Invoke(sink, args);
+					method.Invoke(sink, values);
 				}
 				catch (TargetInvocationException e)
 				{

@@ -11,6 +11,7 @@
 //   ribbon   ribbonclick <id or label>   panes   pane <title> show|hide   calc <Function>(args) (Office 12, Office12.cs)
 //   outlookbar   shortcut ... (OutlookBar.cs)   options   properties <folder>   ok   cancel (OptionPages.cs)
 //   event <name> [args...] (an application event)   echo <text>   wait <ms> (script only)   quit
+//   opendb <file>   closedb   openobject <type> <name>   closeobject [<name>] (Access, Access.cs)
 using System;
 using System.Collections;
 using System.Reflection;
@@ -64,17 +65,34 @@ namespace OfficeHost
 			}
 			string arg = plain.Count > 0 ? String.Join(" ", (string[])plain.ToArray(typeof(string))) : "";
 			if (PerformOffice12(command, arg, plain, named)) return;
-			if (Application == null && Array.IndexOf(new string[] { "echo", "bars", "click", "event", "forms", "press", "type", "check", "closeform", "quit" }, command) < 0)
+			if (Application == null && Array.IndexOf(new string[] { "echo", "bars", "click", "event", "forms", "press", "type", "check", "closeform", "quit", "opendb", "closedb", "openobject", "closeobject" }, command) < 0)
 				throw new InvalidOperationException(command + " is an Outlook command");
 			NameSpace ns = Application != null ? Application.Session : null;
 			Explorer explorer = Application != null ? Application.ActiveExplorer() : null;
 			switch (command)
 			{
 				case "event":
-					HostApplication.Fire((string)plain[0], plain.GetRange(1, plain.Count - 1).ToArray());
+				{
+					// with no arguments, or naming the document, the event takes the document and its window
+					Document document = Application == null ? ((OfficeApplication)HostApplication).Document : null;
+					bool own = Application == null && (plain.Count == 1 || (plain.Count == 2 && document != null && (string)plain[1] == document.Name));
+					HostApplication.Fire((string)plain[0], own ? null : plain.GetRange(1, plain.Count - 1).ToArray());
 					break;
+				}
 				case "echo":
 					Log(arg);
+					break;
+				case "opendb":
+					Access().OpenDatabase(arg);
+					break;
+				case "closedb":
+					Access().CloseDatabase();
+					break;
+				case "openobject":
+					Access().OpenObject((string)plain[0], Rest(plain));
+					break;
+				case "closeobject":
+					Access().CloseObject(arg);
 					break;
 				case "user":
 					ns.CurrentUser = new AddressEntry((string)named["name"] ?? arg, (string)named["address"]);
@@ -257,6 +275,12 @@ namespace OfficeHost
 		/// <summary>
 		/// The plain words of a command after the first, joined with blanks.
 		/// </summary>
+		private OfficeApplication Access()
+		{
+			if (key != "Access") throw new InvalidOperationException("an Access command");
+			return (OfficeApplication)HostApplication;
+		}
+
 		private static string Rest(ArrayList plain)
 		{
 			return String.Join(" ", (string[])plain.GetRange(1, plain.Count - 1).ToArray(typeof(string)));

@@ -282,6 +282,7 @@ namespace OfficeHost
 				{
 					Log("add-in failed in OnStartupComplete: " + addin.ProgId + ": " + Message(e));
 				}
+			if (Application == null) ((OfficeApplication)HostApplication).Activate();
 		}
 
 		/// <summary>

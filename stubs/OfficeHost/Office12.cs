@@ -366,7 +366,7 @@ namespace OfficeHost
 	{
 		private Window window;
 
-		public Window ActiveWindow { get { return window ?? (window = new Window(name)); } }
+		public Window ActiveWindow { get { return window ?? (window = new Window(document != null ? document.Name + " - " + name : name)); } }
 	}
 
 	public class Window
@@ -517,7 +517,22 @@ namespace OfficeHost
 			string onAction = e.GetAttribute("onAction"), onChange = e.GetAttribute("onChange");
 			string element = e.LocalName;
 			Host.Log("ribbon " + element + " clicked: " + IdOf(e));
-			if (element == "editBox" || element == "comboBox")
+			if (e.HasAttribute("getContent"))
+			{
+				// a dynamic menu drops down: its content is asked for anew and takes the place of
+				// the last one, so that its controls can be clicked
+				while (e.HasChildNodes) e.RemoveChild(e.FirstChild);
+				string xml = Convert.ToString(Call(e.GetAttribute("getContent"), control)).TrimEnd('\0', ' ', '\r', '\n');
+				if (xml != "")
+				{
+					XmlDocument content = new XmlDocument();
+					content.LoadXml(xml);
+					foreach (XmlNode n in content.DocumentElement.ChildNodes)
+						e.AppendChild(markup.ImportNode(n, true));
+				}
+				List(e, "  ", context);
+			}
+			else if (element == "editBox" || element == "comboBox")
 				Call(onChange, control, value ?? "");
 			else if (element == "dropDown" || element == "gallery")
 			{

@@ -1,9 +1,12 @@
 // Office stand-in host: the application object of an Office application other than Outlook
 // (Word, Excel, PowerPoint, Access, Project, FrontPage, MapPoint, Visio, Publisher, InfoPath),
 // presented under the name and version given at start: its command bars and a connection point
-// for whatever application-events interface an add-in advises on. Its events are raised by the
-// `event` command; it has no documents.
+// for whatever application-events interface an add-in advises on. Word, Excel and PowerPoint open
+// their first document in a window when they start (Activate); other events are raised by the
+// `event` command, which hands the document and its window to the parameters that take them.
 using System;
+using System.Collections;
+using System.Reflection;
 using Microsoft.Office.Core;
 
 namespace OfficeHost
@@ -18,6 +21,47 @@ namespace OfficeHost
 			this.name = name;
 			this.version = version;
 			commandBars = CommandBars.ForApplication(name);
+			if (name.Contains("Word")) document = new Document("Document1");
+			else if (name.Contains("Excel")) document = new Workbook("Book1");
+			else if (name.Contains("PowerPoint")) document = new Document("Presentation1");
+		}
+
+		private readonly Document document;
+
+		public Document Document { get { return document; } }
+
+		/// <summary>
+		/// Word and Excel show a window per document in the taskbar unless the user says otherwise.
+		/// </summary>
+		public bool ShowWindowsInTaskbar { get { return true; } }
+
+		/// <summary>
+		/// InfoPath's Events: the object its application events come from, the application itself.
+		/// </summary>
+		public object Events { get { return this; } }
+
+		/// <summary>
+		/// After the add-ins started, the first document's window is activated: Word raises
+		/// DocumentChange, Excel WorkbookActivate, and each of them WindowActivate.
+		/// </summary>
+		internal void Activate()
+		{
+			if (document == null) return;
+			Host.Log("window activated: \"" + ActiveWindow.Caption + "\"");
+			if (document is Workbook) Fire("WorkbookActivate", null);
+			else if (name.Contains("Word")) Fire("DocumentChange", null);
+			Fire("WindowActivate", null);
+		}
+
+		/// <summary>
+		/// A parameter named for a window (Wn, window, activatedWindow ...) takes the active window,
+		/// another object the document.
+		/// </summary>
+		internal override object ArgumentFor(ParameterInfo parameter)
+		{
+			if (parameter.ParameterType != typeof(object)) return null;
+			string n = parameter.Name.ToLowerInvariant();
+			return n == "wn" || n.Contains("window") ? ActiveWindow : (object)document;
 		}
 
 		public string Name { get { return name; } }
@@ -53,6 +97,66 @@ namespace OfficeHost
 		/// host and version call for.
 		/// </summary>
 		protected override bool Offers(Guid iid) { return true; }
+	}
+
+	/// <summary>
+	/// A document (a Word document, a presentation), not yet saved.
+	/// </summary>
+	public class Document
+	{
+		internal Document(string name) { Name = name; }
+
+		public string Name { get; private set; }
+		public string FullName { get { return Name; } }
+		public override string ToString() { return Name; }
+	}
+
+	/// <summary>
+	/// Excel's workbook: its worksheets, the first one active.
+	/// </summary>
+	public class Workbook : Document
+	{
+		private readonly Sheets worksheets;
+
+		internal Workbook(string name) : base(name) { worksheets = new Sheets(this, "Sheet1", "Sheet2", "Sheet3"); }
+
+		public Sheets Worksheets { get { return worksheets; } }
+		public Worksheet ActiveSheet { get { return worksheets[1]; } }
+	}
+
+	public class Sheets
+	{
+		private readonly ArrayList sheets = new ArrayList();
+
+		internal Sheets(Workbook parent, params string[] names)
+		{
+			foreach (string n in names) sheets.Add(new Worksheet(parent, n));
+		}
+
+		/// <summary>
+		/// A sheet by its position (from 1) or its name (the Item property).
+		/// </summary>
+		public Worksheet this[object Index]
+		{
+			get
+			{
+				Worksheet sheet = (Worksheet)Host.ByIndex(sheets, Index, o => String.Compare(((Worksheet)o).Name, (string)Index, true) == 0);
+				if (sheet == null) throw new ArgumentException("no sheet " + Index);
+				return sheet;
+			}
+		}
+	}
+
+	public class Worksheet
+	{
+		internal Worksheet(Workbook parent, string name)
+		{
+			Parent = parent;
+			Name = name;
+		}
+
+		public Workbook Parent { get; private set; }
+		public string Name { get; private set; }
 	}
 
 	public class Template

@@ -177,6 +177,77 @@ namespace ObroVik.MSO.Tests
 	}
 
 	/// <summary>
+	/// A Word, InfoPath and Access 2007 add-in: a dynamic menu, a task pane that starts shown, and
+	/// the InfoPath and Access events.
+	/// </summary>
+	[ComVisible(true), ProgId("ObroVikMSOTests.DocumentAddin"), Guid("B3F0A6D4-2E71-4C95-8D1A-6C4E9F2B7A35")]
+	public class DocumentAddin : OBDELIXAddinModule
+	{
+		public static DocumentAddin Last;
+		public int Drops, ItemClicks;
+		public object InfoPathWindow;
+		public ArrayList AccessEvents = new ArrayList();
+		private Container components = new Container();
+
+		public DocumentAddin()
+		{
+			Last = this;
+			OBDELIXRibbonTab tab = new OBDELIXRibbonTab(components);
+			tab.Id = "documentTab";
+			tab.Caption = "Document";
+			OBDELIXRibbonGroup group = new OBDELIXRibbonGroup(components);
+			group.Id = "documentGroup";
+			group.Caption = "Files";
+			OBDELIXRibbonMenu menu = new OBDELIXRibbonMenu(components);
+			menu.Id = "recentMenu";
+			menu.Caption = "Recent";
+			menu.Dynamic = true;
+			OBDELIXRibbonButton item = new OBDELIXRibbonButton(components);
+			item.Id = "recentItem";
+			item.OnClick += delegate { ItemClicks++; };
+			menu.Controls.Add(item);
+			menu.OnCreate += delegate { Drops++; item.Caption = "Recent " + Drops; };
+			group.Controls.Add(menu);
+			tab.Controls.Add(group);
+			tab.Ribbons = OBDELIXRibbons.msrWordDocument;
+			OBDELIXTaskPane pane = new OBDELIXTaskPane(components);
+			pane.ControlProgID = "ObroVikMSOTests.PaneControl";
+			pane.Title = "Outline";
+			pane.Visible = true;
+			pane.SupportedApps = OBDELIXOfficeHostApp.ohaWord;
+			TaskPanes.Add(pane);
+			OBDELIXInfoPathAppEvents infoPath = new OBDELIXInfoPathAppEvents(components);
+			infoPath.WindowActivate += delegate(object sender, object document, object window) { InfoPathWindow = window; };
+			OBDELIXAccessAppEvents access = new OBDELIXAccessAppEvents(components);
+			access.OpenDatabase += delegate { AccessEvents.Add("open"); };
+			access.CurrentObjectChanged += delegate(object sender, string name, OBDELIXAcObjectType type, OBDELIXAcObjectState state)
+			{
+				AccessEvents.Add(name + " " + (int)type + " " + (int)state);
+			};
+			access.CloseDatabase += delegate { AccessEvents.Add("close"); };
+			AddinName = "ObroVik Document Test";
+			SupportedApps = OBDELIXOfficeHostApp.ohaWord | OBDELIXOfficeHostApp.ohaInfoPath | OBDELIXOfficeHostApp.ohaAccess;
+		}
+
+		public override IContainer GetContainer()
+		{
+			return components;
+		}
+
+		[ComRegisterFunction]
+		public static void AddinRegister(Type t)
+		{
+			OBDELIXRegister(t);
+		}
+
+		[ComUnregisterFunction]
+		public static void AddinUnregister(Type t)
+		{
+			OBDELIXUnregister(t);
+		}
+	}
+
+	/// <summary>
 	/// An Excel automation add-in with one worksheet function.
 	/// </summary>
 	[ComVisible(true), ProgId("ObroVikMSOTests.ExcelFunctions"), Guid("D1B84F36-07AE-4C29-9E5B-2F6A3C8D1E74")]
@@ -346,8 +417,53 @@ namespace ObroVik.MSO.Tests
 		public void PowerPointEventReachesTheEventsComponent()
 		{
 			Start("Microsoft PowerPoint");
-			host.Execute("event NewPresentation Presentation1");
-			Assert.Equal("Presentation1", PowerPointAddin.Last.NewPresentation);
+			host.Execute("event NewPresentation Presentation2");
+			Assert.Equal("Presentation2", PowerPointAddin.Last.NewPresentation);
+			// without arguments the event takes the host's own presentation
+			host.Execute("event NewPresentation");
+			Assert.Same(((OfficeHost.OfficeApplication)host.HostApplication).Document, PowerPointAddin.Last.NewPresentation);
+		}
+
+		[Fact]
+		public void DynamicMenuGetsItsContentOnEachDropAndItsItemIsClicked()
+		{
+			Start("Microsoft Word");
+			host.Execute("ribbonclick Recent");
+			host.Execute("ribbonclick Recent");
+			host.Execute("ribbonclick \"Recent 2\"");
+			Assert.Equal(2, DocumentAddin.Last.Drops);
+			Assert.Equal(1, DocumentAddin.Last.ItemClicks);
+		}
+
+		[Fact]
+		public void WordActivatesItsFirstWindowWhereAPaneThatStartsShownIsShown()
+		{
+			Start("Microsoft Word");
+			OfficeHost.TaskPane pane = (OfficeHost.TaskPane)Assert.Single(host.TaskPanes);
+			Assert.Same(((OfficeHost.OfficeApplication)host.HostApplication).ActiveWindow, pane.Window);
+			Assert.True(pane.Visible);
+		}
+
+		[Fact]
+		public void InfoPathEventReachesTheEventsComponent()
+		{
+			Start("Microsoft InfoPath");
+			host.Execute("event WindowActivate");
+			Assert.Same(((OfficeHost.OfficeApplication)host.HostApplication).ActiveWindow, DocumentAddin.Last.InfoPathWindow);
+		}
+
+		[Fact]
+		public void AccessDatabaseAndObjectsReachTheEventsComponentOnItsTimer()
+		{
+			Start("Microsoft Access");
+			foreach (string command in new string[] { "opendb Sales.accdb", "", "openobject form Orders", "closedb" })
+			{
+				if (command != "") host.Execute(command);
+				// the module's timer looks at Access twice a second
+				for (DateTime end = DateTime.Now.AddMilliseconds(1000); DateTime.Now < end; System.Threading.Thread.Sleep(20))
+					Application.DoEvents();
+			}
+			Assert.Equal(new object[] { "open", " -1 0", "Orders 2 1", "close" }, DocumentAddin.Last.AccessEvents.ToArray());
 		}
 
 		[Fact]
