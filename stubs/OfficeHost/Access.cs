@@ -20,12 +20,17 @@ namespace OfficeHost
 
 		public CurrentProject CurrentProject { get { return new CurrentProject(database); } }
 
-		public string CurrentObjectName { get { return openObjects.Count > 0 ? ((string[])openObjects[openObjects.Count - 1])[1] : ""; } }
+		/// <summary>
+		/// The active object (type and name), the last one opened; null when none is open.
+		/// </summary>
+		private string[] ActiveObject { get { return openObjects.Count > 0 ? (string[])openObjects[openObjects.Count - 1] : null; } }
+
+		public string CurrentObjectName { get { return ActiveObject != null ? ActiveObject[1] : ""; } }
 
 		/// <summary>
 		/// The active object's type, -1 when none is open.
 		/// </summary>
-		public int CurrentObjectType { get { return openObjects.Count > 0 ? Array.IndexOf(objectTypes, ((string[])openObjects[openObjects.Count - 1])[0]) : -1; } }
+		public int CurrentObjectType { get { return ActiveObject != null ? Array.IndexOf(objectTypes, ActiveObject[0]) : -1; } }
 
 		/// <summary>
 		/// acSysCmdGetObjectState (10): acObjStateOpen (1) for an open object of the type and name
@@ -68,7 +73,7 @@ namespace OfficeHost
 		/// </summary>
 		internal void CloseObject(string objectName)
 		{
-			string[] o = objectName == "" ? (openObjects.Count > 0 ? (string[])openObjects[openObjects.Count - 1] : null) : OpenObjectNamed(objectName);
+			string[] o = objectName == "" ? ActiveObject : OpenObjectNamed(objectName);
 			if (o == null) throw new ArgumentException("no open object " + objectName);
 			openObjects.Remove(o);
 			Host.Log(o[0] + " closed: " + o[1]);

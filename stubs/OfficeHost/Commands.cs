@@ -272,15 +272,15 @@ namespace OfficeHost
 			}
 		}
 
-		/// <summary>
-		/// The plain words of a command after the first, joined with blanks.
-		/// </summary>
 		private OfficeApplication Access()
 		{
 			if (key != "Access") throw new InvalidOperationException("an Access command");
 			return (OfficeApplication)HostApplication;
 		}
 
+		/// <summary>
+		/// The plain words of a command after the first, joined with blanks.
+		/// </summary>
 		private static string Rest(ArrayList plain)
 		{
 			return String.Join(" ", (string[])plain.GetRange(1, plain.Count - 1).ToArray(typeof(string)));
