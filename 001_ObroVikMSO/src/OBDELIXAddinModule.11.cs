@@ -732,8 +732,7 @@ namespace ObroVik.MSO
 					pane.AsCTP.AddinModule = this;
 					object ctp = ctpFactory.CreateCTP(pane.ControlProgID, pane.Title, window == null ? Type.Missing : window);
 					pane.Connect(ctp);
-					if (window != null)
-						pane.Update(window);
+					pane.Update(window);
 				}
 				catch (Exception e)
 				{

@@ -46,7 +46,7 @@ namespace ObroVik.MSO.Tests
 	}
 
 	/// <summary>
-	/// A PowerPoint 2007 add-in: a ribbon tab with a button and a check box, a task pane and the
+	/// A PowerPoint 2007 add-in: a ribbon tab with a button and a check box, a task pane that starts shown and the
 	/// PowerPoint application events.
 	/// </summary>
 	[ComVisible(true), ProgId("ObroVikMSOTests.PowerPointAddin"), Guid("3E4A6C21-9B0D-4C57-A1F8-6D2E0B9C7F13")]
@@ -89,6 +89,7 @@ namespace ObroVik.MSO.Tests
 			Pane = new OBDELIXTaskPane(components);
 			Pane.ControlProgID = "ObroVikMSOTests.PaneControl";
 			Pane.Title = "Notes";
+			Pane.Visible = true;
 			TaskPanes.Add(Pane);
 			OBDELIXPowerPointAppEvents events = new OBDELIXPowerPointAppEvents(components);
 			events.NewPresentation += delegate(object sender, object pres) { NewPresentation = pres; };
@@ -177,7 +178,7 @@ namespace ObroVik.MSO.Tests
 	}
 
 	/// <summary>
-	/// A Word, InfoPath and Access 2007 add-in: a dynamic menu, a task pane that starts shown, and
+	/// A Word, Excel, InfoPath and Access 2007 add-in: a dynamic menu, a task pane that starts shown, and
 	/// the InfoPath and Access events.
 	/// </summary>
 	[ComVisible(true), ProgId("ObroVikMSOTests.DocumentAddin"), Guid("B3F0A6D4-2E71-4C95-8D1A-6C4E9F2B7A35")]
@@ -214,7 +215,7 @@ namespace ObroVik.MSO.Tests
 			pane.ControlProgID = "ObroVikMSOTests.PaneControl";
 			pane.Title = "Outline";
 			pane.Visible = true;
-			pane.SupportedApps = OBDELIXOfficeHostApp.ohaWord;
+			pane.SupportedApps = OBDELIXOfficeHostApp.ohaWord | OBDELIXOfficeHostApp.ohaExcel;
 			TaskPanes.Add(pane);
 			OBDELIXInfoPathAppEvents infoPath = new OBDELIXInfoPathAppEvents(components);
 			infoPath.WindowActivate += delegate(object sender, object document, object window) { InfoPathWindow = window; };
@@ -226,7 +227,7 @@ namespace ObroVik.MSO.Tests
 			};
 			access.CloseDatabase += delegate { AccessEvents.Add("close"); };
 			AddinName = "ObroVik Document Test";
-			SupportedApps = OBDELIXOfficeHostApp.ohaWord | OBDELIXOfficeHostApp.ohaInfoPath | OBDELIXOfficeHostApp.ohaAccess;
+			SupportedApps = OBDELIXOfficeHostApp.ohaWord | OBDELIXOfficeHostApp.ohaExcel | OBDELIXOfficeHostApp.ohaInfoPath | OBDELIXOfficeHostApp.ohaAccess;
 		}
 
 		public override IContainer GetContainer()
@@ -442,6 +443,13 @@ namespace ObroVik.MSO.Tests
 			OfficeHost.TaskPane pane = (OfficeHost.TaskPane)Assert.Single(host.TaskPanes);
 			Assert.Same(((OfficeHost.OfficeApplication)host.HostApplication).ActiveWindow, pane.Window);
 			Assert.True(pane.Visible);
+			// Excel and PowerPoint make their panes at start with no window
+			foreach (string name in new string[] { "Microsoft Excel", "Microsoft PowerPoint" })
+			{
+				Dispose();
+				Start(name);
+				Assert.True(((OfficeHost.TaskPane)Assert.Single(host.TaskPanes)).Visible);
+			}
 		}
 
 		[Fact]
