@@ -41,7 +41,7 @@ namespace OfficeHost
 			host.Quitted += delegate { System.Windows.Forms.Application.ExitThread(); };
 			System.Windows.Forms.Application.Idle += delegate
 			{
-				if (running > 0 && DialogOpen())
+				if (running > 0 && stepStarted && DialogOpen())
 				{
 					idleInDialog = true;
 					progress.Set();
@@ -57,8 +57,8 @@ namespace OfficeHost
 
 		/// <summary>
 		/// Hands each command to the UI thread and waits until it and the commands it ran inside
-		/// of are done, or until the UI thread is idle in an open dialog (which the next commands
-		/// then answer).
+		/// of are done, or until the UI thread, once it has begun the command, is idle in an open
+		/// dialog (which the next commands then answer).
 		/// </summary>
 		private static void Feed(Host host, Control ui, TextReader input)
 		{
@@ -95,16 +95,17 @@ namespace OfficeHost
 		}
 
 		private static int running;
-		private static volatile bool idleInDialog;
+		private static volatile bool idleInDialog, stepStarted;
 		private static readonly AutoResetEvent progress = new AutoResetEvent(false);
 
 		private static void Run(Control ui, MethodInvoker step)
 		{
 			bool finished = false;
-			idleInDialog = false;
+			idleInDialog = stepStarted = false;
 			Interlocked.Increment(ref running);
 			ui.BeginInvoke((MethodInvoker)delegate
 			{
+				stepStarted = true;
 				try
 				{
 					step();

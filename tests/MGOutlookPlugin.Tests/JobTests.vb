@@ -9,7 +9,7 @@ Public Class JobTests
     Public Sub PreferencesTestTheLoginAndSaveIt()
         Prefs("", "")
         Dim log As String = Run("click SalesGenius Preferences", "type FieldMGLogin tester@example.com", "type FieldMGPassword secret",
-                                "press Test Login", "wait 300", "forms", "press OK", "press OK")
+                                "press Test Login", "forms", "press OK", "press OK")
         Assert.Contains("Login to SalesGenius was successful.", log)
         Dim p As New MGPreferences()
         p.ReadPreferences()
@@ -21,7 +21,7 @@ Public Class JobTests
     <Fact>
     Public Sub PreferencesSendTheDebugFileAndChooseTheServer()
         Prefs()
-        Dim log As String = Run("click SalesGenius Preferences", "press Send Debug", "wait 300", "forms", "press OK",
+        Dim log As String = Run("click SalesGenius Preferences", "press Send Debug", "forms", "press OK",
                                 "press Server Prefs", "check RadioButton3", "type TextBox1 staging", "press OK", "press Cancel")
         Assert.Contains("Your debug file was successfully sent to SalesGenius.", log)
         Assert.Contains("<Kind>sendDebugData</Kind>", ServerData())
@@ -46,7 +46,7 @@ Public Class JobTests
         Prefs()
         Dim ann As String = Unique("ann"), bob As String = Unique("bob"), carl As String = Unique("carl")
         Run("contact FirstName=Ann LastName=Lee Email1Address=" & ann & " CompanyName=Acme", "distlist Team ""Ann Lee"" " & bob,
-            NewMail("Team; " & carl, "Offer", Offer), "click Send With SalesGenius", "wait 1000")
+            NewMail("Team; " & carl, "Offer", Offer), "click Send With SalesGenius")
         Dim sent As Items = Folder(OlDefaultFolders.olFolderSentMail)
         Assert.Equal(3, sent.Count)
         For Each mail As MailItem In sent
@@ -60,7 +60,7 @@ Public Class JobTests
     <Fact>
     Public Sub SendTestMailGoesToTheUserAndLeavesTheDraft()
         Prefs()
-        Run(NewMail(Unique("ann"), "Hello", Offer), "click Send A SalesGenius Test E-mail", "wait 1000")
+        Run(NewMail(Unique("ann"), "Hello", Offer), "click Send A SalesGenius Test E-mail")
         Dim mail As MailItem = Folder(OlDefaultFolders.olFolderSentMail).Item(1)
         Assert.Equal("Hello (SalesGenius test e-mail)", mail.Subject)
         Assert.Equal("tester@example.com", mail.To)

@@ -63,7 +63,7 @@ Public Module Outlook
         t.SetApartmentState(ApartmentState.STA)
         t.Start()
         Dim waited As Integer = 0
-        Do Until t.Join(100) OrElse log.ToString().Contains("Outlook closed") OrElse waited > 1200
+        Do Until t.Join(100) OrElse Printed(log).Contains("Outlook closed") OrElse waited > 1200
             waited += 1
         Loop
         If t.IsAlive Then
@@ -73,6 +73,13 @@ Public Module Outlook
         Assert.Null(failure)
         Assert.True(waited <= 1200, "Outlook did not quit:" & vbLf & log.ToString())
         Return log.ToString()
+    End Function
+
+    ''' <summary>What the host has printed so far; it prints on its own thread, holding the lock of its output.</summary>
+    Private Function Printed(ByVal log As StringWriter) As String
+        SyncLock log
+            Return log.ToString()
+        End SyncLock
     End Function
 
     ''' <summary>A host command that opens a new mail; the HTML goes in as one argument.</summary>
