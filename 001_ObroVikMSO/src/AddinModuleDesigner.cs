@@ -177,6 +177,8 @@ namespace ObroVik.MSO
 							// type that cannot be loaded yields null, and its own bases are
 							// searched instead.
 							Type _type = Type.GetType(_fullName, false, true);
+							if(_type==null)
+								_type = baseType.Assembly.GetType(_fullName, false, true);
 							if(_type!=null)
 							{
 								if(_type.IsSubclassOf(baseType) || _type.Equals(baseType))
@@ -1330,6 +1332,7 @@ namespace ObroVik.MSO
 							{
 								parent = child;
 								child = parent["requiredRuntime"];
+								bool requiredRemoved = child != null;
 								if(child != null)
 									parent.RemoveChild(child);
 								child = parent["supportedRuntime"];
@@ -1363,6 +1366,8 @@ namespace ObroVik.MSO
 										ch2.Attributes.Append(xmlAttr);
 										this.UpdateConfig(_configFile, doc);
 									}
+									else if(requiredRemoved)
+										this.UpdateConfig(_configFile, doc);
 								}
 							}
 							else
@@ -2345,8 +2350,8 @@ namespace ObroVik.MSO
 
 		/// <summary>
 		/// On removal of an ImageList, controls with their own list drop it, and controls using the
-		/// module list reset their image. The module's Images property is cleared only if at least
-		/// one control used it.
+		/// module list reset their image. The module's Images property is cleared when it refers to
+		/// the removed list.
 		/// </summary>
 		protected virtual void ComponentRemoving(Object sender, ComponentEventArgs e)
 		{
@@ -2392,7 +2397,7 @@ namespace ObroVik.MSO
 					}
 				}
 			}
-			if(reset)
+			if(reset || e.Component.Equals(this.instance.Images))
 				this.instance.Images = null;
 		}
 
