@@ -9,6 +9,7 @@ namespace ObroVik.MSO {
     /// <summary>
     /// cNotif gives the number of notification structures at lpNotifications.
     /// </summary>
+    [PreserveSig]
     uint OnNotify(int cNotif, IntPtr lpNotifications);
   }
 }
