@@ -59,7 +59,7 @@ namespace ObroVik.MSO {
       [In] IntPtr lpRestriction,
       [In] int ulFlags);
     [PreserveSig]int CreateBookmark(
-      [Out] out int lpbkPosition);
+      [Out] out IntPtr lpbkPosition);
     [PreserveSig]int FreeBookmark(
       [In] int bkPosition);
     [PreserveSig]int SortTable(
@@ -81,16 +81,14 @@ namespace ObroVik.MSO {
     /// </summary>
     [PreserveSig]int ExpandRow(
       [In] int cbInstanceKey,
-      [In][MarshalAs(UnmanagedType.LPArray,
-        SizeParamIndex=0,ArraySubType=UnmanagedType.U1)]ref byte pbInstanceKey,
+      [In][MarshalAs(UnmanagedType.U1)]ref byte pbInstanceKey,
       [In] int ulRowCount,
       [In] int ulFlags,
       [Out] out IntPtr lppRows, 
       [Out] out int lpulMoreRows);
     [PreserveSig]int CollapseRow(
       [In] int cbInstanceKey,
-      [In][MarshalAs(UnmanagedType.LPArray,
-        SizeParamIndex=0,ArraySubType=UnmanagedType.U1)]ref byte  pbInstanceKey,
+      [In][MarshalAs(UnmanagedType.U1)]ref byte  pbInstanceKey,
       [In] int ulFlags,
       [Out] out int lpulRowCount);
     [PreserveSig]int WaitForCompletion(
@@ -102,11 +100,11 @@ namespace ObroVik.MSO {
       [In] int cbInstanceKey,
       [In]ref byte lpbInstanceKey,
       [Out] out int lpcbCollapseState,
-      [Out] out byte lppbCollapseState);
+      [Out] out IntPtr lppbCollapseState);
     [PreserveSig]int SetCollapseState(
       [In] int ulFlags, 
       [In] int cbCollapseState, 
       [In] ref byte pbCollapseState, 
-      [Out] out int lpbkLocation);
+      [Out] out IntPtr lpbkLocation);
 	}
 }
