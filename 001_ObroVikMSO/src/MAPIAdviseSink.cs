@@ -23,10 +23,10 @@ namespace ObroVik.MSO
 		/// <param name="lpNotifications">An array of notifications.</param>
 		uint IMAPIAdviseSink.OnNotify(int cNotif, System.IntPtr lpNotifications)
 		{
-			// The notifications are only posted to the window, not handled here, so no work runs
-			// on MAPI's thread. The notification array pointer is passed on as it stands, and its
-			// lifetime after the call returns is set by MAPI, not by this code.
-			Win32.PostMessage(this.handle, 2024u, new System.IntPtr(cNotif), lpNotifications);
+			// The notifications are sent to the window and handled there, not here. The call waits
+			// until the window has handled them, so the notification array pointer, whose lifetime
+			// is set by MAPI, is still valid while the window reads it.
+			Win32.SendMessage(this.handle, 2024u, new System.IntPtr(cNotif), lpNotifications);
 			return 0;
 		}
 	}
