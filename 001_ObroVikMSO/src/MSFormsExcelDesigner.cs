@@ -502,7 +502,7 @@ namespace ObroVik.MSO
         this.changingHandled = true;
         if (Globals.CompareOBDELIXStrings(e.Member.Name, "Document"))
         {
-          bool bReset = true;
+          bool bReset = false;
           OBDELIXExcelWorkbookNameEditor me = null;
           OBDELIXForCheckingPurposesConverter conv = null;
           try
@@ -540,6 +540,7 @@ namespace ObroVik.MSO
                   throw new ApplicationException("Error: The '" + newValue + "' workbook is not found.");
               }
             }
+            bReset = true;
           }
           finally
           {
