@@ -256,7 +256,7 @@ namespace ObroVik.MSO
             }
 
 			/// <summary>
-			/// Gives the handler the first chance to cancel. Only when the close goes ahead is a
+			/// Gives the handler the first chance to cancel. Only when the close goes ahead is every
 			/// connected sheet module whose parent workbook has the same FullName cleared and
 			/// disconnected. The workbook is released whether or not the close was cancelled.
 			/// </summary>
@@ -290,9 +290,6 @@ namespace ObroVik.MSO
 										{
 											sheetMod.ClearControls();
 											sheetMod.RemoveConnection();
-											// Stops at the first matching module, so at most one
-											// sheet module is detached per close.
-											break;
 										}
 									}
 								}
