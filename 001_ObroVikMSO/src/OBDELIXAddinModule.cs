@@ -173,12 +173,12 @@ namespace ObroVik.MSO
             }
             else
             {
-                // For other hosts, only the IdMso is compared. The repurposed flag is ignored
-                // here, so a non-command component can be returned for a repurposed callback.
+                // For other hosts, the IdMso is compared, and a repurposed callback accepts only
+                // command components, as in the Outlook branch.
                 for (int i = 0; i < msoRibbonIds.Count; i++)
                 {
                     MsoCtrl = msoRibbonIds[i] as IADXRibbonComponent;
-                    if (Globals.CompareOBDELIXStrings(MsoCtrl.IdMso, id))
+                    if (Globals.CompareOBDELIXStrings(MsoCtrl.IdMso, id) && (!repurposed || MsoCtrl is OBDELIXRibbonCommand))
                         return MsoCtrl;
                 }
             }
