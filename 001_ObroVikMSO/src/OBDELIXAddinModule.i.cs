@@ -400,7 +400,7 @@ public partial class OBDELIXAddinModule : Component, Extensibility.IDTExtensibil
 			writer.WriteEndElement();
 			writer.Flush();
 			((MemoryStream)writer.BaseStream).Close();
-			retval = Encoding.ASCII.GetString(((MemoryStream)writer.BaseStream).GetBuffer());
+			retval = Encoding.ASCII.GetString(((MemoryStream)writer.BaseStream).ToArray());
 			// The before-load handler may replace the XML. If it throws, the markup built so far
 			// is kept.
 			if (this.aj != null) {

@@ -143,7 +143,7 @@ namespace OfficeHost
 		private void LoadRibbon(COMAddIn addin, string ribbonID)
 		{
 			string xml = ((IRibbonExtensibility)addin.Object).GetCustomUI(ribbonID);
-			xml = xml == null ? "" : xml.TrimEnd('\0', ' ', '\r', '\n');
+			xml = xml == null ? "" : xml.TrimEnd(' ', '\r', '\n');
 			if (xml == "") return;
 			Ribbon ribbon = new Ribbon(addin, ribbonID, xml);
 			ribbons.Add(ribbon);

@@ -26,7 +26,7 @@ namespace ObroVik.MSO.Tests
 
 			public string Markup(string ribbonID)
 			{
-				return ((IRibbonExtensibility)this).GetCustomUI(ribbonID).TrimEnd('\0');
+				return ((IRibbonExtensibility)this).GetCustomUI(ribbonID);
 			}
 		}
 
@@ -119,6 +119,8 @@ namespace ObroVik.MSO.Tests
 			tab.Ribbons = OBDELIXRibbons.msrWordDocument;
 			Connect(addin);
 
+			// The markup ends where its XML does, with no unused stream buffer after it.
+			Assert.DoesNotContain("\0", addin.Markup("Microsoft.Word.Document"));
 			XmlDocument doc = Parse(addin.Markup("Microsoft.Word.Document"));
 			XmlElement root = doc.DocumentElement;
 			Assert.Equal("ribbonLoaded_Callback", root.GetAttribute("onLoad"));
