@@ -770,10 +770,9 @@ namespace ObroVik.MSO
 					writer.Flush();
 					((System.IO.MemoryStream)writer.BaseStream).Close();
 
-					// GetBuffer still works after the MemoryStream is closed. The buffer can be
-					// longer than the written data, so the string may end in trailing zero
-					// characters.
-					e.XmlContent = Encoding.ASCII.GetString(((System.IO.MemoryStream)writer.BaseStream).GetBuffer());
+					// ToArray still works after the MemoryStream is closed and returns only the
+					// written data.
+					e.XmlContent = Encoding.ASCII.GetString(((System.IO.MemoryStream)writer.BaseStream).ToArray());
 				}
 				finally
 				{

@@ -522,7 +522,7 @@ namespace OfficeHost
 				// a dynamic menu drops down: its content is asked for anew and takes the place of
 				// the last one, so that its controls can be clicked
 				while (e.HasChildNodes) e.RemoveChild(e.FirstChild);
-				string xml = Convert.ToString(Call(e.GetAttribute("getContent"), control)).TrimEnd('\0', ' ', '\r', '\n');
+				string xml = Convert.ToString(Call(e.GetAttribute("getContent"), control)).TrimEnd(' ', '\r', '\n');
 				if (xml != "")
 				{
 					XmlDocument content = new XmlDocument();
