@@ -141,10 +141,8 @@ namespace ObroVik.MSO {
 
 		public override object ConvertTo(ITypeDescriptorContext context, System.Globalization.CultureInfo culture, object value, Type destinationType) {
 			if (destinationType == typeof(String)) {				
-				// The text is built from the property's current value read through the descriptor,
-				// not from the value argument. A null context or PropertyDescriptor therefore
-				// cannot be handled here.
-				long olRibbonItemTypes = (long)context.PropertyDescriptor.GetValue(context.Instance);
+				// The text is built from the value argument, so no descriptor context is needed.
+				long olRibbonItemTypes = Convert.ToInt64(value);
 				// Each flag set in the value appends its name followed by the separator, in
 				// declaration order. For example, MailRead plus Task gives "MailRead;Task;" here,
 				// which becomes "MailRead;Task" after the trailing separator is trimmed below.
