@@ -375,7 +375,6 @@ namespace ObroVik.MSO
 					this.dockPosition = value;
 					if (IsConnected) 
 					{
-						this.lockUpdates = true;
 						foreach (long hwnd in instances.GetKeyList()) 
 						{
 							try 

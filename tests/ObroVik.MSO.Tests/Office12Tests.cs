@@ -353,6 +353,10 @@ namespace ObroVik.MSO.Tests
 			Assert.Same(host.Application.ActiveInspector(), inspectorPane.Window);
 			Assert.True(inspectorPane.Visible);
 			Assert.False(explorerPane.Visible);
+			// A dock position set at run time moves the pane in every window.
+			OutlookPaneAddin.Last.TaskPanes[0].DockPosition = ADXCTPDockPosition.ctpDockPositionLeft;
+			Assert.Equal(ADXCTPDockPosition.ctpDockPositionLeft, explorerPane.DockPosition);
+			Assert.Equal(ADXCTPDockPosition.ctpDockPositionLeft, inspectorPane.DockPosition);
 
 			host.Execute("close");
 			Assert.Single(host.TaskPanes);
