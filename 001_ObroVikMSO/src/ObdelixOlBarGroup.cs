@@ -286,10 +286,10 @@ namespace ObroVik.MSO
 								{
 									resultFolder = oneSubFolder; 
 								}
-								else if (Globals.IndexOfOBDELIXString(target,folderName) == 0)
+								else if (Globals.IndexOfOBDELIXString(target,folderName) == 0 && target.Length > folderName.Length && target[folderName.Length] == '\\')
 								{
-									target = target.Remove(0 , folderName.Length);
-									if (target == @"\")
+									string rest = target.Remove(0 , folderName.Length);
+									if (rest == @"\")
 									{
 										resultFolder = oneSubFolder; 
 									}
@@ -300,9 +300,9 @@ namespace ObroVik.MSO
 											// Drops the leading backslash before recursing; the
 											// recursive call releases the Folders collection it is
 											// given.
-											target = target.Remove(0 , 1);
-											subFolders = oneSubFolder.GetType().InvokeMember("Folders", BindingFlags.GetProperty | BindingFlags.Public | BindingFlags.Instance, null, oneSubFolder, null);
-											resultFolder = ScanNestedFolders(subFolders, target);
+											rest = rest.Remove(0 , 1);
+											object childFolders = oneSubFolder.GetType().InvokeMember("Folders", BindingFlags.GetProperty | BindingFlags.Public | BindingFlags.Instance, null, oneSubFolder, null);
+											resultFolder = ScanNestedFolders(childFolders, rest);
 										}
 										finally
 										{
@@ -387,10 +387,10 @@ namespace ObroVik.MSO
 									{
 										foundFolder = oneFolder; 
 									}
-									else if (Globals.IndexOfOBDELIXString(folderName,oneFolderName) == 0)
+									else if (Globals.IndexOfOBDELIXString(folderName,oneFolderName) == 0 && folderName.Length > oneFolderName.Length && folderName[oneFolderName.Length] == '\\')
 									{
-										folderName = folderName.Remove(0 , oneFolderName.Length);
-										if (folderName == @"\")
+										String restName = folderName.Remove(0 , oneFolderName.Length);
+										if (restName == @"\")
 										{
 											foundFolder = oneFolder; 
 										}
@@ -398,9 +398,9 @@ namespace ObroVik.MSO
 										{
 											try
 											{
-												folderName = folderName.Remove(0 , 1);
+												restName = restName.Remove(0 , 1);
 												subFolders = oneFolder.GetType().InvokeMember("Folders", BindingFlags.GetProperty | BindingFlags.Public | BindingFlags.Instance, null, oneFolder, null);
-												foundFolder = ScanNestedFolders(subFolders, folderName);
+												foundFolder = ScanNestedFolders(subFolders, restName);
 											}
 											finally
 											{
