@@ -190,6 +190,9 @@ namespace ObroVik.MSO
 			// The unmanaged pointer to the object were the iterator's pointer will be saved.
 			System.IntPtr lpRowSet = System.Runtime.InteropServices.Marshal.AllocHGlobal(16);
 
+			// The block allocated above, kept so it is released with the matching allocator.
+			System.IntPtr hRowSet = lpRowSet;
+
 			// Reads and writes below go through 32-bit offsets and casts, so this layout holds
 			// only in a 32-bit process. For example the row set's lpProps sits at offset 12 and
 			// the value's data at offset 8.
@@ -228,7 +231,7 @@ namespace ObroVik.MSO
 				System.Runtime.InteropServices.Marshal.WriteInt32(new System.IntPtr((int)lpRowSet + 12), 0);
 
 				// QueryRows replaces lpRowSet with a buffer allocated by MAPI. From this point the
-				// finally block frees MAPI memory, not the earlier AllocHGlobal block.
+				// finally block frees that buffer as well as the earlier AllocHGlobal block.
 				if (this.mapiInterface.QueryRows(1, 0, out lpRowSet) != 0)
 				{
 					return null;
@@ -250,7 +253,18 @@ namespace ObroVik.MSO
 				cb = (uint)System.Runtime.InteropServices.Marshal.ReadInt32(new System.IntPtr((int)lpPropArray + 8));
 
 				// ent.lpb
-				iEntry = new EntryID(cb, new System.IntPtr(System.Runtime.InteropServices.Marshal.ReadInt32(new System.IntPtr((int)lpPropArray + 12))));
+				System.IntPtr lpb = new System.IntPtr(System.Runtime.InteropServices.Marshal.ReadInt32(new System.IntPtr((int)lpPropArray + 12)));
+
+				// Copy the entry bytes into a buffer of its own, since the property buffer is freed below.
+				byte[] bytes = new byte[cb];
+				System.Runtime.InteropServices.Marshal.Copy(lpb, bytes, 0, (int)cb);
+				System.IntPtr lpEntry;
+				if (MAPIInvoke.MAPIAllocateBuffer(cb, out lpEntry) != 0)
+				{
+					return null;
+				}
+				System.Runtime.InteropServices.Marshal.Copy(bytes, 0, lpEntry, (int)cb);
+				iEntry = new EntryID(cb, lpEntry);
 			}
 			finally
 			{
@@ -258,7 +272,11 @@ namespace ObroVik.MSO
 				MAPIInvoke.MAPIFreeBuffer(lpPropArray);
 
 				// Release the unmanaged pointer.
-				MAPIInvoke.MAPIFreeBuffer(lpRowSet);
+				if (lpRowSet != hRowSet)
+				{
+					MAPIInvoke.MAPIFreeBuffer(lpRowSet);
+				}
+				System.Runtime.InteropServices.Marshal.FreeHGlobal(hRowSet);
 
 				// Free the memory occupied by the pointer to the group properties.
 				System.Runtime.InteropServices.Marshal.FreeHGlobal(propTags);
