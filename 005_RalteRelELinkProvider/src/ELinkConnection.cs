@@ -154,6 +154,8 @@ namespace RalteRel.ELinkProvider
 		{
 			// Logout is sent before the session id is cleared because the request carries the
 			// current session cookie. If it throws, the session id and state stay unchanged.
+			if( State != ConnectionState.Open )
+				return;
 			ExecuteSoapCommand("<elink:logout />");
 			_sessionId = "";
 			_state = ConnectionState.Closed;
@@ -462,8 +464,8 @@ namespace RalteRel.ELinkProvider
 
 		protected override void Dispose( bool disposing )
 		{
-			// Disposing an open connection sends a logout request over the network.
-			if( State == ConnectionState.Open )
+			// Explicitly disposing an open connection sends a logout request over the network.
+			if( disposing && State == ConnectionState.Open )
 				Close();
 
 			if( _license != null )

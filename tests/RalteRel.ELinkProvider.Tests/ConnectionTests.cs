@@ -17,6 +17,8 @@ namespace RalteRel.ELinkProvider.Tests
 			Assert.Equal( "elink", connection.User );
 			connection.Close();
 			Assert.Equal( ConnectionState.Closed, connection.State );
+			// Closing a connection that never opened, as a finally block may, does nothing.
+			Server.Connection( "User=elink" ).Close();
 
 			connection.Open();
 			ELinkException e = Assert.Throws<ELinkException>( () => connection.User );
