@@ -59,10 +59,10 @@ namespace RalteRel.ELinkProvider
 
 		public DataTable GetSchemaTable()
 		{
-			// Clone copies columns and constraints but no rows. The table name is set again to
-			// match the source.
-			DataTable schemaTable = _table.Clone();
-			schemaTable.TableName = _table.TableName;
+			// Builds the standard schema table, with one row per column of the source table.
+			DataTable schemaTable;
+			using( DataTableReader reader = new DataTableReader(_table) )
+				schemaTable = reader.GetSchemaTable();
 			return schemaTable;
 		}
 

@@ -21,6 +21,7 @@ namespace RalteRel.ELinkProvider.Tests
 			long key = NewCompany( connection, name );
 
 			IDataReader reader = new ELinkSelectCommand( "select idcompany, name from cy where idcompany = " + key, connection ).ExecuteReader();
+			Assert.Equal( "name", reader.GetSchemaTable().Rows[1]["ColumnName"] );
 			Assert.True( reader.Read() );
 			Assert.Equal( (int) key, reader.GetInt32( 0 ) );
 			Assert.Equal( name, reader.GetString( reader.GetOrdinal( "name" ) ) );
