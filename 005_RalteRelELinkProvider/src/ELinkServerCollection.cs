@@ -14,7 +14,7 @@ namespace RalteRel.ELinkProvider
 		private const double BILLS_SECONDS = 429.4967296;
 		private const double KNOWN_DATE_BILLS = 29474493;
 		private const double KNOWN_DATE_PIPS = 498819072;
-		private DateTime KNOWN_DATE;
+		private DateTime KNOWN_DATE = DateTime.FromFileTimeUtc(0).AddSeconds(KNOWN_DATE_BILLS * BILLS_SECONDS + KNOWN_DATE_PIPS / 10000000);
 
 		public ELinkServer this[int index]
 		{
@@ -116,10 +116,15 @@ namespace RalteRel.ELinkProvider
 			{
 				// Access the Microsoft Windows CurrentVersion Explorer key.
 				RegistryKey rk = Registry.CurrentUser.OpenSubKey(@"Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders");
+				if (rk == null)
+					return null;
 				
 				// Grab the Cookies folder name.
-				string d = rk.GetValue("Cookies").ToString();
+				object v = rk.GetValue("Cookies");
 				rk.Close();
+				if (v == null)
+					return null;
+				string d = v.ToString();
 
 				// Access to the Cookies folder in the User profile.
 				return new DirectoryInfo(d);
