@@ -145,7 +145,7 @@ namespace RalteRel.ELinkProvider.Forms
 		private void comAliasList_SelectedIndexChanged(object sender, System.EventArgs e)
 		{
 			// Reloads unfiltered and reopens the drop-down so the user can pick at once.
-			if (comAliasList.SelectedItem.ToString() == "More...")
+			if (comAliasList.SelectedItem != null && comAliasList.SelectedItem.ToString() == "More...")
 			{
 				_showAll = true;
 				PopulateAliasList();
