@@ -40,6 +40,10 @@ namespace GarsaVik.Tests
 			Assert.Equal(id, joomla.FindExternalContact("a" + Unique, "pw" + Unique));
 			Assert.Equal(second, joomla.FindExternalContact("b" + Unique, "pw" + Unique));
 			Assert.Equal("0", joomla.FindExternalContact("a" + Unique, ""));
+			// A value may hold a colon, as this password does.
+			BRAVALIN_Entity colon = Member("d" + Unique);
+			colon.SetFieldValues("password:pw:" + Unique + "^");
+			Assert.Equal(joomla.CreateContact(colon), joomla.FindExternalContact("d" + Unique, "pw:" + Unique));
 
 			BRAVALIN_Entity changed = Member("c" + Unique);
 			changed.SetFieldValue("lastname", "Leigh");

@@ -43,9 +43,9 @@ namespace GarsaVik
 			{
 				for(int i = 0; i < itemno - 1; i++ )
 				{
-					// Only the part before a second colon is kept, so a value containing ':' is
-					// cut short; a piece without a colon stops parsing of all later pairs.
-					fieldvalue = items[i].Split(':');
+					// Only the first colon separates name from value, so a value may contain ':';
+					// a piece without a colon stops parsing of all later pairs.
+					fieldvalue = items[i].Split(new char[] {':'}, 2);
 					field = fieldvalue[0];
 					fieldname = fieldvalue[1];
 					this.FieldValues[field] = fieldname;
