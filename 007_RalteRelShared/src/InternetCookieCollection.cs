@@ -47,8 +47,8 @@ namespace RalteRel.Shared
 		/// <returns>a string representing the cookie information for the passed in url.</returns>
 		private string GetCookie( Uri url )
 		{
-			// Starting buffer of 1000 characters; a larger cookie string makes the call fail and
-			// surfaces as a Win32Exception from the constructor.
+			// Starting buffer of 1000 characters; a larger cookie string is read again with the
+			// size Windows reports.
 			int datasize = 1000;
 
 			StringBuilder sb = new StringBuilder( datasize );
@@ -60,6 +60,15 @@ namespace RalteRel.Shared
 				// Get the last error code and see exactly 
 				// what went wrong
 				int errCode = Marshal.GetLastWin32Error();
+
+				// Error 122 is ERROR_INSUFFICIENT_BUFFER; datasize now holds the required size.
+				if( errCode == 122 )
+				{
+					sb = new StringBuilder( datasize );
+					if( SafeNativeMethods.InternetGetCookie( url.ToString(), "", sb, ref datasize ) )
+						return sb.ToString();
+					errCode = Marshal.GetLastWin32Error();
+				}
 
 				// If the call failed with an invalid parameter error
 				// just return an empty string.
@@ -110,7 +119,15 @@ namespace RalteRel.Shared
 					if( (name != null) && (name.Length > 0) )
 					{
 						// Create a new Cookie from the name value and pair that was stored.
-						Cookie c = new Cookie( name, value );	
+						Cookie c;
+						try
+						{
+							c = new Cookie( name, value );
+						}
+						catch( CookieException )
+						{
+							continue;
+						}
 
 						// Add the cookie to the cookie collection
 						base.BaseAdd( name, c );
@@ -139,7 +156,7 @@ namespace RalteRel.Shared
 		{
 			// Windows is updated first, so a failed write throws before the in-memory collection
 			// changes.
-			if( !SafeNativeMethods.InternetSetCookie( cookie.Domain + cookie.Path, cookie.Name, cookie.Value ) )
+			if( !SafeNativeMethods.InternetSetCookie( (cookie.Secure ? "https://" : "http://") + cookie.Domain.TrimStart( '.' ) + cookie.Path, cookie.Name, cookie.Value ) )
 			{
 				// Something went wrong.  Get the last Win32 error code.
 				int errCode = Marshal.GetLastWin32Error();
