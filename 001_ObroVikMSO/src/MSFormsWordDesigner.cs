@@ -605,7 +605,7 @@ namespace ObroVik.MSO
 
                 if (Globals.CompareOBDELIXStrings(e.Member.Name, "Document"))
                 {
-                    bool resetAll = true;
+                    bool resetAll = false;
 
                     OBDELIXWordDocumentNameEditor curEditor = null;
                     OBDELIXForCheckingPurposesConverter curConverter = null;
@@ -621,8 +621,8 @@ namespace ObroVik.MSO
                         string fileName = string.Empty;
 
                         // A value chosen through the editor was already checked by it, so the
-                        // check is skipped; resetAll stays true only when the editor did not
-                        // report Created.
+                        // check is skipped; resetAll is set only when the editor did not report
+                        // Created.
                         if (curEditor != null && curEditor.NewValue != string.Empty)
                         {
                             resetAll = !curEditor.Created;
@@ -669,12 +669,13 @@ namespace ObroVik.MSO
                                 }
                             }
                         }
+
+                        resetAll = true;
                     }
                     finally
                     {
-                        // Any accepted or rejected document change clears PropertyId and
-                        // PropertyValue, because they describe properties of the previous
-                        // document.
+                        // An accepted document change clears PropertyId and PropertyValue,
+                        // because they describe properties of the previous document.
                         if (resetAll)
                         {
                             PropertyDescriptor curDesctptor = TypeDescriptor.GetProperties(e.Component)["PropertyId"];
