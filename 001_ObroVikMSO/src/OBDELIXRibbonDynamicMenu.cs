@@ -155,7 +155,7 @@ public class OBDELIXRibbonDynamicMenu : OBDELIXRibbonCustomControl {
       if (ribbonObject.Image >= 0)
         list["getImage"] = "getImage_Callback";
       if (ribbonObject.ImageMso != string.Empty)
-        list["getImageMso"] = "getImageMso_Callback";
+        list["imageMso"] = ribbonObject.ImageMso;
       list["getKeytip"] = "getKeytip_Callback";
       list["getLabel"] = "getLabel_Callback";
       list["getSupertip"] = "getSuperTip_Callback";
