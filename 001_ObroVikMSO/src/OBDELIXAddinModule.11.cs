@@ -108,12 +108,12 @@ namespace ObroVik.MSO
 		// Event fields the other parts raise.
 		private EventHandler addinStartupComplete = null;
 		private EventHandler addinBeginShutdown = null;
-		private OBDELIXError_EventHandler z = null;
-		private EventHandler<OBDELIXSendMessageEventArgs> ac = null;
-		private EventHandler<OfficeColorScheme> al = null;
-		private EventHandler<string> ai = null;
-		private EventHandler<OBDELIXRibbonBeforeLoadEventArgs> aj = null;
-		private EventHandler<IRibbonUI> ak = null;
+		private OBDELIXError_EventHandler onError = null;
+		private EventHandler<OBDELIXSendMessageEventArgs> onSendMessage = null;
+		private EventHandler<OfficeColorScheme> officeColorSchemeChanged = null;
+		private EventHandler<string> onRibbonBeforeCreate = null;
+		private EventHandler<OBDELIXRibbonBeforeLoadEventArgs> onRibbonBeforeLoad = null;
+		private EventHandler<IRibbonUI> onRibbonLoaded = null;
 
 		#endregion
 
@@ -164,43 +164,43 @@ namespace ObroVik.MSO
 		[Description("Occurs when the add-in or the library fires an exception; set Handled to show no dialog.")]
 		public event OBDELIXError_EventHandler OnError
 		{
-			add { z += value; }
-			remove { z -= value; }
+			add { onError += value; }
+			remove { onError -= value; }
 		}
 
 		[Description("Occurs when a message above WM_USER reaches the add-in's message window (see SendMessage).")]
 		public event EventHandler<OBDELIXSendMessageEventArgs> OnSendMessage
 		{
-			add { ac += value; }
-			remove { ac -= value; }
+			add { onSendMessage += value; }
+			remove { onSendMessage -= value; }
 		}
 
 		[Description("Occurs when the Office 2007 color scheme changes.")]
 		public event EventHandler<OfficeColorScheme> OfficeColorSchemeChanged
 		{
-			add { al += value; }
-			remove { al -= value; }
+			add { officeColorSchemeChanged += value; }
+			remove { officeColorSchemeChanged -= value; }
 		}
 
 		[Description("Occurs before the add-in writes the ribbon XML for a ribbon ID.")]
 		public event EventHandler<string> OnRibbonBeforeCreate
 		{
-			add { ai += value; }
-			remove { ai -= value; }
+			add { onRibbonBeforeCreate += value; }
+			remove { onRibbonBeforeCreate -= value; }
 		}
 
 		[Description("Occurs after the ribbon XML is written; the handler may replace it.")]
 		public event EventHandler<OBDELIXRibbonBeforeLoadEventArgs> OnRibbonBeforeLoad
 		{
-			add { aj += value; }
-			remove { aj -= value; }
+			add { onRibbonBeforeLoad += value; }
+			remove { onRibbonBeforeLoad -= value; }
 		}
 
 		[Description("Occurs when the host has loaded the add-in's ribbon.")]
 		public event EventHandler<IRibbonUI> OnRibbonLoaded
 		{
-			add { ak += value; }
-			remove { ak -= value; }
+			add { onRibbonLoaded += value; }
+			remove { onRibbonLoaded -= value; }
 		}
 
 		#endregion

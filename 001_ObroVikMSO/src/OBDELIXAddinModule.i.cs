@@ -265,9 +265,9 @@ public partial class OBDELIXAddinModule : Component, Extensibility.IDTExtensibil
 			ArrayList contextualTabsSrc = new ArrayList();
 			ArrayList commandsList = new ArrayList();
 			// Handler errors are reported but do not stop the markup from being built.
-			if (this.ai != null) {
+			if (this.onRibbonBeforeCreate != null) {
 				try {
-					ai(this, RibbonID);
+					onRibbonBeforeCreate(this, RibbonID);
 				}
 				catch (Exception x) {
 					DoError(this, OBDELIXExternalException.Wrap(x));
@@ -403,10 +403,10 @@ public partial class OBDELIXAddinModule : Component, Extensibility.IDTExtensibil
 			retval = Encoding.ASCII.GetString(((MemoryStream)writer.BaseStream).ToArray());
 			// The before-load handler may replace the XML. If it throws, the markup built so far
 			// is kept.
-			if (this.aj != null) {
+			if (this.onRibbonBeforeLoad != null) {
 				try {
 					OBDELIXRibbonBeforeLoadEventArgs a = new OBDELIXRibbonBeforeLoadEventArgs(RibbonID, retval);
-					aj(this, a);
+					onRibbonBeforeLoad(this, a);
 					retval = a.Xml;
 				}
 				catch (Exception x) {
@@ -788,9 +788,9 @@ public partial class OBDELIXAddinModule : Component, Extensibility.IDTExtensibil
 			Globals.ReleaseComObject(this.ribbonUI);
 		}
 		this.ribbonUI = ribbon;
-		if (this.ak != null) {
+		if (this.onRibbonLoaded != null) {
 			try {
-				ak(this, ribbon);
+				onRibbonLoaded(this, ribbon);
 			}
 			catch (Exception x) {
 				DoError(this, OBDELIXExternalException.Wrap(x));

@@ -176,11 +176,11 @@ namespace ObroVik.MSO
 		/// </summary>
 		private void DoOnSendMessage(Object sender, Message msg)
 		{
-			if (this.ac != null)
+			if (this.onSendMessage != null)
 				try
 				{
 					OBDELIXSendMessageEventArgs e = new OBDELIXSendMessageEventArgs(msg.Msg, msg.WParam, msg.LParam);
-					this.ac(sender, e);
+					this.onSendMessage(sender, e);
 				}
 				catch(Exception x)
 				{
@@ -195,8 +195,8 @@ namespace ObroVik.MSO
 		internal void DoError(Object sender, Exception e)
 		{
 			OBDELIXErrorEventArgs errorArgs = new OBDELIXErrorEventArgs(e);
-			if (this.z != null)
-				this.z(errorArgs);
+			if (this.onError != null)
+				this.onError(errorArgs);
 			if (!errorArgs.Handled)
 			{
 				string msgDetails;
@@ -216,10 +216,10 @@ namespace ObroVik.MSO
 
 		internal void DoOfficeColorSchemeChanged(OfficeColorScheme theme)
 		{
-			if (this.al != null)
+			if (this.officeColorSchemeChanged != null)
 				try
 				{
-					this.al(this, theme);
+					this.officeColorSchemeChanged(this, theme);
 				}
 				catch (Exception x)
 				{
