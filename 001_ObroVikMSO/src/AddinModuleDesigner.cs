@@ -2355,7 +2355,6 @@ namespace ObroVik.MSO
 		/// </summary>
 		protected virtual void ComponentRemoving(Object sender, ComponentEventArgs e)
 		{
-			bool reset = false;
 			if(e.Component is ImageList)
 			{
 				for(int i = 0; i < this.instance.Container.Components.Count; i++)
@@ -2367,7 +2366,6 @@ namespace ObroVik.MSO
 						{
 							if(e.Component.Equals(this.instance.Images))
 							{
-								reset = true;
 								cmbControl.Image = -1;
 							}
 						}
@@ -2388,7 +2386,6 @@ namespace ObroVik.MSO
 						{
 							if(e.Component.Equals(this.instance.Images))
 							{
-								reset = true;
 								ribbonComp.Image = -1;
 							}
 						}
@@ -2397,7 +2394,7 @@ namespace ObroVik.MSO
 					}
 				}
 			}
-			if(reset || e.Component.Equals(this.instance.Images))
+			if(e.Component.Equals(this.instance.Images))
 				this.instance.Images = null;
 		}
 
