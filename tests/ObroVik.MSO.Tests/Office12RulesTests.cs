@@ -120,8 +120,9 @@ namespace ObroVik.MSO.Tests
 			Connect(addin);
 
 			// The markup ends where its XML does, with no unused stream buffer after it.
-			Assert.DoesNotContain("\0", addin.Markup("Microsoft.Word.Document"));
-			XmlDocument doc = Parse(addin.Markup("Microsoft.Word.Document"));
+			string markup = addin.Markup("Microsoft.Word.Document");
+			Assert.DoesNotContain("\0", markup);
+			XmlDocument doc = Parse(markup);
 			XmlElement root = doc.DocumentElement;
 			Assert.Equal("ribbonLoaded_Callback", root.GetAttribute("onLoad"));
 			Assert.Equal("ObroVik.Rules", root.GetAttribute("xmlns:shared"));
