@@ -256,7 +256,6 @@ Module Common
         Dim retVal As Integer = CheckMGVersion(False)
         If retVal = 0 Then
             If Control.ModifierKeys <> (Keys.Control Or Keys.Shift) Then
-                HandleIncompatiblePluginUserMessages()
                 Return
 
             End If
@@ -480,7 +479,6 @@ Module Common
 
         Dim retVal As Integer = CheckMGVersion(False)
         If retVal = 0 Then
-            HandleIncompatiblePluginUserMessages()
             Return
         End If
 

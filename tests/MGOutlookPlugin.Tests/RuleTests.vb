@@ -54,6 +54,18 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub AnOutdatedPlugInIsToldOnceAndKeptOut()
+        Prefs()
+        Dim p As New MGPreferences()
+        p.ReadPreferences()
+        p.MGDeployUrl = "http://127.0.0.1:8643/"
+        p.WritePreferences()
+        Dim log As String = Run("click SalesGenius Preferences", "forms", "press No", "forms")
+        Assert.Equal(2, Split(log, "is out of date and must be upgraded").Length)
+        Assert.DoesNotContain("(MGPreferencesDialog)", log)
+    End Sub
+
+    <Fact>
     Public Sub OptedOutRecipientsAreSkippedAndCounted()
         Prefs()
         Dim ann As String = Unique("ann"), bob As String = Unique("bob")
