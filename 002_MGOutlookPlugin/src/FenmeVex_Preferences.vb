@@ -58,6 +58,7 @@ Public Class MGPreferences
                 ' Leaving here also skips the resets at the end of the method, so every field
                 ' keeps its value from before the call.
                 MGErrorBox(ex.Message & vbCrLf & vbCrLf & "Please make the necessary changes and try again, or contact support@vendor.example.", Nothing)
+                PreferencesStream.Close()
                 Exit Sub
             End Try
 
@@ -145,16 +146,18 @@ Public Class MGPreferences
             Exit Sub
         End If
 
+        Dim PreferencesStream As StreamWriter = Nothing
         Try
             ' Overwrites the whole file. All public fields are written, including the two flags
             ' ReadPreferences resets.
-            Dim PreferencesStream As New StreamWriter(thePreferencesFile)
+            PreferencesStream = New StreamWriter(thePreferencesFile)
             Dim xml As New XmlSerializer(Me.GetType)
             xml.Serialize(PreferencesStream, Me)
             PreferencesStream.Close()
             xml = Nothing
             PreferencesStream = Nothing
         Catch ex As Exception
+            If PreferencesStream IsNot Nothing Then PreferencesStream.Close()
             MGErrorBox(ex.Message & vbCrLf & vbCrLf & "Please make the necessary changes and try again, or contact support@vendor.example.", Nothing)
         End Try
     End Sub
@@ -248,11 +251,11 @@ Public Class MGPreferences
 
         ' Copy, not move, so the old files stay. An existing new file is never overwritten, so
         ' current settings win over migrated ones.
-        If Not File.Exists(theNewPreferencesFile) Then
+        If Not File.Exists(theNewPreferencesFile) AndAlso File.Exists(theOldPreferencesFile) Then
             File.Copy(theOldPreferencesFile, theNewPreferencesFile)
         End If
 
-        If Not File.Exists(theNewDebugFile) Then
+        If Not File.Exists(theNewDebugFile) AndAlso File.Exists(theOldDebugFile) Then
             File.Copy(theOldDebugFile, theNewDebugFile)
         End If
     End Sub
