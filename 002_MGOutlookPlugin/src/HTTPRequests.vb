@@ -214,7 +214,7 @@ Module HTTPRequests
                 input = myResponse.GetResponseStream()
 
                 status = CStr(myResponse.StatusCode)
-                isr = New StreamReader(input, System.Text.Encoding.ASCII)
+                isr = New StreamReader(input, System.Text.Encoding.UTF8)
                 tempResult = isr.ReadToEnd()
 
                 input.Close()
@@ -239,7 +239,8 @@ Module HTTPRequests
                     webResponse = CType(ex.Response, System.Net.HttpWebResponse)
 
                     ' Get HTTP status
-                    status = webResponse.StatusCode.ToString()
+                    status = CStr(webResponse.StatusCode)
+                    webResponse.Close()
 
                 ElseIf status2 = WebExceptionStatus.Timeout Then
                     status = "901"
@@ -253,6 +254,8 @@ Module HTTPRequests
 
             Finally
 
+                If isr IsNot Nothing Then isr.Close()
+                If myResponse IsNot Nothing Then myResponse.Close()
                 myRequest = Nothing
                 myResponse = Nothing
 

@@ -46,12 +46,13 @@ Public Class JobTests
         Prefs()
         Dim ann As String = Unique("ann"), bob As String = Unique("bob"), carl As String = Unique("carl")
         Run("contact FirstName=Ann LastName=Lee Email1Address=" & ann & " CompanyName=Acme", "distlist Team ""Ann Lee"" " & bob,
-            NewMail("Team; " & carl, "Offer", Offer), "click Send With SalesGenius")
+            NewMail("Team; " & carl, "Offer", Offer.Replace("our offer", "our offer for Zoë")), "click Send With SalesGenius")
         Dim sent As Items = Folder(OlDefaultFolders.olFolderSentMail)
         Assert.Equal(3, sent.Count)
         For Each mail As MailItem In sent
             Assert.Contains(ServerUrl & "t/", mail.HTMLBody)
             Assert.DoesNotContain("www.example.com", mail.HTMLBody)
+            Assert.Contains("our offer for Zoë", mail.HTMLBody)
         Next
         Assert.Equal(0, Folder(OlDefaultFolders.olFolderDrafts).Count)
         Assert.Contains(ann & "</Email>" & vbLf & "          <FullName>Ann Lee</FullName>", ServerData().Replace(vbCrLf, vbLf))

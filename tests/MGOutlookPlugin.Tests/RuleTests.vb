@@ -24,7 +24,7 @@ Public Class RuleTests
         p.MGDeployUrl = ServerUrl & "none/"
         p.WritePreferences()
         Dim missing As Array = HTTPRequests.SimpleHTTPRequest("GET", "fn=getSeed")
-        Assert.Equal("NotFound", missing(1, 1))
+        Assert.Equal("404", missing(1, 1))
         Assert.Equal("Unknown", missing(1, 3))
         Assert.Equal("900", HTTPRequests.GetSeed()(1, 1))
     End Sub
