@@ -171,6 +171,7 @@ Public Class MGPreferencesDialog
     Private Sub ServerPrefsButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ServerPrefsButton.Click
         Dim myForm As New MGDebugPrefsDialog
         myForm.ShowDialog()
+        myForm.Dispose()
         myForm = Nothing
     End Sub
 
