@@ -279,6 +279,9 @@ Public Class AddinModule
         Catch
             MessageBox.Show("Error occurred in DeserializePairHolder")
         Finally
+            If Not stream Is Nothing Then
+                stream.Close()
+            End If
             stream = Nothing
             formatter.Binder = Nothing
             formatter = Nothing
@@ -422,6 +425,8 @@ Public Class AddinModule
             oAttachments = oMailObj.Attachments
 
             If (oAttachments.Count() = 0) Then
+                ObroVik.MSO.Globals.ReleaseComObject(oAttachments)
+                ObroVik.MSO.Globals.ReleaseComObject(oMailObj)
                 Exit Sub
             End If
 
