@@ -265,6 +265,7 @@ Module Common
         WaitCursor()
         Dim prefsPanel As New MGPreferencesDialog()
         prefsPanel.ShowDialog()
+        prefsPanel.Dispose()
         prefsPanel = Nothing
 
     End Sub
