@@ -57,8 +57,8 @@ Public Class MGPreferences
             Catch ex As Exception
                 ' Leaving here also skips the resets at the end of the method, so every field
                 ' keeps its value from before the call.
-                MGErrorBox(ex.Message & vbCrLf & vbCrLf & "Please make the necessary changes and try again, or contact support@vendor.example.", Nothing)
                 PreferencesStream.Close()
+                MGErrorBox(ex.Message & vbCrLf & vbCrLf & "Please make the necessary changes and try again, or contact support@vendor.example.", Nothing)
                 Exit Sub
             End Try
 
