@@ -133,6 +133,7 @@ namespace ObroVik.MSO
             string controlName = string.Empty;
 
             object curObject = null;
+            object shapeObject = null;
             object docObject = null;
             object itemObject = null;
             object shapesObject = null;
@@ -249,25 +250,25 @@ namespace ObroVik.MSO
                 {
                     try
                     {
-                        curObject = null;
+                        shapeObject = null;
                         oleObject = null;
 
                         tName = string.Empty;
 
                         try
                         {
-                            curObject = shapesObject.GetType().InvokeMember(
+                            shapeObject = shapesObject.GetType().InvokeMember(
                                 "Item", 
                                 BindingFlags.InvokeMethod, 
                                 null, 
                                 shapesObject, 
                                 new Object[] {i});
 
-                            oleObject = curObject.GetType().InvokeMember(
+                            oleObject = shapeObject.GetType().InvokeMember(
                                 "OLEFormat",
                                 BindingFlags.GetProperty,
                                 null,
-                                curObject,
+                                shapeObject,
                                 null);
 
                             tName = Convert.ToString(oleObject.GetType().InvokeMember(
@@ -329,9 +330,9 @@ namespace ObroVik.MSO
                             Globals.ReleaseComObject(oleObject);
                         }
 
-                        if (curObject != null)
+                        if (shapeObject != null)
                         {
-                            Globals.ReleaseComObject(curObject);
+                            Globals.ReleaseComObject(shapeObject);
                         }
                     }
                 }
