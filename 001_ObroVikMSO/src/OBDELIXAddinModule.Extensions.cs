@@ -156,8 +156,8 @@ namespace ObroVik.MSO
 			// Names are unique: adding a bar whose name is already registered returns null.
 			if(GetContainer() != null && CommandBarByName(cmdBar.CommandBarName) == null)
 			{
-				// The key is the current count, so indexes stay 0..Count-1 only as long as
-				// removals don't leave gaps.
+				// The key is the current count; DeleteFromContainer leaves no gaps, so indexes
+				// stay 0..Count-1.
 				cmdByIndex[cmdByIndex.GetKeyList().Count] = cmdBar;
 				GetContainer().Add(cmdBar);
 				return cmdBar;
@@ -198,7 +198,17 @@ namespace ObroVik.MSO
 			if(GetContainer() != null && connectMode != OBDELIXConnectMode.obdelix_cm_External)
 			{
 				int i = cmdByIndex.IndexOfValue(cmdBar);
-				if(i >= 0) cmdByIndex.Remove(i);
+				if(i >= 0)
+				{
+					cmdByIndex.RemoveAt(i);
+					// The bars after it move down one key, so keys stay equal to positions.
+					for(; i < cmdByIndex.Count; i++)
+					{
+						object bar = cmdByIndex.GetByIndex(i);
+						cmdByIndex.RemoveAt(i);
+						cmdByIndex[i] = bar;
+					}
+				}
 				GetContainer().Remove(cmdBar);
 			}
 		}
@@ -800,86 +810,93 @@ namespace ObroVik.MSO
 
 		private void AccessTick(object sender, System.EventArgs e)
 		{
-			// The flag blocks re-entry while the tick is running. An exception in the unprotected
-			// COM calls would leave it set and stop all later ticks.
+			// The flag blocks re-entry while the tick is running. It is cleared, and the project
+			// released, even when a COM call throws.
 			if (!timerLocked)
 			{
 				timerLocked = true;
-				object currentProject = applicationObject.GetType().InvokeMember("CurrentProject", BindingFlags.GetProperty, null, applicationObject, null);
-				if (currentProject != null)
+				object currentProject = null;
+				try
 				{
-					string currentProjectName = "";
-					bool isItOpen = false;
-					try
+					currentProject = applicationObject.GetType().InvokeMember("CurrentProject", BindingFlags.GetProperty, null, applicationObject, null);
+					if (currentProject != null)
 					{
-						isItOpen = System.Convert.ToBoolean(currentProject.GetType().InvokeMember("IsConnected", BindingFlags.GetProperty, null, currentProject, null));
-						currentProjectName = System.Convert.ToString(currentProject.GetType().InvokeMember("FullName", BindingFlags.GetProperty, null, currentProject, null));
-					}catch{}
-					if (isItOpen)
-					{
-						// A change in the database path counts as closing the old database before
-						// the new one is opened.
-						if (dbLoaded && (dbFullName != currentProjectName))
+						string currentProjectName = "";
+						bool isItOpen = false;
+						try
 						{
+							isItOpen = System.Convert.ToBoolean(currentProject.GetType().InvokeMember("IsConnected", BindingFlags.GetProperty, null, currentProject, null));
+							currentProjectName = System.Convert.ToString(currentProject.GetType().InvokeMember("FullName", BindingFlags.GetProperty, null, currentProject, null));
+						}catch{}
+						if (isItOpen)
+						{
+							// A change in the database path counts as closing the old database before
+							// the new one is opened.
+							if (dbLoaded && (dbFullName != currentProjectName))
+							{
+								if (evtByName["Microsoft Access Events"] is OBDELIXAccessAppEvents)
+									(evtByName["Microsoft Access Events"] as OBDELIXAccessAppEvents).DoCloseDatabase();
+								ClearAccessCommandBarsInterfaces();
+							}
+							if ((!dbLoaded) || (dbFullName != currentProjectName))
+							{
+								dbLoaded = true;
+								if(obdelixComponents != null)
+									foreach(System.ComponentModel.IComponent co in obdelixComponents.Components)
+										if(co is OBDELIXAccessAppEvents)
+										{
+											(co as OBDELIXAccessAppEvents).AddinModule = this;
+											// Only the first Access events component is registered
+											// under its ClassName.
+											evtByName[(co as OBDELIXAccessAppEvents).ClassName] = co;
+											break;
+										}
+								if (evtByName["Microsoft Access Events"] is OBDELIXAccessAppEvents)
+									(evtByName["Microsoft Access Events"] as OBDELIXAccessAppEvents).DoOpenDatabase();
+								dbFullName = currentProjectName;
+								try{Install();}catch{}
+							}
+							else
+							{
+								string monitorObjName = null;
+								OBDELIXAcObjectType monitorObjType = OBDELIXAcObjectType.obdelixAcDefault;
+								OBDELIXAcObjectState monitorObjState = OBDELIXAcObjectState.acObjStateDefault;
+								try
+								{
+									monitorObjName = Convert.ToString(applicationObject.GetType().InvokeMember("CurrentObjectName", BindingFlags.GetProperty, null, applicationObject, null));
+									monitorObjType = (OBDELIXAcObjectType)Convert.ToInt32(applicationObject.GetType().InvokeMember("CurrentObjectType", BindingFlags.GetProperty, null, applicationObject, null));
+									if(monitorObjName != null && monitorObjName != string.Empty)
+										monitorObjState = (OBDELIXAcObjectState)(Convert.ToInt32(applicationObject.GetType().InvokeMember("SysCmd", BindingFlags.InvokeMethod, null, applicationObject,
+											new Object[] {(int) OBDELIXAcSysCmdAction.acSysCmdGetObjectState, monitorObjType, monitorObjName})));
+								}catch{}
+								// An object-change event fires only when the name, type or state
+								// differs from the previous tick; otherwise an idle event fires.
+								if(monitorObjName != currentObjectName || monitorObjType != currentObjectType ||	monitorObjState != currentObjectState)
+								{
+									currentObjectName = monitorObjName;
+									currentObjectType = monitorObjType;
+									currentObjectState = monitorObjState;
+									if (evtByName["Microsoft Access Events"] is OBDELIXAccessAppEvents)
+										(evtByName["Microsoft Access Events"] as OBDELIXAccessAppEvents).DoCurrentObjectChanged(currentObjectName, currentObjectType, currentObjectState);
+								}
+								else if (evtByName["Microsoft Access Events"] is OBDELIXAccessAppEvents)
+									(evtByName["Microsoft Access Events"] as OBDELIXAccessAppEvents).DoAccessIdle();
+							}
+						}else if (dbLoaded)
+						{
+							dbLoaded = false;
+							dbFullName = currentProjectName;
 							if (evtByName["Microsoft Access Events"] is OBDELIXAccessAppEvents)
 								(evtByName["Microsoft Access Events"] as OBDELIXAccessAppEvents).DoCloseDatabase();
 							ClearAccessCommandBarsInterfaces();
 						}
-						if ((!dbLoaded) || (dbFullName != currentProjectName))
-						{
-							dbLoaded = true;
-							if(obdelixComponents != null)
-								foreach(System.ComponentModel.IComponent co in obdelixComponents.Components)
-									if(co is OBDELIXAccessAppEvents)
-									{
-										(co as OBDELIXAccessAppEvents).AddinModule = this;
-										// Only the first Access events component is registered
-										// under its ClassName.
-										evtByName[(co as OBDELIXAccessAppEvents).ClassName] = co;
-										break;
-									}
-							if (evtByName["Microsoft Access Events"] is OBDELIXAccessAppEvents)
-								(evtByName["Microsoft Access Events"] as OBDELIXAccessAppEvents).DoOpenDatabase();
-							dbFullName = currentProjectName;
-							try{Install();}catch{}
-						}
-						else
-						{
-							string monitorObjName = null;
-							OBDELIXAcObjectType monitorObjType = OBDELIXAcObjectType.obdelixAcDefault;
-							OBDELIXAcObjectState monitorObjState = OBDELIXAcObjectState.acObjStateDefault;
-							try
-							{
-								monitorObjName = Convert.ToString(applicationObject.GetType().InvokeMember("CurrentObjectName", BindingFlags.GetProperty, null, applicationObject, null));
-								monitorObjType = (OBDELIXAcObjectType)Convert.ToInt32(applicationObject.GetType().InvokeMember("CurrentObjectType", BindingFlags.GetProperty, null, applicationObject, null));
-								if(monitorObjName != null && monitorObjName != string.Empty)
-									monitorObjState = (OBDELIXAcObjectState)(Convert.ToInt32(applicationObject.GetType().InvokeMember("SysCmd", BindingFlags.InvokeMethod, null, applicationObject,
-										new Object[] {(int) OBDELIXAcSysCmdAction.acSysCmdGetObjectState, monitorObjType, monitorObjName})));
-							}catch{}
-							// An object-change event fires only when the name, type or state
-							// differs from the previous tick; otherwise an idle event fires.
-							if(monitorObjName != currentObjectName || monitorObjType != currentObjectType ||	monitorObjState != currentObjectState)
-							{
-								currentObjectName = monitorObjName;
-								currentObjectType = monitorObjType;
-								currentObjectState = monitorObjState;
-								if (evtByName["Microsoft Access Events"] is OBDELIXAccessAppEvents)
-									(evtByName["Microsoft Access Events"] as OBDELIXAccessAppEvents).DoCurrentObjectChanged(currentObjectName, currentObjectType, currentObjectState);
-							}
-							else if (evtByName["Microsoft Access Events"] is OBDELIXAccessAppEvents)
-								(evtByName["Microsoft Access Events"] as OBDELIXAccessAppEvents).DoAccessIdle();
-						}
-					}else if (dbLoaded)
-					{
-						dbLoaded = false;
-						dbFullName = currentProjectName;
-						if (evtByName["Microsoft Access Events"] is OBDELIXAccessAppEvents)
-							(evtByName["Microsoft Access Events"] as OBDELIXAccessAppEvents).DoCloseDatabase();
-						ClearAccessCommandBarsInterfaces();
 					}
-					Globals.ReleaseComObject(currentProject);
 				}
-				timerLocked = false;
+				finally
+				{
+					if (currentProject != null) Globals.ReleaseComObject(currentProject);
+					timerLocked = false;
+				}
 			}
 		}
 

@@ -142,6 +142,16 @@ namespace ObroVik.MSO.Tests
 			Assert.NotNull(control);
 			Assert.Equal("Say Hello", ((CommandBarControl)control).Caption);
 			Assert.True(TestAddin.Last.Button.IsConnected);
+			// bars added at run time keep their place when an earlier one is removed
+			TestAddin module = TestAddin.Last;
+			OBDELIXCommandBar first = module.CommandBarAdd(typeof(OBDELIXCommandBar), "ObroVik First", OBDELIXMsoBarPosition.obdelixMsoBarFloating, true);
+			OBDELIXCommandBar second = module.CommandBarAdd(typeof(OBDELIXCommandBar), "ObroVik Second", OBDELIXMsoBarPosition.obdelixMsoBarFloating, true);
+			module.DeleteFromContainer(first);
+			OBDELIXCommandBar third = module.CommandBarAdd(typeof(OBDELIXCommandBar), "ObroVik Third", OBDELIXMsoBarPosition.obdelixMsoBarFloating, true);
+			Assert.Same(second, module.CommandBarByName("ObroVik Second"));
+			module.DeleteFromContainer(second);
+			Assert.Null(module.CommandBarByName("ObroVik Second"));
+			Assert.Equal(module.CommandBarsCount - 1, module.CommandBarIndexOf(third));
 			host.Quit();
 		}
 
