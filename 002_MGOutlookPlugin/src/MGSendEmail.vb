@@ -876,9 +876,8 @@ Public Class MGSendEmail
             If (Left(email, 3) = "/o=") And Redemption IsNot Nothing Then
                 Dim entryID As String = addressEntry.ID
                 Try
-                    Dim curItem As Outlook.MailItem = GetCurrentMailItem()
                     Dim PR_SMTP_ADDRESS As Object = &H39FE001E
-                    email = Redemption.HrGetOneProp(curItem.Recipients.Item(i).AddressEntry.MAPIOBJECT, PR_SMTP_ADDRESS)
+                    email = Redemption.HrGetOneProp(addressEntry.MAPIOBJECT, PR_SMTP_ADDRESS)
                 Catch ex As Exception
                     'ignore errors..
                 Finally
@@ -1285,7 +1284,7 @@ CONTINUE_HERE:
         Dim urlStr() As String
         ' The reply's first line is the link count. Each later line is "link<TAB>display text" for
         ' one suspected phishing link. For "2\r\nA\tB\r\nC\tD", UBound gives 2 phishing rows.
-        urlStr = Split(ret, vbCrLf)
+        urlStr = Split(ret.TrimEnd(ControlChars.Cr, ControlChars.Lf), vbCrLf)
         numBodyLinks = urlStr(0)
         If IsNumeric(numBodyLinks) = False Then
             ProgressDialogDone()
@@ -1307,7 +1306,7 @@ CONTINUE_HERE:
             Exit Sub
         End If
         For i = 1 To numPhishingLinks
-            ' Blank lines, such as one after a trailing line break, leave their row empty.
+            ' Blank lines leave their row empty; a trailing line break was trimmed before the split.
             If urlStr(i) <> "" Then
                 phishArray = Split(urlStr(i), vbTab)
                 MGPhishing(i, 1) = phishArray(0).Trim
