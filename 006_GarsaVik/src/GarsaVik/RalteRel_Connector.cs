@@ -828,6 +828,7 @@ namespace GarsaVik
 			}
 			catch (Exception )
 			{
+				return("0");
 			}
 			finally
 			{

@@ -403,6 +403,7 @@ namespace GarsaVik {
 				this.ELinkConnection.Open();
 				this.ELinkUpdate.Insert();
 			} catch (System.Exception ) {
+				return "0";
 			} finally {
 				this.ELinkConnection.Close();
 			}
